@@ -1,0 +1,81 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmCompA
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmCompA))
+        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.menuSmooth = New System.Windows.Forms.ToolStripMenuItem
+        Me.menuSmoothR = New System.Windows.Forms.ToolStripMenuItem
+        Me.menuSmoothC = New System.Windows.Forms.ToolStripMenuItem
+        Me.ContextMenuStrip1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'ContextMenuStrip1
+        '
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.menuSmooth, Me.menuSmoothR, Me.menuSmoothC})
+        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
+        Me.ContextMenuStrip1.Size = New System.Drawing.Size(296, 70)
+        '
+        'menuSmooth
+        '
+        Me.menuSmooth.Name = "menuSmooth"
+        Me.menuSmooth.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.H), System.Windows.Forms.Keys)
+        Me.menuSmooth.Size = New System.Drawing.Size(295, 22)
+        Me.menuSmooth.Text = "Interpolate by Rows and Columns"
+        '
+        'menuSmoothR
+        '
+        Me.menuSmoothR.Name = "menuSmoothR"
+        Me.menuSmoothR.Size = New System.Drawing.Size(295, 22)
+        Me.menuSmoothR.Text = "Interpolate by Rows"
+        '
+        'menuSmoothC
+        '
+        Me.menuSmoothC.Name = "menuSmoothC"
+        Me.menuSmoothC.Size = New System.Drawing.Size(295, 22)
+        Me.menuSmoothC.Text = "Interpolate by Columns"
+        '
+        'frmCompA
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(292, 266)
+        Me.ContextMenuStrip = Me.ContextMenuStrip1
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.HelpButton = True
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmCompA"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Text = "frmCompA"
+        Me.ContextMenuStrip1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents menuSmooth As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuSmoothR As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuSmoothC As System.Windows.Forms.ToolStripMenuItem
+End Class

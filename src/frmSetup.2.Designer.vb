@@ -1,0 +1,56 @@
+Partial Class frmSetup
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SyncSensorCombo As MyComboBox
+    Friend WithEvents SyncPulseCombo As MyComboBox
+    Friend WithEvents TriggerFrame As MyFrameBox
+    Friend WithEvents TriggerPeakCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents TriggerPolarityCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents TriggerSensorCombo As MyComboBox
+    Friend WithEvents TriggerTypeCombo As MyComboBox
+    Friend WithEvents LoadControlFrame As MyFrameBox
+    Friend WithEvents LoadControlCombo As MyComboBox
+    Friend WithEvents CylinderFrame As MyFrameBox
+    Friend WithEvents CylinderCombo As MyComboBox
+    Friend WithEvents SetupTabControl As System.Windows.Forms.TabControl
+    Friend WithEvents modelFrame As MyFrameBox
+    Friend WithEvents modelCombo As MyComboBox
+    Friend WithEvents IgnRangeFrame As MyFrameBox
+    Friend WithEvents IgnRangeMin As System.Windows.Forms.Label
+    Friend WithEvents IgnRangeMax As System.Windows.Forms.Label
+    Friend WithEvents IgnRangeTextMin As MyTextBox
+    Friend WithEvents IgnRangeTextMax As MyTextBox
+    Friend WithEvents BoostRevLimitFrame As MyFrameBox
+    Friend WithEvents bRevLimitDeadBandText As MyTextBox
+    Friend WithEvents bRevLimitDeadBandLabel As System.Windows.Forms.Label
+    Friend WithEvents RadioButton10 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton11 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton12 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton13 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton14 As System.Windows.Forms.RadioButton
+    Friend WithEvents bRevLimitLabel As System.Windows.Forms.Label
+    Friend WithEvents bRevLimitMapText As MyTextBox
+    Friend WithEvents SecondaryRevLimitFrame As MyFrameBox
+    Friend WithEvents SrevLimitDeadbandText As MyTextBox
+    Friend WithEvents SrevLimitDeadbandLabel As System.Windows.Forms.Label
+    Friend WithEvents RadioButton9 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton5 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton6 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton7 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton8 As System.Windows.Forms.RadioButton
+    Friend WithEvents SecondaryRevLimitLabel As System.Windows.Forms.Label
+    Friend WithEvents SecondaryRevLimitRpmText As MyTextBox
+    Friend WithEvents PrimaryRevLimitFrame As MyFrameBox
+    Friend WithEvents PrevLimitDeadbandText As MyTextBox
+    Friend WithEvents PrevlimitDeadBandlabel As System.Windows.Forms.Label
+    Friend WithEvents RadioButton0 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton4 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton3 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents PrimaryRevLimitLabel As System.Windows.Forms.Label
+    Friend WithEvents PrimaryRevLimitRpmText As MyTextBox
+    Friend WithEvents tdcTab As System.Windows.Forms.TabPage
+    Friend WithEvents tdcFrame As MyFrameBox
+    Friend WithEvents syncToothText As MyTextBox
+End Class

@@ -1,0 +1,69 @@
+Partial Class frmSetup
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+
+    Friend WithEvents CheckBox8 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox9 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox10 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox11 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox12 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox13 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox14 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents MyComboBox1 As welmeLin.MyComboBox
+    Friend WithEvents MyComboBox2 As welmeLin.MyComboBox
+    Friend WithEvents RevLimitTab As System.Windows.Forms.TabPage
+    Friend WithEvents IgnitionTab As System.Windows.Forms.TabPage
+    Friend WithEvents ChargeTimeFrame As welmeLin.MyFrameBox
+    Friend WithEvents chargeTimeLabel5 As System.Windows.Forms.Label
+    Friend WithEvents chargeTimeLabel4 As System.Windows.Forms.Label
+    Friend WithEvents chargeTimeLabel3 As System.Windows.Forms.Label
+    Friend WithEvents chargeTimeLabel2 As System.Windows.Forms.Label
+    Friend WithEvents chargeTimeLabel1 As System.Windows.Forms.Label
+    Friend WithEvents chargeTimeText5 As welmeLin.MyTextBox
+    Friend WithEvents chargeTimeText4 As welmeLin.MyTextBox
+    Friend WithEvents chargeTimeText3 As welmeLin.MyTextBox
+    Friend WithEvents chargeTimeText2 As welmeLin.MyTextBox
+    Friend WithEvents chargeTimeText1 As welmeLin.MyTextBox
+    Friend WithEvents IgnitionTypeFrame As welmeLin.MyFrameBox
+    Friend WithEvents IgnitionTypeCombo As welmeLin.MyComboBox
+    Friend WithEvents FuelTab As System.Windows.Forms.TabPage
+    Friend WithEvents stagedFrame As welmeLin.MyFrameBox
+    Friend WithEvents stagedRpmLabel As System.Windows.Forms.Label
+    Friend WithEvents stagedLoadLabel As System.Windows.Forms.Label
+    Friend WithEvents stagedRpmCombo As welmeLin.MyComboBox
+    Friend WithEvents stagedLoadCombo As welmeLin.MyComboBox
+    Friend WithEvents stagedEnable As System.Windows.Forms.CheckBox
+    Friend WithEvents FloodFrame As welmeLin.MyFrameBox
+    Friend WithEvents FloodCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents PeakAndHoldFrame As welmeLin.MyFrameBox
+    Friend WithEvents PeakAndHoldEnable As System.Windows.Forms.CheckBox
+    Friend WithEvents HoldLabel As System.Windows.Forms.Label
+    Friend WithEvents PeakLabel As System.Windows.Forms.Label
+    Friend WithEvents HoldCurrentText As welmeLin.MyTextBox
+    Friend WithEvents PeakCurrentText As welmeLin.MyTextBox
+    Friend WithEvents FuelAngleFrame As welmeLin.MyFrameBox
+    Friend WithEvents FuelAngleText As welmeLin.MyTextBox
+    Friend WithEvents FuelAngleCombo As welmeLin.MyComboBox
+    Friend WithEvents MinOpenTimeFrame As welmeLin.MyFrameBox
+    Friend WithEvents MinOpenTimeText As welmeLin.MyTextBox
+    Friend WithEvents OpenTimeFrame As welmeLin.MyFrameBox
+    Friend WithEvents OpenTimeCombo As welmeLin.MyComboBox
+    Friend WithEvents InjectionTypeFrame As welmeLin.MyFrameBox
+    Friend WithEvents InjectionTypeCombo As welmeLin.MyComboBox
+    Friend WithEvents EngineTab As System.Windows.Forms.TabPage
+    Friend WithEvents TypeFrame As welmeLin.MyFrameBox
+    Friend WithEvents TypeCombo As welmeLin.MyComboBox
+    Friend WithEvents tachFrame As welmeLin.MyFrameBox
+    Friend WithEvents tachCombo As welmeLin.MyComboBox
+    Friend WithEvents CrankFrame As welmeLin.MyFrameBox
+    Friend WithEvents CrankRpmText As welmeLin.MyTextBox
+    Friend WithEvents SyncFrame As welmeLin.MyFrameBox
+    Friend WithEvents SyncPeakCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents SyncPolarityCheck As System.Windows.Forms.CheckBox
+#End Region
+End Class
