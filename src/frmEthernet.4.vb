@@ -3,14 +3,11 @@ Imports System.Net
 Imports System.String
 
 
-Module frmEthernet
+Partial Module frmEthernet
 
 
     Dim destMacAddress As String
     Dim destIpAddress As String
-    Public sendingUdpClient As UdpClient
-    Public receivingUdpClient As UdpClient
-    Public myIpEndPoint As IPEndPoint
 
     'encodeExrtaArray
     'encode the three background parameter arrays into a single array for

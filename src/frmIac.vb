@@ -33,7 +33,6 @@ Partial Public Class frmIac
     Dim fiveWirePortCheckBox As CheckBox
     Dim stepperFrame As MyFrameBox
     Dim grid As simpleGrid
-    Private Property iacTab As TabControl
 
     Private Sub SetupButtons()
         Dim X, Y As Integer

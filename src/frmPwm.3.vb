@@ -1,7 +1,6 @@
 Partial Public Class frmPwm
     Inherits System.Windows.Forms.Form
 
-    Dim WithEvents yGrid As MyOtherDataGridView
 
 #Region "Advanced"
     ''' <summary>

@@ -9,7 +9,6 @@ Partial Public Class frmPwm
     Private setupFlag As Boolean        '   indicates whether this program has been run or not
     Private myIndex As Integer          '   this is passed by the calling page...not to be confused with the parent's "windowNumber"
     Private frame(2) As MyFrameBox           '   array of frames...should only use 2 - the grid and the PWM type combos
-    Private WithEvents xGrid, yGrid As MyOtherDataGridView
     Private typeCombo(1) As MyComboBox
     Private pwmEnable As System.Windows.Forms.CheckBox
     Private selectedRowMax, selectedRowMin As Integer              '   define a range of selected cells in the grid...used to identify cells for filling & interpolating
