@@ -705,6 +705,7 @@ Public Class frmAntiLagControl
         End With
         alTypeCombo = New MyComboBox()
         alFrame.Controls.Add(alTypeCombo)
+        AddHandler alTypeCombo.SelectedIndexChanged, AddressOf typeComboSelectedIndexChanged
         With alTypeCombo
             .Font = New Font("Arial", frmGlobal.fontSize8, FontStyle.Regular)
             .Width = 150
@@ -725,6 +726,7 @@ Public Class frmAntiLagControl
 
         alDeadBandText = New MyTextBox()
         alFrame.Controls.Add(alDeadBandText)
+        AddHandler alDeadBandText.LostFocus, AddressOf deadBandtextLostFocus
         With alDeadBandText
             .Width = 150
             .myMinValue = 0

@@ -35,6 +35,10 @@ Public Class frmDisplay
     Private numCols As Integer
     Private drawFormFlag As Boolean
     Private myLabel(1) As Label
+    ' Output indicator states drawn by drawInputs.
+    Private Const OUTPUT_OFF As Byte = 0
+    Private Const OUTPUT_ON As Byte = 1
+    Private Const OUTPUT_DISABLED As Byte = 2
     ''' <summary>
     ''' typeFlag 0, 1 or 2 selects the window. Any other value leaves windowNumber at 0.
     ''' </summary>

@@ -24,6 +24,13 @@ Partial Module frmEthernet
     End Function
 
     ''' <summary>
+    ''' Returns the EcuAddress setting when it is set, else the given built-in address.
+    ''' </summary>
+    Public Function EcuAddressOr(ByVal address As String) As String
+        Return If(My.Settings.EcuAddress <> "", My.Settings.EcuAddress, address)
+    End Function
+
+    ''' <summary>
     ''' Returns DecodeHello's code directly, with none of the version check, status handling or data
     ''' load that FindTheEcu does.
     ''' </summary>
@@ -32,9 +39,9 @@ Partial Module frmEthernet
         receivingUdpClient.Client.ReceiveTimeout = ethernetTimeOutValue
         Select Case myIpPort
             Case 1
-                sendingUdpClient.Connect("255.255.255.255", 54323) ' connect to broadcast mode to search for the ecu
+                sendingUdpClient.Connect(EcuAddressOr("255.255.255.255"), 54323) ' connect to broadcast mode to search for the ecu
             Case 2
-                sendingUdpClient.Connect("169.254.112.101", 54323) ' connect to static IP ECU, if version 3.3.1.1
+                sendingUdpClient.Connect(EcuAddressOr("169.254.112.101"), 54323) ' connect to static IP ECU, if version 3.3.1.1
             Case Else
                 MsgBox("Unknown Port")
         End Select
@@ -50,14 +57,14 @@ Partial Module frmEthernet
         Select Case myIpPort
             Case 1
                 Try
-                    sendingUdpClient.Connect("255.255.255.255", 54323) ' connect to broadcast mode to search for the ecu
+                    sendingUdpClient.Connect(EcuAddressOr("255.255.255.255"), 54323) ' connect to broadcast mode to search for the ecu
                 Catch ex As Exception
                     decodeHelloResult = 10
                     frmMain.myMsgBox("Connection Error - No Network Found" & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Critical)
                 End Try
             Case 2
                 Try
-                    sendingUdpClient.Connect("169.254.112.101", 54323) ' connect to static IP ECU, if version 3.3.1.1
+                    sendingUdpClient.Connect(EcuAddressOr("169.254.112.101"), 54323) ' connect to static IP ECU, if version 3.3.1.1
                 Catch ex As Exception
                     decodeHelloResult = 10 ' no route 
                     frmMain.myMsgBox("Connection Error - No network Found" & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Critical)
@@ -239,7 +246,7 @@ Partial Module frmEthernet
 
             Dim dRand As Double
             Dim bDataRandom As Byte
-            dRand = Timer
+            dRand = DateAndTime.Timer
             bDataRandom = &HE6
             ' Each read runs only if every earlier one succeeded, so the chain stops at the first
             ' failure and the order fixes the reported count.
@@ -384,7 +391,7 @@ Partial Module frmEthernet
                 End If
             Next
             Dim dReadTime As Double
-            dReadTime = Timer - dRand
+            dReadTime = DateAndTime.Timer - dRand
             If passwordValidFlag = False Then
                 frmMain.UpdateStatusBar()
                 frmMain.myMsgBox("Incorrect Password! " & vbCrLf & "You have reduced access to the ECU", myMsgBoxType.Critical)
@@ -493,11 +500,11 @@ Partial Module frmEthernet
             ' myIpPort at 0, and the erase is not sent.
             If answer = 3 Then
                 myIpPort = 2
-                sendingUdpClient.Connect("169.254.112.101", 54323) ' connect to static IP ECU, if version 3.3.1.1
+                sendingUdpClient.Connect(EcuAddressOr("169.254.112.101"), 54323) ' connect to static IP ECU, if version 3.3.1.1
             End If
             If answer = 4 Then
                 myIpPort = 1
-                sendingUdpClient.Connect("255.255.255.255", 54323) ' connect to broadcast mode to search for the ecu
+                sendingUdpClient.Connect(EcuAddressOr("255.255.255.255"), 54323) ' connect to broadcast mode to search for the ecu
             End If
         End If
         If myIpPort <> 0 Then
@@ -531,11 +538,11 @@ Partial Module frmEthernet
             answer = frmMain.myMsgBox("Search for ECU?", myMsgBoxType.FindEcu)
             If answer = 3 Then
                 myIpPort = 2
-                sendingUdpClient.Connect("169.254.112.101", 54323) ' connect to static IP ECU, if version 3.3.1.1
+                sendingUdpClient.Connect(EcuAddressOr("169.254.112.101"), 54323) ' connect to static IP ECU, if version 3.3.1.1
             End If
             If answer = 4 Then
                 myIpPort = 1
-                sendingUdpClient.Connect("255.255.255.255", 54323) ' connect to broadcast mode to search for the ecu
+                sendingUdpClient.Connect(EcuAddressOr("255.255.255.255"), 54323) ' connect to broadcast mode to search for the ecu
             End If
         End If
         If myIpPort <> 0 Then

@@ -5,6 +5,31 @@ Partial Public Class frmIac
     ' Flag to avoid loops when changing parameters
 #End Region
 #Region "Constants"
+    ' Grid Tags (see updateSelectedGrid).
+    Private Enum gridNames
+        Idle_Park = 1
+        Idle_Load = 2
+        Idle_Temp = 3
+        Idle_Target_Rpm = 4
+        Idle_Start_Position = 5
+        Ign_Target_Error = 6
+        Ign_Comp = 7
+        Fuel_Position = 8
+        Fuel_Comp = 9
+        Auto_Min_Position = 10
+        Auto_Max_Position = 11
+    End Enum
+    ' The same Tags, as cursorDotX indexes. Iac_FuelPosition is fuelCompGrid's Tag and must stay
+    ' Iac_IgnCompensation + 2.
+    Private Enum GridTagEnum
+        Iac_IacParkPosition = gridNames.Idle_Park
+        Iac_TargetRpm = gridNames.Idle_Target_Rpm
+        Iac_PreCrankPosition = gridNames.Idle_Start_Position
+        Iac_IgnCompensation = gridNames.Ign_Comp
+        Iac_FuelPosition = gridNames.Fuel_Comp
+        Iac_MinPosition = gridNames.Auto_Min_Position
+        Iac_MaxPosition = gridNames.Auto_Max_Position
+    End Enum
 #End Region
 #Region "Stepper controls"
 #End Region

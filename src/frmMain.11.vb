@@ -16,35 +16,35 @@ Partial Public Class frmMain
         frmExtra.BringToFront()
     End Sub
 
-    Private Sub menuExtra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuExtra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuExtra.Click
         openExtra()
     End Sub
 
-    Private Sub menuFuelAngle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuFuelAngle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuFuelAngle.Click
         OpenFuelAngle()
     End Sub
 
-    Private Sub menuWireDiagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuWireDiagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuWireDiagram.Click
         OpenBrowserWireDiagram()
     End Sub
 
-    Private Sub menuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTest.Click
         frmPassword2.ShowDialog(Me)
     End Sub
 
-    Private Sub menuTractionControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTractionControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTractionControl.Click
         OpenTractionControl()
     End Sub
 
     ''' <summary>
     ''' Disposing after the dialog means the next use of frmReset gets a new instance.
     ''' </summary>
-    Private Sub ResetEepromMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ResetEepromMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetEepromMenu.Click
         frmReset.ShowDialog(Me)
         frmReset.Dispose()
     End Sub
 
-    Private Sub menuSecondaryTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSecondaryTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSecondaryTables.Click
         OpenSecondaryTables()
     End Sub
     ''' <summary>
@@ -65,22 +65,22 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub menuSystemInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSystemInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSystemInfo.Click
         ' Opens as a child inside this window.
         frmSystem.MdiParent = Me
         frmSystem.Show()
         frmSystem.BringToFront()
     End Sub
 
-    Private Sub menu2DGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu2DGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu2DGraph.Click
         Open2dGraph()
     End Sub
 
-    Private Sub menu3dGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu3dGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu3dGraph.Click
         Open3dGraph()
     End Sub
 
-    Private Sub menuEthernetSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuEthernetSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuEthernetSetup.Click
         OpenEthernetSetup()
     End Sub
 
@@ -88,47 +88,47 @@ Partial Public Class frmMain
         openCompMap()
     End Sub
 
-    Private Sub menuUser0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser0.Click
         openUser(0)
     End Sub
 
-    Private Sub menuUser1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser1.Click
         openUser(1)
     End Sub
 
-    Private Sub menuUser2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser2.Click
         openUser(2)
     End Sub
 
-    Private Sub menuUser3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser3.Click
         openUser(3)
     End Sub
 
-    Private Sub menuUser4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser4.Click
         openUser(4)
     End Sub
 
-    Private Sub menuUser5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser5.Click
         openUser(5)
     End Sub
 
-    Private Sub menuUser6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser6.Click
         openUser(6)
     End Sub
 
-    Private Sub menuUser7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser7.Click
         openUser(7)
     End Sub
 
-    Private Sub menuUserCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUserCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUserCut.Click
         OpenAnalog1()
     End Sub
 
-    Private Sub menuSetupLight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSetupLight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSetupLight.Click
         OpenLight()
     End Sub
 
-    Private Sub menuCylinderCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCylinderCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCylinderCompFuel.Click
         OpenCylinderFuel()
     End Sub
 
@@ -462,19 +462,19 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub menuCloseCurrentWindow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCloseCurrentWindow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCloseCurrentWindow.Click
         closeCurrentWindow()
     End Sub
 #End Region
 
 #Region "Misc Menus"
-    Private Sub menuDebug_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDebug_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDebug.Click
         frmDebug.MdiParent = Me
         frmDebug.Show()
         frmDebug.displayString("Debug Start", True)
     End Sub
 
-    Private Sub menuStatus1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuStatus1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuStatus1.Click
         OpenStatus1()
     End Sub
 
@@ -483,7 +483,7 @@ Partial Public Class frmMain
     ''' setting, and the unit is written only when that differs from the current mode. Example: with
     ''' mode 2 and the answer No, the setting becomes 0 and is written.
     ''' </summary>
-    Private Sub menuDataExpander_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDataExpander_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDataExpander.Click
         Dim setting As Byte
         Dim answer As myMsgBoxAnswer
         If engineData.dataExpanderMode = 1 Then
@@ -509,27 +509,27 @@ Partial Public Class frmMain
         ConfigMonitorBasedOnHardware()
     End Sub
 
-    Private Sub menuDataExpanderSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDataExpanderSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDataExpanderSetup.Click
         OpenDataExpander()
     End Sub
 
-    Private Sub menuDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisplay0.Click
         openDisplay(0)
     End Sub
 
-    Private Sub menuDisplay1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDisplay1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisplay1.Click
         openDisplay(1)
     End Sub
 
-    Private Sub menuDisplay2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDisplay2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisplay2.Click
         openDisplay(2)
     End Sub
 
-    Private Sub menuTuningSlider_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTuningSlider_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTuningSlider.Click
         openSlider()
     End Sub
 
-    Private Sub menuStartingComp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuStartingComp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuStartingComp.Click
         openStart()
     End Sub
 
@@ -540,7 +540,7 @@ Partial Public Class frmMain
 
 #Region "Printing"
 
-    Private Sub menuCopyToClipboard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCopyToClipboard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCopyToClipboard.Click
         Dim g As Graphics
         Dim rGraphic As Rectangle
 
@@ -570,7 +570,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub menuPrintClipBoard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPrintClipBoard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPrintClipBoard.Click, PrintToolStripButton.Click
         PrintDialog1.Document = PrintDocument1
         If PrintDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             PrintDocument1.Print()
@@ -581,7 +581,7 @@ Partial Public Class frmMain
     ''' Prints the bitmap kept by the last copy to the clipboard, not the current clipboard
     ''' contents. HasMorePages is never set, so the output is always one page.
     ''' </summary>
-    Private Sub printDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+    Private Sub printDocument1_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         'get the ClipBoardObject
         e.Graphics.DrawImage(bmpScreen, 0, 0)
     End Sub
@@ -590,24 +590,24 @@ Partial Public Class frmMain
 
 #Region "Help Line"
 
-    Private Sub menuHelpChm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuHelpChm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuHelpChm.Click
         displayHelp(CStr(10001))
     End Sub
 
 
-    Private Sub menuCanBus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCanBus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCanBus.Click
         openCanBus()
     End Sub
 
-    Private Sub menuLaunchControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuLaunchControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuLaunchControl.Click
         openLaunchControl()
     End Sub
 
-    Private Sub menuAntiLagControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuAntiLagControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuAntiLagControl.Click
         openAntiLagControl()
     End Sub
 
-    Private Sub menuUav_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUav_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUav.Click
         openUav()
     End Sub
 #End Region
@@ -685,7 +685,7 @@ Partial Public Class frmMain
         setupLables()
     End Sub
 
-    Private Sub menuResetStartup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuResetStartup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuResetStartup.Click
         displaySplashScreenFlag = True
         displayOfflineScreenFlag = True
         displayOfflineScreenFlag = False
@@ -700,7 +700,7 @@ Partial Public Class frmMain
     ''' Only the fuel (1), ignition (2) and desired lambda (19) grids have a gradient; with any
     ''' other window in focus nothing happens.
     ''' </summary>
-    Private Sub toolStripGradientButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub toolStripGradientButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolStripGradientButton.Click
         Select Case windowWithFocus
             Case 1
                 If toolStripGradientEnable.Checked = False Then
@@ -752,38 +752,38 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub TuningSliderButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TuningSliderButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TuningSliderButton.Click
         openSlider()
     End Sub
 
 #End Region
 
-    Private Sub menuSpeedLimit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSpeedLimit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSpeedLimit.Click
         openSpeedLimit()
     End Sub
 
-    Private Sub menuChargeTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuChargeTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuChargeTime.Click
         openChargeTime()
     End Sub
 
-    Private Sub menuMapCompFuelNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuMapCompFuelNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuMapCompFuelNew.Click
         OpenCompB(0)
     End Sub
 
-    Private Sub menuBaroCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuBaroCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuBaroCompFuel.Click
         OpenCompB(1)
     End Sub
 
 
-    Private Sub menuTpsQuickCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTpsQuickCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTpsQuickCal.Click
         frmTps.ShowDialog(Me)
     End Sub
 
-    Private Sub menuTpsAutoCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTpsAutoCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTpsAutoCal.Click
         frmTps1.ShowDialog(Me)
     End Sub
 
-    Private Sub menuKnock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuKnock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuKnock.Click
         openKnock()
     End Sub
 
@@ -820,22 +820,22 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub menuReBoot_Click_1(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuReBoot_Click_1(ByVal sender As Object, ByVal e As EventArgs) Handles menuReBoot.Click
         reBootEcu()
     End Sub
 
-    Private Sub menuUserDigitalInputs_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuUserDigitalInputs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuUserDigitalInputs.Click
         OpenDigitalInputModify()
     End Sub
 
-    Private Sub menuEtc_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuEtc_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuEtc.Click
         openEtc()
     End Sub
 
     ''' <summary>
     ''' The folder of the chosen file is kept in directoryForCsv, so the next dialog opens there.
     ''' </summary>
-    Private Sub menuImportFromDataAcq_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuImportFromDataAcq_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuImportFromDataAcq.Click
         Dim openFileDialog As New OpenFileDialog
         Dim fileName As String
 
@@ -896,7 +896,7 @@ Partial Public Class frmMain
         End Using
     End Sub
 
-    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripButton2.Click
         setupTelnovoWindows()
     End Sub
 
@@ -912,15 +912,15 @@ Partial Public Class frmMain
         frmSpeedo.SetupWindow()
     End Sub
 
-    Private Sub menuFileCompare_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuFileCompare_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuFileCompare.Click
         frmCompare.Visible = True
     End Sub
 
-    Private Sub menuOilInjection_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuOilInjection_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuOilInjection.Click
         openOilInjection()
     End Sub
 
-    Private Sub menuSpeedo_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuSpeedo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuSpeedo.Click
         openSpeedo()
     End Sub
 
@@ -928,7 +928,7 @@ Partial Public Class frmMain
     ''' The name is given without ".exe", as GetProcessesByName expects. A second copy is never
     ''' started, and a failure to start is reported with the exception text.
     ''' </summary>
-    Private Sub menuViewer_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuViewer_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuViewer.Click
         Dim name As String
         Dim result As Process()
         Dim msg As String
@@ -950,26 +950,26 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub menuSpecialDiagnostics_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuSpecialDiagnostics_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuSpecialDiagnostics.Click
         ReadDiagnostic()
     End Sub
 
-    Private Sub menuHbridge1_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuHbridge1_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuHbridge1.Click
         openHbridge(0, False)
 
     End Sub
 
-    Private Sub menuHbridge2_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuHbridge2_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuHbridge2.Click
         openHbridge(1, False)
 
     End Sub
 
-    Private Sub menuHbridge3_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuHbridge3_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuHbridge3.Click
         openHbridge(2, False)
 
     End Sub
 
-    Private Sub menuHbridge4_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub menuHbridge4_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles menuHbridge4.Click
         openHbridge(3, False)
     End Sub
 

@@ -47,7 +47,7 @@ Partial Public Class frmMain
         frmVvc.SetupWindow()
     End Sub
 
-    Private Sub menuVvc_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub menuVvc_Click(sender As System.Object, e As System.EventArgs) Handles menuVvc.Click
         openVvc()
     End Sub
 

@@ -175,37 +175,37 @@ Partial Public Class frmMain
     ''' The open handlers map to SendDataToECU's index: 0 full file, 1 fuel, 2 ignition, 3 desired
     ''' lambda.
     ''' </summary>
-    Private Sub OpenFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click, OpenToolStripButton.Click
         Call OpenEcuFile(0)
     End Sub
-    Private Sub OpenFuelMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenFuelMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenFuelMenu.Click
         Call OpenEcuFile(1)
     End Sub
-    Private Sub OpenIgnitionMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenIgnitionMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenIgnitionMenu.Click
         Call OpenEcuFile(2)
     End Sub
-    Private Sub OpenDesiredLambdaOnly_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenDesiredLambdaOnly_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenDesiredLambdaMenu.Click
         Call OpenEcuFile(3)
     End Sub
-    Private Sub menuOpenFuelTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuOpenFuelTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuOpenFuelTable.Click
         Call OpenEcuFile(1)
     End Sub
-    Private Sub menuOpenIgnitionTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuOpenIgnitionTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuOpenIgnitionTable.Click
         Call OpenEcuFile(2)
     End Sub
-    Private Sub menuOpenDesiredLambdaTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuOpenDesiredLambdaTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuOpenDesiredLambdaTable.Click
         Call OpenEcuFile(3)
     End Sub
     ''' <summary>
     ''' Save and Save As both go through the dialog, so every save asks for a name.
     ''' </summary>
-    Private Sub SaveToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripButton.Click
         Call SaveAsToolStripMenuItem_Click(sender, e)
     End Sub
-    Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click
         Call SaveAsToolStripMenuItem_Click(sender, e)
     End Sub
-    Private Sub SaveAsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveAsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAsToolStripMenuItem.Click
         Dim saveFileDialog1 As New SaveFileDialog()
 
         saveFileDialog1.InitialDirectory = directoryForPed

@@ -446,12 +446,12 @@ Partial Public Class frmMain
                             openDigitalNames()
                         Case (FormNames.frmDataExpander - 1)
                             OpenDataExpander()
-                        ' Slots 71..73 map by literal value to display array entries 0..2.
-                        Case 71
-                            openDisplay(0)
+                        ' Slots 72..74 map by literal value to display array entries 0..2.
                         Case 72
-                            openDisplay(1)
+                            openDisplay(0)
                         Case 73
+                            openDisplay(1)
+                        Case 74
                             openDisplay(2)
                         Case (FormNames.frmSlider - 1)
                             openSlider()

@@ -22,7 +22,7 @@ Partial Public Class frmMain
         frmDigitalNames.SetupWindow()
         frmDigitalNames.BringToFront()
     End Sub
-    Private Sub menuDigitalNames_Click(sender As Object, e As EventArgs)
+    Private Sub menuDigitalNames_Click(sender As Object, e As EventArgs) Handles menuDigitalNames.Click
         openDigitalNames()
     End Sub
     Sub OpenDigitalInputModify()
@@ -115,16 +115,16 @@ Partial Public Class frmMain
     '----------------------------------------------------
     '   Toolstrip Buttons
     '----------------------------------------------------
-    Private Sub ToolStripMultButton_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMultButton_Click(sender As Object, e As EventArgs) Handles ToolStripMultButton.Click
         AddMultiply(3)
     End Sub
-    Private Sub ToolStripDivideButton_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripDivideButton_Click(sender As Object, e As EventArgs) Handles ToolStripDivideButton.Click
         AddMultiply(4)
     End Sub
-    Private Sub ToolStripSubButton_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripSubButton_Click(sender As Object, e As EventArgs) Handles ToolStripSubButton.Click
         AddMultiply(2)
     End Sub
-    Private Sub ToolStripMenuAdd_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMenuAdd_Click(sender As Object, e As EventArgs) Handles ToolStripAddButton.Click
         AddMultiply(1)
     End Sub
     ''' <summary>
@@ -219,7 +219,7 @@ Partial Public Class frmMain
         End Select
     End Sub
 
-    Private Sub ToolStripSmoothButton_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripSmoothButton_Click(sender As Object, e As EventArgs) Handles ToolStripSmoothButton.Click
         Smooth()
     End Sub
     ''' <summary>
@@ -491,7 +491,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub menuFindEcuQuick_Click(sender As Object, e As EventArgs)
+    Private Sub menuFindEcuQuick_Click(sender As Object, e As EventArgs) Handles menuFindEcuQuick.Click
         ' Windows are set up only when the unit is found, so a failed search leaves them as they
         ' were.
         ecuOnline = FindEcuQuick(True)
@@ -499,7 +499,7 @@ Partial Public Class frmMain
             SetupAllWindows()
         End If
     End Sub
-    Private Sub ToolStripMenuFindEcu_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMenuFindEcu_Click(sender As Object, e As EventArgs) Handles MenuFindEcu.Click
         ecuOnline = FindEcu(True)
         If ecuOnline Then
             SetupAllWindows()
@@ -522,7 +522,7 @@ Partial Public Class frmMain
     ''' Polls the unit while it is online, refreshes the windows and offers to reconnect when
     ''' neither real-time data nor a hello reply arrives.
     ''' </summary>
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs)
+    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         Dim hello As Byte
         Dim answer As myMsgBoxAnswer
         Dim success As Boolean

@@ -408,7 +408,7 @@ Partial Public Class frmMain
         UpdateStatusBar()
     End Sub
 
-    Private Sub MenuPassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuPassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPassword.Click
         frmPassword.ShowDialog(Me)
         frmPassword.Dispose()
 
@@ -564,7 +564,7 @@ Partial Public Class frmMain
         setupFeatures()
     End Sub
 
-    Public Function myMsgBox(ByVal myMessage As String, ByVal myType As myMsgBoxType) As myMsgBoxAnswer
+    Public Function myMsgBox(ByVal myMessage As String, Optional ByVal myType As myMsgBoxType = myMsgBoxType.Ok) As myMsgBoxAnswer
         Try
             frmMsg.StartPosition = FormStartPosition.Manual
             frmMsg.myMessageString = myMessage
@@ -577,28 +577,28 @@ Partial Public Class frmMain
         End Try
     End Function
 
-    Private Sub ContentsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ContentsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuHelpManual.Click
         OpenBrowserHelpFile()
     End Sub
 
-    Private Sub HelpToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HelpToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpToolStripButton.Click
         OpenBrowserHelpFile()
     End Sub
 
     'Real Time Plot window
-    Private Sub MenuRealTimePlot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuRealTimePlot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuRealTimePlot.Click
         OpenRealTimePlot()
     End Sub
 
-    Private Sub MenuLambdaArray_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuLambdaArray_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuLambdaArray.Click
         OpenLambdaArray()
     End Sub
 
-    Private Sub Menu3dLambdaCorrection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Menu3dLambdaCorrection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dLambdaCorrection.Click
         Open3dLambdaCorrectionPlot()
     End Sub
 
-    Private Sub Menu3dLambdaDesired_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Menu3dLambdaDesired_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dLambdaDesired.Click
         Open3dLambdaDesiredPlot()
     End Sub
 

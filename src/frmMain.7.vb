@@ -215,19 +215,19 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub menuUserData_Click(sender As Object, e As EventArgs)
+    Private Sub menuUserData_Click(sender As Object, e As EventArgs) Handles menuUserData.Click
         openDataUser()
     End Sub
 
-    Private Sub menuSetupUserSensors_Click(sender As Object, e As EventArgs)
+    Private Sub menuSetupUserSensors_Click(sender As Object, e As EventArgs) Handles menuSetupUserSensors.Click
         openDataAcquisitionSetup()
     End Sub
 
-    Private Sub menuDataAcqChannel_Click(sender As Object, e As EventArgs)
+    Private Sub menuDataAcqChannel_Click(sender As Object, e As EventArgs) Handles menuDataAcqChannel.Click
         openDataAcquisitionChannel()
     End Sub
 
-    Private Sub menuDataAcq_Click(sender As Object, e As EventArgs)
+    Private Sub menuDataAcq_Click(sender As Object, e As EventArgs) Handles menuDataAcq.Click
         openDataAcquisition()
     End Sub
 
@@ -235,11 +235,11 @@ Partial Public Class frmMain
         openDataUser()
     End Sub
 
-    Private Sub menuPeakAndHold_Click(sender As Object, e As EventArgs)
+    Private Sub menuPeakAndHold_Click(sender As Object, e As EventArgs) Handles menuPeakAndHold.Click
         OpenPeakAndHold()
     End Sub
 
-    Private Sub menuBasic_Click(sender As Object, e As EventArgs)
+    Private Sub menuBasic_Click(sender As Object, e As EventArgs) Handles menuBasic.Click
         ' save data then enter Basic mode
         checkDataChanged()
         frmPassword1.ShowDialog(Me)
@@ -424,35 +424,35 @@ Partial Public Class frmMain
         menuPwm8.Text = "Digital Output #8 (" & Trim(frmGlobal.engineData.digitalOutputName(7).nameString) & ") - PWM Table"
     End Sub
 
-    Private Sub menuPwm1_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm1_Click(sender As Object, e As EventArgs) Handles menuPwm1.Click
         OpenPwm(0)
     End Sub
 
-    Private Sub menuPwm2_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm2_Click(sender As Object, e As EventArgs) Handles menuPwm2.Click
         OpenPwm(1)
     End Sub
 
-    Private Sub menuPwm3_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm3_Click(sender As Object, e As EventArgs) Handles menuPwm3.Click
         OpenPwm(2)
     End Sub
 
-    Private Sub menuPwm4_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm4_Click(sender As Object, e As EventArgs) Handles menuPwm4.Click
         OpenPwm(3)
     End Sub
 
-    Private Sub menuPwm5_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm5_Click(sender As Object, e As EventArgs) Handles menuPwm5.Click
         OpenPwm(4)
     End Sub
 
-    Private Sub menuPwm6_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm6_Click(sender As Object, e As EventArgs) Handles menuPwm6.Click
         OpenPwm(5)
     End Sub
 
-    Private Sub menuPwm7_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm7_Click(sender As Object, e As EventArgs) Handles menuPwm7.Click
         OpenPwm(6)
     End Sub
 
-    Private Sub menuPwm8_Click(sender As Object, e As EventArgs)
+    Private Sub menuPwm8_Click(sender As Object, e As EventArgs) Handles menuPwm8.Click
         OpenPwm(7)
     End Sub
 
@@ -508,11 +508,11 @@ Partial Public Class frmMain
         frmCompArray(index).BringToFront()
     End Sub
 
-    Private Sub menuResetWindowPositions_Click(sender As Object, e As EventArgs)
+    Private Sub menuResetWindowPositions_Click(sender As Object, e As EventArgs) Handles menuResetWindowPositions.Click
         ResetWindowPositions()
     End Sub
 
-    Private Sub menuCloseAllWindows_Click(sender As Object, e As EventArgs)
+    Private Sub menuCloseAllWindows_Click(sender As Object, e As EventArgs) Handles menuCloseAllWindows.Click
         Dim i As Integer
         CloseAllWindows()
         ' Covers saveWindow entries 0 to 95, so the array needs at least 96 entries. Clearing the
@@ -523,11 +523,11 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    Private Sub menuEcuNotes_Click(sender As Object, e As EventArgs)
+    Private Sub menuEcuNotes_Click(sender As Object, e As EventArgs) Handles menuEcuNotes.Click
         OpenNotes()
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
         SaveToEcu()
     End Sub
 
@@ -554,7 +554,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub frmMain_Resize(sender As Object, e As EventArgs)
+    Private Sub frmMain_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         reDraw()
     End Sub
 
@@ -562,20 +562,20 @@ Partial Public Class frmMain
         SaveToEcu()
     End Sub
 
-    Private Sub menuAFcomp_Click(sender As Object, e As EventArgs)
+    Private Sub menuAFcomp_Click(sender As Object, e As EventArgs) Handles menuAFcomp.Click
         ' The comp windows are indexed 0 to 3, in the order AF, CF, AI, CI.
         OpenCompA(0)
     End Sub
 
-    Private Sub menuCFcomp_Click(sender As Object, e As EventArgs)
+    Private Sub menuCFcomp_Click(sender As Object, e As EventArgs) Handles menuCFcomp.Click
         OpenCompA(1)
     End Sub
 
-    Private Sub menuAIcomp_Click(sender As Object, e As EventArgs)
+    Private Sub menuAIcomp_Click(sender As Object, e As EventArgs) Handles menuAIcomp.Click
         OpenCompA(2)
     End Sub
 
-    Private Sub menuCIcomp_Click(sender As Object, e As EventArgs)
+    Private Sub menuCIcomp_Click(sender As Object, e As EventArgs) Handles menuCIcomp.Click
         OpenCompA(3)
     End Sub
 

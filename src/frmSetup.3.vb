@@ -254,7 +254,7 @@ Partial Public Class frmSetup
 		
 	End Sub
 	
-	Private Sub primeTextBox_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub primeTextBox_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles primeTextBox.LostFocus
         Dim newValue As UInt16 = frmGlobal.TimeToEcuUnits(Convert.ToSingle(primeTextBox.SingleValue))
 
         If frmGlobal.engineData.fuelPumpPrimeTime <> newValue Then
@@ -421,7 +421,7 @@ Partial Public Class frmSetup
 	End Sub
 	
 	
-	Private Sub TriggerFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub TriggerFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TriggerFilterCombo.SelectedIndexChanged
 		
 		
 		
@@ -611,7 +611,7 @@ Partial Public Class frmSetup
 		
 	End Sub
 	
-	Private Sub smartCoilCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub smartCoilCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles smartCoilCheck.CheckedChanged
 		
 		Dim newValue As Byte
 		Dim tempBool As Boolean
@@ -653,7 +653,7 @@ Partial Public Class frmSetup
 		
 	End Sub
 	
-	Private Sub PeakAndHoldAdaptive_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub PeakAndHoldAdaptive_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PeakAndHoldAdaptiveEnable.CheckedChanged
 		Dim newValue As Byte
 		Dim tempBool As Boolean
 		
@@ -715,7 +715,7 @@ Partial Public Class frmSetup
 		
 	End Sub
 	
-	Private Sub EveryOtherRevEnable_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub EveryOtherRevEnable_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EveryOtherRevEnable.CheckedChanged
 		Dim newValue As Byte
 		Dim tempBool As Boolean
 		

@@ -13,7 +13,7 @@ Partial Public Class frmSetup
         End If
     End Sub
 
-    Private Sub EveryOtherRevText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub EveryOtherRevText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles EveryOtherRevText.LostFocus
         Dim bb As UInt16
 
         bb = TimeToEcuUnits(EveryOtherRevText.SingleValue)
@@ -43,7 +43,7 @@ Partial Public Class frmSetup
             WriteSetupBlock()
         End If
     End Sub
-    Private Sub run2SyncCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub run2SyncCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles run2SyncCheckBox.CheckedChanged
         Dim bb As Byte
 
         If setupFlag Then Exit Sub
@@ -56,7 +56,7 @@ Partial Public Class frmSetup
             enablePeakAndPolarity()
         End If
     End Sub
-    Private Sub random2SyncCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub random2SyncCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles random2SyncCheckBox.CheckedChanged
         Dim bb As Byte
 
         If setupFlag Then Exit Sub
@@ -279,12 +279,12 @@ Partial Public Class frmSetup
     End Sub
 
 
-    Private Sub modelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub modelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles modelButton.Click
         frmMain.OpenYfz()
 
     End Sub
 
-    Private Sub sensitivityCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub sensitivityCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sensitivityCombo.SelectedIndexChanged
         If setupFlag Then Exit Sub
 
         ' The sensitivity type is the combo index itself.
@@ -345,12 +345,12 @@ Partial Public Class frmSetup
     End Sub
 
 
-    Private Sub ChargeTimeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ChargeTimeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChargeTimeButton.Click
         frmChargeTime.SetupWindow()
         frmChargeTime.BringToFront()
     End Sub
 
-    Private Sub tachDutyCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tachDutyCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tachDutyCheckBox.CheckedChanged
         Dim bb As Byte
 
         If setupFlag Then Exit Sub

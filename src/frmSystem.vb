@@ -160,7 +160,7 @@ Public Class frmSystem
 
         ' When no unit address is known, this fixed address is pinged instead.
         If ftpAddress = "0.0.0.0" Then
-            ftpAddress = "169.254.112.101"
+            ftpAddress = EcuAddressOr("169.254.112.101")
         End If
         disp("Ping: " & ftpAddress & " - Please Wait")
 

@@ -24,6 +24,25 @@ Public Class frmTriggerDiagnostics
     Const ARMED_TYPE_CRANK_ERROR As Integer = 2
     Const ARMED_TYPE_CRANK_SYNC As Integer = 3
 
+    ' Sample rates as stored in zeroRpmSampleRate/validRpmSampleRate (menu items 1, 2, 3).
+    Const sampleRateHigh As Byte = 0
+    Const sampleRateMedium As Byte = 1
+    Const sampleRateLow As Byte = 2
+    ' Sensor types, peak and polarity as stored in engineData.
+    Const syncSensorTypeNone As Integer = SYNC_SENSOR_NOT_USED
+    Const syncSensorTypeMag As Integer = SYNC_SENSOR_TWO_WIRE
+    Const syncSensorTypePulse2Sync As Integer = SYNC_SENSOR_PULSE_2_SYNC
+    Const triggerSensorTypeMag As Integer = TRIGGER_SENSOR_TWO_WIRE
+    Const triggerPeakTypeHigh As Byte = 0
+    Const syncPeakTypeHigh As Byte = 0
+    Const triggerPolarityFalling As Byte = 0
+    Const syncPolarityFalling As Byte = 0
+    Const run2SyncDisabled As Byte = 0
+    Const smartCoilEnableOff As Byte = 0
+    ' Rows for injectors 1 to 8 and coils 1 to 8.
+    Const maxNumberOfInjectors As Integer = 8
+    Const maxNumberOfCoils As Integer = 8
+
     Dim hideCheckBox(1) As CheckBox
     Dim drawGraphFlag As Boolean
 
@@ -1270,6 +1289,16 @@ Public Class frmTriggerDiagnostics
             plotX1 = e.X
             panStart = e.X
         End If
+    End Sub
+    ''' <summary>
+    ''' The chosen cursor then follows the mouse until the next button release, as when it is
+    ''' grabbed with the mouse.
+    ''' </summary>
+    Private Sub menuMoveA_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuMoveA.Click
+        moveCursorAFlag = True
+    End Sub
+    Private Sub menuMoveB_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuMoveB.Click
+        moveCursorBFlag = True
     End Sub
     Private Sub PlotMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
         Dim columnWidth As Single

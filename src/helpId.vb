@@ -157,4 +157,13 @@ Module helpId
 
     Public Const HELP_ID_FrequentlyAskedQuestions As Integer = 10015    'frmManual RTF box
 
+    ''' <summary>
+    ''' Topics passed as help strings; an enum converts to its number. Both are the Data
+    ''' Acquisition Setup page, there being no frequency page of its own.
+    ''' </summary>
+    Public Enum helpTopic
+        DataAcquisitionSetup = HELP_ID_SetupUserData      'frmSetupUserData analog frames
+        DataAcquisitionFrequency = HELP_ID_SetupUserData  'frmSetupUserData frequency frames
+    End Enum
+
 End Module

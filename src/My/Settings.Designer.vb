@@ -42,6 +42,18 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property EcuAddress() As String
+            Get
+                Return CType(Me("EcuAddress"),String)
+            End Get
+            Set
+                Me("EcuAddress") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
