@@ -1,0 +1,104 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts the program through its own My.Application on one UI thread, runs test code on that
+''' thread, and answers the modal dialogs it shows. The program keeps its default form instances
+''' per thread, so every use of them goes through Ui.
+''' </summary>
+Public Module App
+    Public MainForm As Form
+    Public Messages As New List(Of String)
+    Public Dialogs As New List(Of String)
+    Public Errors As New List(Of Exception)
+    ''' <summary>Answers for the next message boxes, in order; Button1 (OK, Yes, Networked) when empty.</summary>
+    Public Answers As New Queue(Of welmeLin.myMsgBoxAnswer)
+    ''' <summary>Handles any other modal dialog; returns False to let it be closed.</summary>
+    Public OnDialog As Func(Of Form, Boolean)
+    Private uiThread As Threading.Thread
+    Private answerTimer As Threading.Timer
+
+    Public Sub Start()
+        If uiThread IsNot Nothing Then Return
+        Dim started As New Threading.ManualResetEvent(False)
+        uiThread = New Threading.Thread(
+            Sub()
+                AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
+                Dim program = welmeLin.My.MyProject.Application
+                AddHandler program.Startup, Sub(s, e) started.Set()
+                AddHandler Application.Idle, AddressOf CatchMainForm
+                program.Run(New String() {})
+            End Sub)
+        uiThread.SetApartmentState(Threading.ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
+        answerTimer = New Threading.Timer(AddressOf AnswerDialogs, Nothing, 200, 200)
+        Dim deadline = DateTime.Now.AddSeconds(60)
+        While (MainForm Is Nothing OrElse Not MainForm.Visible) AndAlso DateTime.Now < deadline
+            Threading.Thread.Sleep(50)
+        End While
+        Assert.True(MainForm IsNot Nothing AndAlso MainForm.Visible, "frmMain did not open")
+    End Sub
+
+    ''' <summary>Closes frmMain as a user would and waits until the program has ended.</summary>
+    Public Sub [Stop]()
+        If uiThread Is Nothing Then Return
+        MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
+        Assert.True(uiThread.Join(60000), "the program did not end")
+        answerTimer.Dispose()
+        uiThread = Nothing
+        MainForm = Nothing
+    End Sub
+
+    Private Sub CatchMainForm(ByVal sender As Object, ByVal e As EventArgs)
+        If MainForm Is Nothing Then MainForm = welmeLin.My.MyProject.Application.MainForm
+    End Sub
+
+    ''' <summary>Runs code on the UI thread and returns its result.</summary>
+    Public Function Ui(Of T)(ByVal work As Func(Of T)) As T
+        Return CType(MainForm.Invoke(work), T)
+    End Function
+
+    Public Sub Ui(ByVal work As Action)
+        MainForm.Invoke(work)
+    End Sub
+
+    ''' <summary>The program's default instance of frmMain on the UI thread.</summary>
+    Public ReadOnly Property Main As welmeLin.frmMain
+        Get
+            Return CType(MainForm, welmeLin.frmMain)
+        End Get
+    End Property
+
+    Private Sub AnswerDialogs(ByVal state As Object)
+        Dim form = MainForm
+        If form Is Nothing OrElse Not form.IsHandleCreated Then Return
+        Try
+            form.BeginInvoke(New Action(AddressOf AnswerOpenDialogs))
+        Catch
+        End Try
+    End Sub
+
+    Private Sub AnswerOpenDialogs()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse Not f.Modal Then Continue For
+            Dim box = TryCast(f, welmeLin.frmMsg)
+            If box IsNot Nothing Then
+                Messages.Add(box.myMessageString)
+                Dim answer = If(Answers.Count > 0, Answers.Dequeue(), welmeLin.myMsgBoxAnswer.Yes)
+                Select Case answer
+                    Case welmeLin.myMsgBoxAnswer.Yes, welmeLin.myMsgBoxAnswer.Networked
+                        box.Button1.PerformClick()
+                    Case welmeLin.myMsgBoxAnswer.Cancel
+                        box.Button3.PerformClick()
+                    Case welmeLin.myMsgBoxAnswer.Direct
+                        box.Button2.PerformClick()
+                    Case Else
+                        If box.myMessageType = welmeLin.myMsgBoxType.FindEcu Then box.Button3.PerformClick() Else box.Button2.PerformClick()
+                End Select
+            ElseIf OnDialog Is Nothing OrElse Not OnDialog(f) Then
+                Dialogs.Add(f.Name)
+                f.Close()
+            End If
+        Next
+    End Sub
+End Module
