@@ -130,11 +130,11 @@ Public Class frmComp
                 .ScrollBars = ScrollBars.None
                 .AllowUserToResizeColumns = False
                 .AllowUserToResizeRows = False
+                .ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                 .Tag = k
                 For col = 0 To .ColumnCount - 1
                     .Columns(col).Width = 45
                     .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
-                    .Columns(col).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                     .Item(col, 0).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 Next col
                 .Size = New Size(17 * 45 + 3, .ColumnHeadersHeight + .Rows(0).Height + 3)

@@ -44,6 +44,7 @@ Public Class frmFuelAngle
             .ScrollBars = ScrollBars.None
             .AllowUserToResizeColumns = False
             .AllowUserToResizeRows = False
+            .ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
             .Location = New Point(10, 20)
             AddHandler .CellBeginEdit, AddressOf gridBeginEdit
             AddHandler .CellEndEdit, AddressOf gridEndEdit
@@ -114,7 +115,6 @@ Public Class frmFuelAngle
             For col = 0 To .ColumnCount - 1
                 .Columns(col).Width = COLUMN_WIDTH
                 .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(col).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 .Columns(col).HeaderText = arrayData.rpmArray(col).ToString("F0")
                 .Item(col, 0).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 .Item(col, 0).Style.BackColor = Color.Aquamarine

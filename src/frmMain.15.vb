@@ -1,0 +1,417 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region "Start Up and Shut Down"
+    ''' <summary>
+    ''' Builds everything the program needs before the main window shows. The order follows the
+    ''' data: the globals and arrays first; the 3D plots before InitData (which hides the fuel
+    ''' plot); InitData before the other forms (their constructors read engineData and the lists)
+    ''' and before ReadConfigFile (InitData resets windows, colours and displays, so it would undo
+    ''' the saved settings); frmEthernet.init before ReadConfigFile too, since init sets the UDP
+    ''' timeout that the file holds.
+    ''' </summary>
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim i As Integer
+
+        ' Same form as the ECU version strings (3.06.03); file headers store it and
+        ' ReadDataFromFile compares 7 characters of it.
+        versionString = versionMajor & "." & frmEthernet.padZeros(versionMinor, 2) & "." & frmEthernet.padZeros(versionBuild, 2)
+        CFG_FILE_NAME = "welmeLin.cfg"
+        fontSize8 = 8
+        fontSize9 = 9
+        fontSize10 = 10
+        fontSize12 = 12
+        LabelToTextBoxOffset = 3
+        ' Child forms hide instead of disposing until the main form closes.
+        overrideDisposeFlag = True
+
+        allocateGlobals()
+        checkForMonitorModeFile()   ' also runs setupLables
+        resetDirectories()          ' ReadConfigFile needs iniDirectory
+        myHelp = New MyHelpProvider ' several form constructors register help strings
+
+        frm3DFuelPlot = New frm3dPlot(WT_FUEL_TABLE)
+        frm3DIgnitionPlot = New frm3dPlot(WT_IGNITION_TABLE)
+        frm3DLambdaDesired = New frm3dPlot(WT_TARGET_LAMBDA_TABLE)
+        frm3DLambdaCorrection = New frm3dPlot(WT_LAMBDA_CORRECTION)
+        frm3dGraph = New frm3dPlot(WT_GRAPH)
+
+        InitData()
+
+        frmFuelGrid = New frmGrid(WT_FUEL_TABLE)
+        frmIgnitionGrid = New frmGrid(WT_IGNITION_TABLE)
+        frmDesiredLambdaGrid = New frmGrid(WT_TARGET_LAMBDA_TABLE)
+        frmFuelFactors = New frmFactors(0)
+        frmIgnitionFactors = New frmFactors(1)
+        ReDim frmDisplayArray(2), frmPwmArray(7), frmCompArray(3), frmCompBArray(1), frmUserArray(7), frmHbridgeArray(3)
+        For i = 0 To 7
+            frmPwmArray(i) = New frmPwm(i)
+            frmUserArray(i) = New frmUser(i)
+        Next
+        For i = 0 To 3
+            frmCompArray(i) = New frmCompA(i)
+            frmHbridgeArray(i) = New frmHbridge(i)
+        Next
+        For i = 0 To 2
+            frmDisplayArray(i) = New frmDisplay(i)
+        Next
+        frmCompBArray(COMP_MAP_TYPE) = New frmCompB(COMP_MAP_TYPE)
+        frmCompBArray(COMP_BARO_TYPE) = New frmCompB(COMP_BARO_TYPE)
+
+        ethernetOkFlag = frmEthernet.init()
+        ReadConfigFile()
+        setupMonitorFeatures()      ' after the file, as it marks window 88 closed
+        SetupForms()
+        SetupHelp()
+
+        ' Not WithEvents, so its handler is joined here.
+        toolStripGradientEnable = New MyToolStripCheckBox
+        toolStripGradientEnable.Text = "Enable Gradient"
+        ToolStrip2.Items.Add(toolStripGradientEnable)
+        AddHandler toolStripGradientEnable.CheckedChanged, AddressOf toolStripGradientEnableCheckChanged
+    End Sub
+
+    ''' <summary>
+    ''' Runs once the main window is on screen, as frmSplash centres itself on it. Then the ECU is
+    ''' searched for; with none found the offline ECU picker follows when its flag is set. The menus
+    ''' and saved windows are set up for whatever was found, and polling starts.
+    ''' </summary>
+    Private Sub frmMain_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        If displaySplashScreenFlag Then frmSplash.ShowDialog(Me)
+
+        If ethernetOkFlag Then ecuOnline = FindEcu(True)
+        If Not ecuOnline And displayOfflineScreenFlag Then frmOffline.ShowDialog(Me)
+
+        ConfigMonitorBasedOnHardware()
+        setupMenus()
+        SetupAllWindows()
+        UpdateStatusBar()
+        Timer1.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' The child forms have already run their FormClosing and, while overrideDisposeFlag was set,
+    ''' cancelled it to hide. Clearing the flag and the cancel lets the program close; the settings
+    ''' file is written first, so the window states the children just saved are kept.
+    ''' </summary>
+    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        overrideDisposeFlag = False
+        WriteConfigFile()
+        e.Cancel = False
+    End Sub
+#End Region
+
+#Region "Config File"
+    ''' <summary>
+    ''' Writes the settings file that ReadConfigFile reads: the same fields, types and order, from
+    ''' the version and monitor count header to the end mark 85.
+    ''' </summary>
+    Public Sub WriteConfigFile()
+        Dim i, j, index As Integer
+        Try
+            Using writer As New System.IO.BinaryWriter(System.IO.File.Create(iniDirectory & "\" & CFG_FILE_NAME))
+                writer.Write(versionMajor)
+                writer.Write(versionMinor)
+                writer.Write(versionBuild)
+                writer.Write(SystemInformation.MonitorCount)
+
+                For index = 0 To 95
+                    With saveWindow(index)
+                        writer.Write(.windowState)
+                        writer.Write(.top)
+                        writer.Write(.left)
+                        writer.Write(.height)
+                        writer.Write(.width)
+                        writer.Write(.open)
+                    End With
+                Next
+
+                writer.Write(ethernetTimeOutValue)
+                writer.Write(startUpDirectory)
+                writer.Write(If(firmwareUpdateFileName, ""))
+
+                For index = 0 To UBound(AddSubFactor, 1)
+                    writer.Write(AddSubFactor(index))
+                Next
+                For index = 0 To UBound(MultDivideFactor, 1)
+                    writer.Write(MultDivideFactor(index))
+                Next
+                For index = 0 To UBound(afrMultFactor, 1)
+                    writer.Write(afrMultFactor(index))
+                Next
+
+                writer.Write(zoomAxisFuel)
+                writer.Write(zoomFrameFuel)
+                writer.Write(xRotationAngleFuel)
+                writer.Write(yRotationAngleFuel)
+                writer.Write(zRotationAngleFuel)
+
+                writer.Write(zoomAxisIgnition)
+                writer.Write(zoomFrameIgnition)
+                writer.Write(xRotationAngleIgnition)
+                writer.Write(yRotationAngleIgnition)
+                writer.Write(zRotationAngleIgnition)
+
+                writer.Write(zoomAxisGraph)
+                writer.Write(zoomFrameGraph)
+                writer.Write(xRotationAngleGraph)
+                writer.Write(yRotationAngleGraph)
+                writer.Write(zRotationAngleGraph)
+
+                For index = 0 To 3
+                    writer.Write(realTimePlotChannel(index))
+                    writer.Write(realTimePlotMax(index))
+                    writer.Write(realTimePlotMin(index))
+                Next
+
+                writer.Write(frmFuelFactorsIndex)
+                writer.Write(frmIgnitionFactorsIndex)
+
+                For index = 0 To 3
+                    writer.Write(FuelArrayMarkerColor(index).ToArgb())
+                Next
+                For index = 0 To 3
+                    writer.Write(IgnitionArrayMarkerColor(index).ToArgb())
+                Next
+                For index = 0 To 3
+                    writer.Write(DesiredLambdaArrayMarkerColor(index).ToArgb())
+                Next
+
+                writer.Write(FuelFormsBackGroundColor.ToArgb())
+                writer.Write(IgnitionFormsBackGroundColor.ToArgb())
+
+                writer.Write(FuelTracerColor.ToArgb())
+                writer.Write(IgnitionTracerColor.ToArgb())
+                writer.Write(DesiredLambdaTracerColor.ToArgb())
+
+                writer.Write(FuelTracerEnable)
+                writer.Write(IgnitionTracerEnable)
+                writer.Write(DesiredLambdaTracerEnable)
+
+                With fuelGradient
+                    writer.Write(.tracerEnable)
+                    writer.Write(.tracerType)
+                    writer.Write(.gradientEnable)
+                    writer.Write(.gradientType)
+                    writer.Write(.minValue)
+                    writer.Write(.maxValue)
+                    writer.Write(.minLambdaValue)
+                    writer.Write(.maxLambdaValue)
+                    writer.Write(.numAverages)
+                End With
+
+                ' The ignition and desired lambda counts are read back as Singles.
+                With ignitionGradient
+                    writer.Write(.tracerEnable)
+                    writer.Write(.tracerType)
+                    writer.Write(.gradientEnable)
+                    writer.Write(.gradientType)
+                    writer.Write(.minValue)
+                    writer.Write(.maxValue)
+                    writer.Write(.minLambdaValue)
+                    writer.Write(.maxLambdaValue)
+                    writer.Write(CSng(.numAverages))
+                End With
+
+                With desiredLambdaGradient
+                    writer.Write(.tracerEnable)
+                    writer.Write(.tracerType)
+                    writer.Write(.gradientEnable)
+                    writer.Write(.gradientType)
+                    writer.Write(.minValue)
+                    writer.Write(.maxValue)
+                    writer.Write(.minLambdaValue)
+                    writer.Write(.maxLambdaValue)
+                    writer.Write(CSng(.numAverages))
+                End With
+
+                writer.Write(zoomAxisLambdaCorrection)
+                writer.Write(zoomFrameLambdaCorrection)
+                writer.Write(xRotationAngleLambdaCorrection)
+                writer.Write(yRotationAngleLambdaCorrection)
+                writer.Write(zRotationAngleLambdaCorrection)
+
+                writer.Write(zoomAxisLambdaDesired)
+                writer.Write(zoomFrameLambdaDesired)
+                writer.Write(xRotationAngleLambdaDesired)
+                writer.Write(yRotationAngleLambdaDesired)
+                writer.Write(zRotationAngleLambdaDesired)
+
+                writer.Write(showMarkerFlagFuel)
+                writer.Write(showMarkerFlagIgnition)
+                writer.Write(showMarkerFlagLambdaDesired)
+                writer.Write(showMarkerFlagLambdaCorrection)
+
+                For i = 0 To UBound(myDisplayNames, 2)
+                    writer.Write(myDisplayFont(i))
+                    writer.Write(myDisplaySize(i))
+                    writer.Write(myDisplayIncludeDigital(i))
+                    For j = 0 To UBound(myDisplayNames, 1)
+                        writer.Write(myDisplayNames(j, i))
+                    Next
+                Next
+
+                writer.Write(zeroRpmSampleRate)
+                writer.Write(validRpmSampleRate)
+
+                writer.Write(displaySplashScreenFlag)
+                writer.Write(displayOfflineScreenFlag)
+
+                writer.Write(myFeaturesIndex)
+
+                writer.Write(directoryForCsv)
+                writer.Write(directoryForPeb)
+                writer.Write(directoryForPed)
+                writer.Write(directoryForPeDiag)
+                writer.Write(directoryForPeDisp)
+
+                writer.Write(If(etcFirmwareUpdateFileName, ""))
+                writer.Write(If(vvcFirmwareUpdateFileName, ""))
+
+                ' End mark.
+                writer.Write(85)
+            End Using
+        Catch ex As Exception
+            Debug.Print("----------  cfg File Write Error  -----------")
+        End Try
+    End Sub
+#End Region
+
+#Region "Global Arrays"
+    ''' <summary>
+    ''' Allocates frmGlobal's unbounded arrays at the bounds their users index. The names of the
+    ''' combo lists are not in the code: each list gets one empty entry per code its constants
+    ''' name, so the combos fill and the range checks of CheckForBadData work. myArray, the key of
+    ''' the ECU password, stays all zeros.
+    ''' </summary>
+    Private Sub allocateGlobals()
+        ReDim myArray(15)
+        ReDim saveWindow(NUMBER_OF_WINDOWS - 1)
+        ' One factor per window number (SetupAddMultSmooth is given the focused window).
+        ReDim AddSubFactor(NUMBER_OF_WINDOWS - 1), MultDivideFactor(NUMBER_OF_WINDOWS - 1), afrMultFactor(NUMBER_OF_WINDOWS - 1)
+        ReDim realTimePlotChannel(3), realTimePlotMax(3), realTimePlotMin(3)
+        ReDim FuelArrayMarkerColor(3), IgnitionArrayMarkerColor(3), DesiredLambdaArrayMarkerColor(3)
+        ' Three displays of 12 positions.
+        ReDim myDisplaySize(2), myDisplayFont(2), myDisplayIncludeDigital(2), myDisplayNames(11, 2)
+        ' The tables are 25 rpm by 26 load cells (InitData's rpmPoints 24 and loadPoints 25).
+        ReDim lambdaArray(24, 25), lambdaArrayTotal(24, 25), lambdaArrayCounts(24, 25), lambdaArrayFactor(24, 25)
+        ReDim undoFuelArrayFlag(9), undoIgnitionArrayFlag(9), undoLambdaArrayFlag(9)
+        ReDim undoFuelArray(24, 25, 9), undoIgnitionArray(24, 25, 9), undoLambdaArray(24, 25, 9)
+        ReDim temperatureArray(255)
+        ReDim dataExpander(11)
+        ' 18 blocks of 512 bytes, unpacked into 1152 samples of 8 bytes.
+        ReDim triggerDiagnosticsTmpArray(9215), triggerDiagnosticsTmpArrayP1(9215)
+        ReDim triggerDiagnosticsArrayCrank(1151), triggerDiagnosticsArrayCam(1151), triggerDiagnosticsArrayInjector(1151), triggerDiagnosticsArrayCoil(1151)
+        ReDim triggerDiagnosticsArrayStatus(1151), triggerDiagnosticsArrayTooth(1151), triggerDiagnosticArrayRpm(1151)
+        ' The data acquisition file header: 8 analog, 4 frequency, 8 user, 12 expander channels.
+        ReDim dataAcquisitionDirectory(128), dataAcquisitionPage(255), dataAcquisitionSaveList(21)
+        ReDim dataAcquisitionAnalogName(7), dataAcquisitionAnalogOffset(7), dataAcquisitionAnalogScale(7), dataAcquisitionAnalogRange(7)
+        ReDim dataAcquisitionFrequencyName(3), dataAcquisitionFrequencyScale(3)
+        ReDim dataAcquisitionUserChannel(7), dataAcquisitionUserType(7), dataAcquisitionUserInputName(7), dataAcquisitionUserInputType(7)
+        ReDim dataAcquisitionClosedLoopType(7), dataAcquisitionClosedLoopFlag(7), dataAcquisitionDataExpander(11)
+        ReDim numberOfCylindersArray(6)
+        ReDim pwmFrequencyArray(0)
+
+        ' Font sizes are read back as numbers (frmDisplay); the defaults use entries 1 and 3.
+        displayFontArray = New String() {"8", "9", "10", "12"}
+        displaySizeArray = blankList(22)
+        ethernetTimeOutArray = blankList(10)    ' entry n is n seconds
+        passwordFeatureArray = blankList(31)    ' an empty entry hides its box (frmPassword2)
+        modelConfigArray = blankList(5)
+        infoLightArray = blankList(8)
+
+        missingToothSensitivityArray = blankList(3)
+        numberOfTachPulsesArray = blankList(1)
+        loadControlArray = blankList(2)
+        tpsSensorArray = blankList(1)
+        tempSensorChannelArray = blankList(9)
+        tempSensorArray = blankList(10)
+        triggerSensorTypeArray = blankList(1)
+        syncSensorTypeArray = blankList(4)
+        triggerWheelTypeArray = blankList(28)
+        syncPulsesArray = blankList(7)
+        triggerFilterTypeArray = blankList(0)
+        injectionTypeArray = blankList(5)
+        openTimeRangeArray = blankList(3)
+        ignitionTypeArray = blankList(3)
+        engineTypeArray = blankList(2)
+        systemDistanceTypeArray = blankList(1)
+        systemTemperatureTypeArray = blankList(1)
+        systemPressureTypeArray = blankList(1)
+        lambdaDisplayTypeArray = blankList(1)
+        lambdaSensorTypeArray = blankList(0)
+        lambdaSensorChannelArray = blankList(7)
+        mapSensorArray = blankList(14)
+        baroSensorArray = blankList(14)
+        baroChannelArray = blankList(16)
+        mafSensorTypeArray = blankList(2)
+        mafSensorChannelArray = blankList(14)
+        analogChannelRangeArray = blankList(21)
+        analogCutTypeArray = blankList(5)
+        analogCutChannelArray = blankList(16)
+        filterTypeArray = blankList(0)
+        digitalInputTypeArray = blankList(18)
+        digitalInputTypeArray_IGN = blankList(18)
+        digitalOutputTypeArray = blankList(49)
+        userInputTypeArray = blankList(2)
+        userInputChannelArray = blankList(26)
+        uavFuelResetArray = blankList(0)
+        uavTempArray = blankList(0)
+
+        pwmTypeArray = blankList(23)
+        pwmClosedLoopTypeArray = blankList(20)
+        pwmArmStartTypeArray = blankList(27)
+        pwmDirectionArray = blankList(1)
+        hbridgeTypeArray = blankList(3)
+        hbridgeLogicArray = blankList(1)
+        iacOutputTypeArray = blankList(11)
+        iacDirectionTypeArray = blankList(1)
+        iacTempTypeArray = blankList(9)
+        iacLoadTypeArray = blankList(2)
+        iacModeTypeArray = blankList(1)
+        iacPowerLevelArray = blankList(2)
+        iacStepRateArray = blankList(4)
+        iacDisableChannelArray = blankList(19)
+        iacRangeExtenderArray = blankList(2)
+        IacBumpInputArray = blankList(15)
+        IacBumpOutputArray = blankList(10)
+        startingTempTypeArray = blankList(9)
+        accelTempTypeArray = blankList(9)
+        accelTypeArray = blankList(1)
+        lambdaTempTypeArray = blankList(10)
+        OilInjectionOutputArray = blankList(10)
+        speedoOutputArray = blankList(10)
+        speedoFrequencyTypeArray = blankList(4)
+        knockAnalogChannelArray = blankList(8)
+        knockDigitalChannelArray = blankList(9)
+        knockGainArray = blankList(0)
+        knockFreqArray = blankList(0)
+        lcChannelArray = blankList(18)
+        lcTypeArray = blankList(2)
+        alTempTypeArray = blankList(4)
+        tcFrequencyTypeArray = blankList(4)
+        tcTypeArray = blankList(1)
+        tcDesiredTypeArray = blankList(12)
+        slChannelArray = blankList(14)
+        slTypeArray = blankList(4)
+        slFrequencyTypeArray = blankList(4)
+        etcSensorTypeArray = blankList(2)
+        canBusRateArray = blankList(4)
+        vvcLoadTypeArray = blankList(1)
+        cylinderCompFuelTypeArray = blankList(2)
+        cylinderCompIgnitionTypeArray = blankList(2)
+        dataAcqStartConditionArray = blankList(17)
+    End Sub
+
+    ''' <summary>
+    ''' A list of upperBound + 1 empty names.
+    ''' </summary>
+    Private Shared Function blankList(ByVal upperBound As Integer) As String()
+        Return Enumerable.Repeat("", upperBound + 1).ToArray()
+    End Function
+#End Region
+
+End Class
