@@ -40,6 +40,9 @@ Partial Public Class frmMain
         frm3dGraph = New frm3dPlot(WT_GRAPH)
 
         InitData()
+        ' The 3D plots size their data from these (the table bounds InitData just set).
+        RPM_INDEX_MAX = arrayData.rpmPoints
+        LOAD_INDEX_MAX = arrayData.loadPoints
 
         frmFuelGrid = New frmGrid(WT_FUEL_TABLE)
         frmIgnitionGrid = New frmGrid(WT_IGNITION_TABLE)
@@ -72,6 +75,8 @@ Partial Public Class frmMain
         toolStripGradientEnable.Text = "Enable Gradient"
         ToolStrip2.Items.Add(toolStripGradientEnable)
         AddHandler toolStripGradientEnable.CheckedChanged, AddressOf toolStripGradientEnableCheckChanged
+        ' Joined only now: the designer's ClientSize already resizes the form before the 3D plots exist.
+        AddHandler Me.Resize, AddressOf frmMain_Resize
     End Sub
 
     ''' <summary>
@@ -95,9 +100,11 @@ Partial Public Class frmMain
     ''' <summary>
     ''' The child forms have already run their FormClosing and, while overrideDisposeFlag was set,
     ''' cancelled it to hide. Clearing the flag and the cancel lets the program close; the settings
-    ''' file is written first, so the window states the children just saved are kept.
+    ''' file is written first, so the window states the children just saved are kept. Polling stops
+    ''' first, as Timer1 is not disposed with the form.
     ''' </summary>
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        Timer1.Enabled = False
         overrideDisposeFlag = False
         WriteConfigFile()
         e.Cancel = False

@@ -453,10 +453,10 @@ Partial Public Class frmMain
             If StrComp(fileVersionNumber, versionString) <> 0 Then
                 fileVersionWarning = True
             End If
-            If (StrComp("Performance Electronics Data File", fileVersion) = 0) _
-            Or (StrComp("Performance Electronics File (V3.", fileVersion) = 0) _
-            Or (StrComp("Performance Electronics File (V4.", fileVersion) = 0) _
-            Or (StrComp("Performance Electronics File (V5.", fileVersion) = 0) Then
+            If (StrComp("Contoso Engine Controls Data File", fileVersion) = 0) _
+            Or (StrComp("Contoso Engine Controls File (V3.", fileVersion) = 0) _
+            Or (StrComp("Contoso Engine Controls File (V4.", fileVersion) = 0) _
+            Or (StrComp("Contoso Engine Controls File (V5.", fileVersion) = 0) Then
                 ' Three bytes follow the text: the format number that picks the reader, the
                 ' checksum value passed to it, and one more byte read and kept.
                 FileHeader = fileReader.ReadByte()

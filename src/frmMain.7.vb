@@ -554,7 +554,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub frmMain_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub frmMain_Resize(sender As Object, e As EventArgs)
         reDraw()
     End Sub
 

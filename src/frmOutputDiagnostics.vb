@@ -116,8 +116,9 @@ Public Class frmOutputDiagnostics
             Me.Visible = False
         End If
 
-        ' Disables, fixed angle and continuous-on outputs are cleared on every close or hide.
-        ResetDisables()
+        ' Disables, fixed angle and continuous-on outputs are cleared on every close or hide, once
+        ' SetupWindow has built the output checks.
+        If digitalOutputCheck(0) IsNot Nothing Then ResetDisables()
 
         frmMain.Cursor = Windows.Forms.Cursors.Default
     End Sub

@@ -47,7 +47,8 @@ Public Class frmSlider
 
     Private Sub frmFormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'Ref: System.Windows.Forms.CloseReason
-        resetData()
+        ' The track bars exist once SetupWindow has run.
+        If myTrackBar(0) IsNot Nothing Then resetData()
 
         ' Only a close by the user clears the open flag; other close reasons leave it set.
         If e.CloseReason = CloseReason.UserClosing Then

@@ -6,6 +6,7 @@
 ''' per thread, so every use of them goes through Ui.
 ''' </summary>
 Public Module App
+    Public Const EcuAddress As String = "127.0.0.2"
     Public MainForm As Form
     Public Messages As New List(Of String)
     Public Dialogs As New List(Of String)
@@ -19,6 +20,8 @@ Public Module App
 
     Public Sub Start()
         If uiThread IsNot Nothing Then Return
+        ' Every search goes to the stand-in's loopback address, never to the code's own addresses.
+        welmeLin.My.MySettings.Default.EcuAddress = EcuAddress
         Dim started As New Threading.ManualResetEvent(False)
         uiThread = New Threading.Thread(
             Sub()
@@ -37,6 +40,10 @@ Public Module App
             Threading.Thread.Sleep(50)
         End While
         Assert.True(MainForm IsNot Nothing AndAlso MainForm.Visible, "frmMain did not open")
+        ' Shown ends the start by enabling the polling timer.
+        While Not Ui(Function() Main.Timer1.Enabled) AndAlso DateTime.Now < deadline
+            Threading.Thread.Sleep(50)
+        End While
     End Sub
 
     ''' <summary>Closes frmMain as a user would and waits until the program has ended.</summary>
@@ -50,7 +57,7 @@ Public Module App
     End Sub
 
     Private Sub CatchMainForm(ByVal sender As Object, ByVal e As EventArgs)
-        If MainForm Is Nothing Then MainForm = welmeLin.My.MyProject.Application.MainForm
+        If MainForm Is Nothing Then MainForm = Application.OpenForms.OfType(Of welmeLin.frmMain)().FirstOrDefault()
     End Sub
 
     ''' <summary>Runs code on the UI thread and returns its result.</summary>

@@ -5,5 +5,6 @@ Public Class StartTests
         Assert.True(Ui(Function() Main.IsMdiContainer))
         Assert.False(Ui(Function() welmeLin.frmGlobal.ecuOnline))
         Assert.Empty(App.Errors)
+        Console.WriteLine(String.Join(" | ", App.Messages) & " // " & String.Join(",", App.Dialogs))
     End Sub
 End Class
