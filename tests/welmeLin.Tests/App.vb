@@ -46,12 +46,21 @@ Public Module App
         End While
     End Sub
 
+    ''' <summary>Ends the running program, if any, and starts it again.</summary>
+    Public Sub Restart()
+        [Stop]()
+        Start()
+    End Sub
+
     ''' <summary>Closes frmMain as a user would and waits until the program has ended.</summary>
     Public Sub [Stop]()
         If uiThread Is Nothing Then Return
         MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
         Assert.True(uiThread.Join(60000), "the program did not end")
         answerTimer.Dispose()
+        ' The process would end here, which frees the program's UDP ports.
+        welmeLin.frmEthernet.sendingUdpClient.Close()
+        welmeLin.frmEthernet.receivingUdpClient.Close()
         uiThread = Nothing
         MainForm = Nothing
     End Sub

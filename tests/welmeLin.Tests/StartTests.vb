@@ -1,10 +1,16 @@
 Public Class StartTests
+    ''' <summary>
+    ''' With no ECU, the program starts from My.Application to frmMain as the MDI window and stays
+    ''' offline after the user declines the search.
+    ''' </summary>
     <Fact>
     Public Sub ProgramStartsToFrmMainOffline()
-        App.Start()
+        Ecu.Stop()
+        App.Answers.Enqueue(welmeLin.myMsgBoxAnswer.No)
+        App.Restart()
         Assert.True(Ui(Function() Main.IsMdiContainer))
         Assert.False(Ui(Function() welmeLin.frmGlobal.ecuOnline))
+        Assert.Contains("Search for ECU?", App.Messages)
         Assert.Empty(App.Errors)
-        Console.WriteLine(String.Join(" | ", App.Messages) & " // " & String.Join(",", App.Dialogs))
     End Sub
 End Class
