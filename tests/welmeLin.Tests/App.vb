@@ -61,6 +61,7 @@ Public Module App
         ' The process would end here, which frees the program's UDP ports.
         welmeLin.frmEthernet.sendingUdpClient.Close()
         welmeLin.frmEthernet.receivingUdpClient.Close()
+        welmeLin.frmGlobal.ecuOnline = False
         uiThread = Nothing
         MainForm = Nothing
     End Sub
