@@ -1,0 +1,79 @@
+Public Class MenuTests
+    ''' <summary>
+    ''' frmMain's menu items and toolbar buttons, as the program builds them, do their work: one of
+    ''' each kind (opens a form, sends a command, shows a message, closes the program).
+    ''' </summary>
+    <Fact>
+    Public Sub EachKindOfMenuItemDoesItsWork()
+        Ecu.Start()
+        Assert.True(Ecu.Connect())
+        Ui(Sub() Main.MenuFuel.PerformClick())
+        Assert.True(Ui(Function() Main.frmFuelGrid.Visible))
+        Ui(Sub() Main.IgnitionButton.PerformClick())
+        Assert.True(Ui(Function() Main.frmIgnitionGrid.Visible))
+        Ui(Sub() Main.MenuStopEngine.PerformClick())
+        Assert.NotEmpty(Ecu.Sent(&H2F))
+        App.Messages.Clear()
+        Ui(Sub() Main.AboutToolStripMenuItem.PerformClick())
+        Assert.Contains(App.Messages, Function(m) m.Contains(welmeLin.frmGlobal.versionString))
+        Dim form As Form = App.MainForm
+        Ui(Sub() Main.ExitToolStripMenuItem.PerformClick())
+        Assert.True(form.IsDisposed)
+        ForgetEndedProgram()
+        App.Start()
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' The rest of App.Stop for a program that has ended by itself: App.Stop begins by closing
+    ''' frmMain, which is gone, so it cannot be used here.
+    ''' </summary>
+    Private Sub ForgetEndedProgram()
+        Dim field = Function(name As String) GetType(App).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Assert.True(DirectCast(field("uiThread").GetValue(Nothing), Threading.Thread).Join(60000), "the program did not end")
+        DirectCast(field("answerTimer").GetValue(Nothing), Threading.Timer).Dispose()
+        welmeLin.frmEthernet.sendingUdpClient.Close()
+        welmeLin.frmEthernet.receivingUdpClient.Close()
+        welmeLin.frmGlobal.ecuOnline = False
+        field("uiThread").SetValue(Nothing, Nothing)
+        App.MainForm = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' File › Export › Fuel Table to csv, then File › Import › Fuel Table from csv (sent to the ECU
+    ''' and read back) gives the same table and axes.
+    ''' </summary>
+    <Fact>
+    Public Sub FuelTableExportedToCsvComesBackOnImport()
+        Ecu.Start()
+        Assert.True(Ecu.Connect())
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
+        Dim expected = Ui(Function()
+                              With welmeLin.frmGlobal.arrayData
+                                  For c As Integer = 0 To UBound(.fuel.raw, 1)
+                                      .rpmArray(c) = CUShort(500 + 250 * c)
+                                      For r As Integer = 0 To UBound(.fuel.raw, 2)
+                                          .loadArray(r) = CUShort(40 * r)
+                                          .fuel.raw(c, r) = CUShort((c * 10 + r) Mod 256)
+                                      Next
+                                  Next
+                                  .fuel.raw(0, 0) = 255
+                                  Return {.fuel.raw.Clone(), .rpmArray.Clone(), .loadArray.Clone()}
+                              End With
+                          End Function)
+        App.OnDialog = Answer(Of Form)(Sub(f) AnswerFileDialog(f, file))
+        Try
+            Ui(Sub() Main.ExportFuelMenu.PerformClick())
+            Ui(Sub() Array.Clear(welmeLin.frmGlobal.arrayData.fuel.raw, 0, welmeLin.frmGlobal.arrayData.fuel.raw.Length))
+            App.Messages.Clear()
+            Ui(Sub() Main.ImportFuelMenu.PerformClick())
+        Finally
+            App.OnDialog = Nothing
+            IO.File.Delete(file)
+        End Try
+        Assert.Contains("Send Data to ECU?", App.Messages)
+        Assert.True(Ui(Function() welmeLin.frmGlobal.ecuOnline))
+        Assert.Equal(expected, Ui(Function() New Object() {welmeLin.frmGlobal.arrayData.fuel.raw, welmeLin.frmGlobal.arrayData.rpmArray, welmeLin.frmGlobal.arrayData.loadArray}))
+        Assert.Empty(App.Errors)
+    End Sub
+End Class
