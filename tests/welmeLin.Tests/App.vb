@@ -55,7 +55,7 @@ Public Module App
     ''' <summary>Closes frmMain as a user would and waits until the program has ended.</summary>
     Public Sub [Stop]()
         If uiThread Is Nothing Then Return
-        MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
+        If Not MainForm.IsDisposed Then MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
         Assert.True(uiThread.Join(60000), "the program did not end")
         answerTimer.Dispose()
         ' The process would end here, which frees the program's UDP ports.

@@ -19,24 +19,8 @@ Public Class MenuTests
         Dim form As Form = App.MainForm
         Ui(Sub() Main.ExitToolStripMenuItem.PerformClick())
         Assert.True(form.IsDisposed)
-        ForgetEndedProgram()
-        App.Start()
+        App.Restart()
         Assert.Empty(App.Errors)
-    End Sub
-
-    ''' <summary>
-    ''' The rest of App.Stop for a program that has ended by itself: App.Stop begins by closing
-    ''' frmMain, which is gone, so it cannot be used here.
-    ''' </summary>
-    Private Sub ForgetEndedProgram()
-        Dim field = Function(name As String) GetType(App).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-        Assert.True(DirectCast(field("uiThread").GetValue(Nothing), Threading.Thread).Join(60000), "the program did not end")
-        DirectCast(field("answerTimer").GetValue(Nothing), Threading.Timer).Dispose()
-        welmeLin.frmEthernet.sendingUdpClient.Close()
-        welmeLin.frmEthernet.receivingUdpClient.Close()
-        welmeLin.frmGlobal.ecuOnline = False
-        field("uiThread").SetValue(Nothing, Nothing)
-        App.MainForm = Nothing
     End Sub
 
     ''' <summary>
