@@ -7,26 +7,26 @@ Imports System.Text
 Partial Module frmGlobal
 
     ''' <summary>
-    ''' Typed As Object, so Select Case comparisons against these are late bound at run time.
+    ''' Positions in loadControlArray, kept in engineData.loadType; TPS 0 and MAP 1 as for VVC.
     ''' </summary>
-    Public LOAD_TYPE_MAP As Object
-    Public LOAD_TYPE_TPS As Object
-    Public LOAD_TYPE_MAF As Object
+    Public Const LOAD_TYPE_MAP As Byte = 1
+    Public Const LOAD_TYPE_TPS As Byte = 0
+    Public Const LOAD_TYPE_MAF As Byte = 2
 
 
     ' map sensor pressure ranges
-    Public MAP_SENSOR_TYPE_NONE As Object
-    Public MAP_SENSOR_TYPE_USER_DEFINED As Object
-    Public MAP_SENSOR_TYPE_1_ATM As Object
-    Public MAP_SENSOR_TYPE_2_ATM As Object
-    Public MAP_SENSOR_TYPE_3_ATM As Object
+    Public Const MAP_SENSOR_TYPE_NONE As Byte = 0
+    Public Const MAP_SENSOR_TYPE_USER_DEFINED As Byte = 1
+    Public Const MAP_SENSOR_TYPE_1_ATM As Byte = 2
+    Public Const MAP_SENSOR_TYPE_2_ATM As Byte = 3
+    Public Const MAP_SENSOR_TYPE_3_ATM As Byte = 4
     Public MAP_SENSOR_TYPE_YAMAHA_1 As Object
     Public MAP_SENSOR_TYPE_YAHAHA_2 As Object
     Public MAP_SENSOR_TYPE_KAWASAKI_1 As Object
-    Public MAP_SENSOR_TYPE_FREQ_1 As Object
-    Public MAP_SENSOR_TYPE_FREQ_2 As Object
-    Public MAP_SENSOR_TYPE_FREQ_3 As Object
-    Public MAP_SENSOR_TYPE_FREQ_4 As Object
+    Public Const MAP_SENSOR_TYPE_FREQ_1 As Byte = 8
+    Public Const MAP_SENSOR_TYPE_FREQ_2 As Byte = 9
+    Public Const MAP_SENSOR_TYPE_FREQ_3 As Byte = 10
+    Public Const MAP_SENSOR_TYPE_FREQ_4 As Byte = 11
 
     ''' <summary>
     ''' Integer division by 256 keeps bits 8 to 15: 4660 (0x1234) gives 18 (0x12).

@@ -3,21 +3,21 @@ Option Explicit On
 Partial Module frmGlobal
 
 
-    Public REFERENCE_FRAME_ERROR As Object
-    Public REFERENCE_FRAME_REVOLUTION As Object
-    Public REFERENCE_FRAME_CYCLE As Object
-    Public CYLINDER_TYPE_1 As Object
-    Public CYLINDER_TYPE_2 As Object
-    Public CYLINDER_TYPE_3 As Object
-    Public CYLINDER_TYPE_4 As Object
-    Public CYLINDER_TYPE_5 As Object
-    Public CYLINDER_TYPE_6 As Object
-    Public CYLINDER_TYPE_8 As Object
-    Public FUEL_SYSTEM_TYPE_SEMI_SEQUENTIAL As Object
-    Public FUEL_SYSTEM_TYPE_THROTTLE_BODY As Object
-    Public FUEL_SYSTEM_TYPE_RANDOM_SEQUENTIAL As Object
-    Public IGNITION_SYSTEM_TYPE_DISTRIBUTOR As Object
-    Public IGNITION_SYSTEM_TYPE_WASTED_SPARK As Object
+    Public Const REFERENCE_FRAME_ERROR As Byte = 0
+    Public Const REFERENCE_FRAME_REVOLUTION As Byte = 1
+    Public Const REFERENCE_FRAME_CYCLE As Byte = 2
+    Public Const CYLINDER_TYPE_1 As Byte = 0
+    Public Const CYLINDER_TYPE_2 As Byte = 1
+    Public Const CYLINDER_TYPE_3 As Byte = 2
+    Public Const CYLINDER_TYPE_4 As Byte = 3
+    Public Const CYLINDER_TYPE_5 As Byte = 4
+    Public Const CYLINDER_TYPE_6 As Byte = 5
+    Public Const CYLINDER_TYPE_8 As Byte = 6
+    Public Const FUEL_SYSTEM_TYPE_SEMI_SEQUENTIAL As Byte = 1
+    Public Const FUEL_SYSTEM_TYPE_THROTTLE_BODY As Byte = 3
+    Public Const FUEL_SYSTEM_TYPE_RANDOM_SEQUENTIAL As Byte = 4
+    Public Const IGNITION_SYSTEM_TYPE_DISTRIBUTOR As Byte = 2
+    Public Const IGNITION_SYSTEM_TYPE_WASTED_SPARK As Byte = 1
 
     ''' <summary>
     ''' Derives the reference frame and the number of coils and injectors from engineData. It then

@@ -1,15 +1,15 @@
 Option Strict Off
 Option Explicit On
 Partial Module frmGlobal
-	Public IGNITION_SYSTEM_TYPE_SEQUENTIAL As Object
-	Public DIGITAL_INPUT_TYPE_OFF As Object
-	Public DIGITAL_OUTPUT_TYPE_OFF As Object
+	Public Const IGNITION_SYSTEM_TYPE_SEQUENTIAL As Byte = 3
+	Public Const DIGITAL_INPUT_TYPE_OFF As Byte = 0
+	Public Const DIGITAL_OUTPUT_TYPE_OFF As Byte = 0
 	Public DIGITAL_OUTPUT_TYPE_STARTER As Object
 	Public DIGITAL_OUTPUT_TYPE_FUEL_LIGHT As Object
 	Public DIGITAL_OUTPUT_TYPE_SMART_COIL As Object
 	Public DIGITAL_INPUT_TYPE_STARTER As Object
 	Public DIGITAL_INPUT_TYPE_CLUTCH As Object
-	Public USER_CHANNEL_NONE As Object
+	Public Const USER_CHANNEL_NONE As Byte = 0
 	
 	''' <summary>
 	''' Only visible windows are refreshed. The form arrays must be allocated, because UBound raises

@@ -407,15 +407,15 @@ Partial Module frmGlobal
     Public syncPulsesArray() As String
 
     ' Constants for Fuel Injection System Types.
-    Public FUEL_SYSTEM_TYPE_NONE              ' Constant for fuel system type none
-    Public FUEL_SYSTEM_TYPE_SEQUENTIAL              ' Constant for fuel system type sequential
-    Public FUEL_SYSTEM_TYPE_THROTTLE_BODY_DP              ' Constant for fuel system type throttle body
+    Public Const FUEL_SYSTEM_TYPE_NONE As Byte = 0              ' Constant for fuel system type none
+    Public Const FUEL_SYSTEM_TYPE_SEQUENTIAL As Byte = 2              ' Constant for fuel system type sequential
+    Public Const FUEL_SYSTEM_TYPE_THROTTLE_BODY_DP As Byte = 5              ' Constant for fuel system type throttle body
     Public injectionTypeArray() As String
 
     Public openTimeRangeArray() As String
 
     ' Constants for Ignition System Types
-    Public IGNITION_SYSTEM_TYPE_NONE              ' Constant for ignition not used
+    Public Const IGNITION_SYSTEM_TYPE_NONE As Byte = 0              ' Constant for ignition not used
 
     Public ignitionTypeArray() As String
 
@@ -1324,7 +1324,7 @@ Partial Module frmGlobal
     Public vvcLoadTypeArray() As String
     Public Const VVC_LOAD_TYPE_TPS As Integer = 0
     ''' <summary>
-    ''' The VVC load codes are Const 0 and 1, unlike the untyped LOAD_TYPE_ names above.
+    ''' The VVC load codes are Const 0 and 1, the same numbers as LOAD_TYPE_TPS and LOAD_TYPE_MAP.
     ''' </summary>
     Public Const VVC_LOAD_TYPE_MAP As Integer = 1
 

@@ -289,10 +289,11 @@ Partial Public Class frmMain
 
 #Region "Global Arrays"
     ''' <summary>
-    ''' Allocates frmGlobal's unbounded arrays at the bounds their users index. The names of the
-    ''' combo lists are not in the code: each list gets one empty entry per code its constants
-    ''' name, so the combos fill and the range checks of CheckForBadData work. myArray, the key of
-    ''' the ECU password, stays all zeros.
+    ''' Allocates frmGlobal's unbounded arrays at the bounds their users index. A combo list whose
+    ''' names the code gives (its constants' comments, *_STRING constants, texts shown elsewhere)
+    ''' holds them in code order; the others get one empty entry per code their constants name, so
+    ''' the combos fill and the range checks of CheckForBadData work. myArray, the key of the ECU
+    ''' password, stays all zeros.
     ''' </summary>
     Private Sub allocateGlobals()
         ReDim myArray(15)
@@ -319,46 +320,50 @@ Partial Public Class frmMain
         ReDim dataAcquisitionFrequencyName(3), dataAcquisitionFrequencyScale(3)
         ReDim dataAcquisitionUserChannel(7), dataAcquisitionUserType(7), dataAcquisitionUserInputName(7), dataAcquisitionUserInputType(7)
         ReDim dataAcquisitionClosedLoopType(7), dataAcquisitionClosedLoopFlag(7), dataAcquisitionDataExpander(11)
-        ReDim numberOfCylindersArray(6)
+        numberOfCylindersArray = {1, 2, 3, 4, 5, 6, 8}   ' CYLINDER_TYPE_1 to _8
         ReDim pwmFrequencyArray(0)
 
         ' Font sizes are read back as numbers (frmDisplay); the defaults use entries 1 and 3.
         displayFontArray = New String() {"8", "9", "10", "12"}
-        displaySizeArray = blankList(22)
+        displaySizeArray = {"1x1", "1x2", "1x3", "1x4", "1x5", "1x6", "2x1", "2x2", "2x3", "2x4", "2x5", "2x6",
+                            "3x1", "3x2", "3x3", "3x4", "4x1", "4x2", "4x3", "5x1", "5x2", "6x1", "6x2"}
         ethernetTimeOutArray = blankList(10)    ' entry n is n seconds
         passwordFeatureArray = blankList(31)    ' an empty entry hides its box (frmPassword2)
-        modelConfigArray = blankList(5)
-        infoLightArray = blankList(8)
+        modelConfigArray = {"Not Specified", "YMH YFZ450", "Kawasaki KFX450", "Suzuki LTR450", "Suzuki DS450", "Yamaha YFM700R"}
+        infoLightArray = {"Injector Open Circuit", "Coil Open Circuit", "Digital Output Open Circuit", "Air Temperature Out of Range",
+                          "Water Temperature Out of Range", "TPS Out of Range", "MAP Out of Range", "Barometric Pressure Out of Range", "Data Acquisition Running"}
 
         missingToothSensitivityArray = blankList(3)
         numberOfTachPulsesArray = blankList(1)
-        loadControlArray = blankList(2)
+        loadControlArray = {LOAD_TYPE_TPS_STRING, LOAD_TYPE_MAP_PSI_STRING, LOAD_TYPE_MAF_STRING}
         tpsSensorArray = blankList(1)
-        tempSensorChannelArray = blankList(9)
-        tempSensorArray = blankList(10)
-        triggerSensorTypeArray = blankList(1)
-        syncSensorTypeArray = blankList(4)
+        tempSensorChannelArray = {"None", "Default"}.Concat(numbered("User ", 8)).ToArray()
+        tempSensorArray = {"None", "User", "GM 1", "GM 2", "GM 3", "Honda 1", "Honda 2", "Yamaha 1", "Yamaha 2", "Kawasaki 1", "Kawasaki 2"}
+        triggerSensorTypeArray = {"2 Wire", "Hall"}
+        syncSensorTypeArray = {"Not Used", "2 Wire", "Hall", "Opposite", "Pulse-2-Sync"}
+        pulse2SyncChannelArray = {"MAP"}.Concat(numbered("Analog ", 7)).ToArray()
         triggerWheelTypeArray = blankList(28)
         syncPulsesArray = blankList(7)
         triggerFilterTypeArray = blankList(0)
-        injectionTypeArray = blankList(5)
+        injectionTypeArray = {"None", "Semi Sequential", "Sequential", "Throttle Body", "Random Sequential", "Throttle Body DP"}
         openTimeRangeArray = blankList(3)
-        ignitionTypeArray = blankList(3)
-        engineTypeArray = blankList(2)
+        ignitionTypeArray = {"None", "Wasted Spark", "Distributor", "Sequential"}
+        engineTypeArray = {"Even Fire", "Odd Fire", "2 Stroke"}
         systemDistanceTypeArray = blankList(1)
-        systemTemperatureTypeArray = blankList(1)
-        systemPressureTypeArray = blankList(1)
-        lambdaDisplayTypeArray = blankList(1)
+        systemTemperatureTypeArray = {myDegChar & "F", myDegChar & "C"}
+        systemPressureTypeArray = {"psi", "kPa"}
+        lambdaDisplayTypeArray = {DESIRED_LAMBDA_LAMBDA_STRING, DESIRED_LAMBDA_AFR_STRING}
         lambdaSensorTypeArray = blankList(0)
-        lambdaSensorChannelArray = blankList(7)
-        mapSensorArray = blankList(14)
-        baroSensorArray = blankList(14)
-        baroChannelArray = blankList(16)
+        lambdaSensorChannelArray = {"None"}.Concat(numbered("Analog ", 7)).ToArray()
+        ' Codes 5 to 7 (Yamaha 1 and 2, Kawasaki 1) are in no known order. The barometer uses the same codes.
+        mapSensorArray = {"None", "User Defined", "1 ATM", "2 ATM", "3 ATM", "", "", ""}.Concat(numbered("Frequency ", 7)).ToArray()
+        baroSensorArray = mapSensorArray
+        baroChannelArray = {"None", "MAP"}.Concat(numbered("Analog ", 8)).Concat(numbered("Digital ", 7)).ToArray()
         mafSensorTypeArray = blankList(2)
         mafSensorChannelArray = blankList(14)
         analogChannelRangeArray = blankList(21)
-        analogCutTypeArray = blankList(5)
-        analogCutChannelArray = blankList(16)
+        analogCutTypeArray = {"Off", "Fuel", "Ignition", "Fuel and Ignition", "Fuel Pump", "Fuel and Ignition and Fuel Pump"}
+        analogCutChannelArray = {"None"}.Concat(numbered("Analog ", 8)).Concat({"Air Temp", "Water Temp", "User 1 Temp", "User 2 Temp"}).Concat(numbered("Frequency ", 4)).ToArray()
         filterTypeArray = blankList(0)
         digitalInputTypeArray = blankList(18)
         digitalInputTypeArray_IGN = blankList(18)
@@ -366,7 +371,7 @@ Partial Public Class frmMain
         userInputTypeArray = blankList(2)
         userInputChannelArray = blankList(26)
         uavFuelResetArray = blankList(0)
-        uavTempArray = blankList(0)
+        uavTempArray = {"Not Defined"}
 
         pwmTypeArray = blankList(23)
         pwmClosedLoopTypeArray = blankList(20)
@@ -392,8 +397,8 @@ Partial Public Class frmMain
         OilInjectionOutputArray = blankList(10)
         speedoOutputArray = blankList(10)
         speedoFrequencyTypeArray = blankList(4)
-        knockAnalogChannelArray = blankList(8)
-        knockDigitalChannelArray = blankList(9)
+        knockAnalogChannelArray = {"Not Used"}.Concat(numbered("Analog ", 8)).ToArray()
+        knockDigitalChannelArray = numbered("Digital Input ", 10)
         knockGainArray = blankList(0)
         knockFreqArray = blankList(0)
         lcChannelArray = blankList(18)
@@ -407,11 +412,18 @@ Partial Public Class frmMain
         slFrequencyTypeArray = blankList(4)
         etcSensorTypeArray = blankList(2)
         canBusRateArray = blankList(4)
-        vvcLoadTypeArray = blankList(1)
+        vvcLoadTypeArray = {"TPS", "MAP"}
         cylinderCompFuelTypeArray = blankList(2)
         cylinderCompIgnitionTypeArray = blankList(2)
         dataAcqStartConditionArray = blankList(17)
     End Sub
+
+    ''' <summary>
+    ''' name 1 to name count: numbered("Analog ", 2) gives Analog 1, Analog 2.
+    ''' </summary>
+    Private Shared Function numbered(ByVal name As String, ByVal count As Integer) As String()
+        Return Enumerable.Range(1, count).Select(Function(n) name & n).ToArray()
+    End Function
 
     ''' <summary>
     ''' A list of upperBound + 1 empty names.
