@@ -24,6 +24,7 @@ Partial Public Class frmMain
         fontSize9 = 9
         fontSize10 = 10
         fontSize12 = 12
+        myDegChar = ChrW(176)
         LabelToTextBoxOffset = 3
         ' Child forms hide instead of disposing until the main form closes.
         overrideDisposeFlag = True
