@@ -25,8 +25,13 @@ Public Class frmSensor2
         Me.Text = "MAF Sensor - User Calibration"
     End Sub
 
-    Private Sub frmSensor2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        setupFrame()
+    ''' <summary>
+    ''' Close only hides a dialog (Dispose inside ShowDialog leaves the owner disabled under Mono), so
+    ''' the controls are built on the first show and every show reloads them.
+    ''' </summary>
+    Private Sub frmSensor2_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
+        If Me.Visible = False Then Exit Sub
+        If myText(0) Is Nothing Then setupFrame()
         loadData()
     End Sub
 
@@ -116,11 +121,11 @@ Public Class frmSensor2
         If changeFlag = True Then
             WriteMaf()
         End If
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub myCancelButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Me.Dispose()
+        Me.Close()
     End Sub
 
 End Class

@@ -28,8 +28,13 @@ Public Class frmSensor3
         Me.Text = "Barometer - Advanced"
     End Sub
 
-    Private Sub frmSensor3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        setupFrame()
+    ''' <summary>
+    ''' Close only hides a dialog (Dispose inside ShowDialog leaves the owner disabled under Mono), so
+    ''' the controls are built on the first show and every show reloads them.
+    ''' </summary>
+    Private Sub frmSensor3_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
+        If Me.Visible = False Then Exit Sub
+        If refCheckBox Is Nothing Then setupFrame()
         loadData()
     End Sub
 
@@ -152,11 +157,11 @@ Public Class frmSensor3
         If changeFlag = True Then
             WriteSetupBlock()
         End If
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub myCancelButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Me.Dispose()
+        Me.Close()
     End Sub
 
 End Class
