@@ -81,7 +81,6 @@ Public Class ToolbarTests
 
     ''' <summary>Gives the form with the grid focus, as a click into the grid would.</summary>
     Private Shared Sub Focus(ByVal grid As DataGridView)
-        Main.Activate()
         grid.FindForm().Activate()
         Assert.True(grid.Focus())
         grid.ClearSelection()
