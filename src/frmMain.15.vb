@@ -340,6 +340,7 @@ Partial Public Class frmMain
         syncSensorTypeArray = blankList(4)
         triggerWheelTypeArray = blankList(28)
         syncPulsesArray = blankList(7)
+        pulse2SyncChannelArray = blankList(8)  ' 0 is MAP, n is analog channel n (frmTriggerDiagnostics)
         triggerFilterTypeArray = blankList(0)
         injectionTypeArray = blankList(5)
         openTimeRangeArray = blankList(3)
