@@ -223,22 +223,22 @@ Partial Module frmGlobal
     ' Daughter board IDs
     Public daughterBoardID As Byte               ' Daughter board ID.
     ''' <summary>
-    ''' The DAUGHTER_BOARD_ID_ names are untyped variables, not constants. Compared with the Byte
-    ''' daughterBoardID before they are assigned, each acts as 0 and would match an ID of 0.
+    ''' Each ID is the number in its name: SP_002 is 2 and IG_003 is 3. No board is named for 8 to
+    ''' 11.
     ''' </summary>
-    Public DAUGHTER_BOARD_ID_SP_000              ' Daughter board is stock pn 0102-1003
-    Public DAUGHTER_BOARD_ID_IG_001              ' Daughter board is ignition only pn 0102-1012
-    Public DAUGHTER_BOARD_ID_SP_002              ' Daughter board is stock pn 0102-1031
-    Public DAUGHTER_BOARD_ID_IG_003              ' Daughter board is ignition only pn 0102-1032
-    Public DAUGHTER_BOARD_ID_SP_004              ' Daughter board is stock pn 0102-1050
-    Public DAUGHTER_BOARD_ID_SP_005              ' Daughter board is stock pn 0102-1060
-    Public DAUGHTER_BOARD_ID_SP_006              ' Daughter board is stock pn 0102-1077
-    Public DAUGHTER_BOARD_ID_SP_007              ' Daughter board is stock pn 0102-1123
-    Public DAUGHTER_BOARD_ID_SP_012              ' Daughter board is stock pn 0102-1034
-    Public DAUGHTER_BOARD_ID_SP_013              ' Daughter board is stock pn 0102-1138
-    Public DAUGHTER_BOARD_ID_SP_014              ' Daughter board is stock pn 0102-1091
-    Public DAUGHTER_BOARD_ID_SP_015              ' Daughter board is stock pn 0102-1173
-    Public DAUGHTER_BOARD_ID_SP_016              ' Daughter board is stock pn 0102-1176
+    Public Const DAUGHTER_BOARD_ID_SP_000 As Byte = 0              ' Daughter board is stock pn 0102-1003
+    Public Const DAUGHTER_BOARD_ID_IG_001 As Byte = 1              ' Daughter board is ignition only pn 0102-1012
+    Public Const DAUGHTER_BOARD_ID_SP_002 As Byte = 2              ' Daughter board is stock pn 0102-1031
+    Public Const DAUGHTER_BOARD_ID_IG_003 As Byte = 3              ' Daughter board is ignition only pn 0102-1032
+    Public Const DAUGHTER_BOARD_ID_SP_004 As Byte = 4              ' Daughter board is stock pn 0102-1050
+    Public Const DAUGHTER_BOARD_ID_SP_005 As Byte = 5              ' Daughter board is stock pn 0102-1060
+    Public Const DAUGHTER_BOARD_ID_SP_006 As Byte = 6              ' Daughter board is stock pn 0102-1077
+    Public Const DAUGHTER_BOARD_ID_SP_007 As Byte = 7              ' Daughter board is stock pn 0102-1123
+    Public Const DAUGHTER_BOARD_ID_SP_012 As Byte = 12              ' Daughter board is stock pn 0102-1034
+    Public Const DAUGHTER_BOARD_ID_SP_013 As Byte = 13              ' Daughter board is stock pn 0102-1138
+    Public Const DAUGHTER_BOARD_ID_SP_014 As Byte = 14              ' Daughter board is stock pn 0102-1091
+    Public Const DAUGHTER_BOARD_ID_SP_015 As Byte = 15              ' Daughter board is stock pn 0102-1173
+    Public Const DAUGHTER_BOARD_ID_SP_016 As Byte = 16              ' Daughter board is stock pn 0102-1176
 
     Public ignitionOnlyFlag As Boolean
 
@@ -247,16 +247,20 @@ Partial Module frmGlobal
     ''' </summary>
     Public myFeaturesIndex As Byte              ' Index for myFeatures.
     Public myFeatures() As featureStruct             ' Structure for myFeatures (RPM and Load).
-    Public MY_FEATURES_INDEX_MAX              ' Maximum value of myFeatures.
-    Public MY_FEATURES_INDEX_SP              ' Index of myFeatures for SP.
-    Public MY_FEATURES_INDEX_SP_COIL_ONLY              ' Index of myFeatures for Coil Only SP
-    Public MY_FEATURES_INDEX_SMART_COILS              ' Index of myFeatures for Smart Coil.
-    Public MY_FEATURES_INDEX_LAST              ' Index of last myFeature (this one must be defined here, for looping counters).
+    ''' <summary>
+    ''' The same numbers as frmOffline's buttons (MAX 0, smart coils 1, SP 2, coil-only 3), the
+    ''' order every Select Case on myFeaturesIndex uses. 0 is the default and the fallback.
+    ''' </summary>
+    Public Const MY_FEATURES_INDEX_MAX As Byte = 0              ' Maximum value of myFeatures.
+    Public Const MY_FEATURES_INDEX_SP As Byte = 2              ' Index of myFeatures for SP.
+    Public Const MY_FEATURES_INDEX_SP_COIL_ONLY As Byte = 3              ' Index of myFeatures for Coil Only SP
+    Public Const MY_FEATURES_INDEX_SMART_COILS As Byte = 1              ' Index of myFeatures for Smart Coil.
+    Public Const MY_FEATURES_INDEX_LAST As Byte = 3              ' Index of last myFeature (this one must be defined here, for looping counters).
 
 
     ' Constants for Priming Fuel Type
-    Public PRIMING_FUEL_TYPE_FIRST_RPM              ' Constant for Fuel first rpm type.
-    Public PRIMING_FUEL_TYPE_POWER_ON              ' Constant for fuel at power on.
+    Public Const PRIMING_FUEL_TYPE_FIRST_RPM As Byte = 0              ' Constant for Fuel first rpm type.
+    Public Const PRIMING_FUEL_TYPE_POWER_ON As Byte = 1              ' Constant for fuel at power on.
 
     ' Constants for Missing Tooth Sensitivity Types.
     Public missingToothSensitivityArray() As String      ' Names for Missing Tooth Sensitivity.
@@ -535,9 +539,9 @@ Partial Module frmGlobal
     Public mapSensorArray() As String        ' Pressure sensor array.
     Public baroSensorArray() As String       ' Barrometric pressure sensor array.
 
-    Public MAP_SENSOR_TYPE_FREQ_5              ' Constant for MAP sensor faster version of type 3.
-    Public MAP_SENSOR_TYPE_FREQ_6              ' Constant for MAP sensor faster version of type 4.
-    Public MAP_SENSOR_TYPE_FREQ_7              ' Constant for MAP sensor faster version of type 5.
+    Public Const MAP_SENSOR_TYPE_FREQ_5 As Byte = 12              ' Constant for MAP sensor faster version of type 3.
+    Public Const MAP_SENSOR_TYPE_FREQ_6 As Byte = 13              ' Constant for MAP sensor faster version of type 4.
+    Public Const MAP_SENSOR_TYPE_FREQ_7 As Byte = 14              ' Constant for MAP sensor faster version of type 5.
 
     Public mafSensorTypeArray() As String
     Public MAF_SENSOR_TYPE_USER_DEFINED              ' Constant for MAF sensor type for user defined.
@@ -547,24 +551,24 @@ Partial Module frmGlobal
     ' MAF channel
     Public mafSensorChannelArray() As String
     ''' <summary>
-    ''' MAF channel codes are untyped. MAF_CHANNEL_NONE is listed first, but its value still comes
-    ''' only from assignment, not from that position.
+    ''' Positions in mafSensorChannelArray: NONE 0, analog n is n, and digital (frequency) n is n + 7,
+    ''' so every code from MAF_CHANNEL_DIGITAL_1 up is a frequency input.
     ''' </summary>
-    Public MAF_CHANNEL_NONE
-    Public MAF_CHANNEL_ANALOG_1              ' Constant for the MAF on Analog 1 channel.
-    Public MAF_CHANNEL_ANALOG_2              ' Constant for the MAF on Analog 2 channel.
-    Public MAF_CHANNEL_ANALOG_3              ' Constant for the MAF on Analog 3 channel.
-    Public MAF_CHANNEL_ANALOG_4              ' Constant for the MAF on Analog 4 channel.
-    Public MAF_CHANNEL_ANALOG_5              ' Constant for the MAF on Analog 5 channel.
-    Public MAF_CHANNEL_ANALOG_6              ' Constant for the MAF on Analog 6 channel.
-    Public MAF_CHANNEL_ANALOG_7              ' Constant for the MAF on Analog 7 channel.
-    Public MAF_CHANNEL_DIGITAL_1              ' Constant for the MAF on frequency 1 channel.
-    Public MAF_CHANNEL_DIGITAL_2              ' Constant for the MAF on frequency 2 channel.
-    Public MAF_CHANNEL_DIGITAL_3              ' Constant for the MAF on frequency 3 channel.
-    Public MAF_CHANNEL_DIGITAL_4              ' Constant for the MAF on frequency 4 channel.
-    Public MAF_CHANNEL_DIGITAL_5              ' Constant for the MAF on frequency 5 channel.
-    Public MAF_CHANNEL_DIGITAL_6              ' Constant for the MAF on frequency 6 channel.
-    Public MAF_CHANNEL_DIGITAL_7              ' Constant for the MAF on frequency 7 channel.
+    Public Const MAF_CHANNEL_NONE As Byte = 0
+    Public Const MAF_CHANNEL_ANALOG_1 As Byte = 1              ' Constant for the MAF on Analog 1 channel.
+    Public Const MAF_CHANNEL_ANALOG_2 As Byte = 2              ' Constant for the MAF on Analog 2 channel.
+    Public Const MAF_CHANNEL_ANALOG_3 As Byte = 3              ' Constant for the MAF on Analog 3 channel.
+    Public Const MAF_CHANNEL_ANALOG_4 As Byte = 4              ' Constant for the MAF on Analog 4 channel.
+    Public Const MAF_CHANNEL_ANALOG_5 As Byte = 5              ' Constant for the MAF on Analog 5 channel.
+    Public Const MAF_CHANNEL_ANALOG_6 As Byte = 6              ' Constant for the MAF on Analog 6 channel.
+    Public Const MAF_CHANNEL_ANALOG_7 As Byte = 7              ' Constant for the MAF on Analog 7 channel.
+    Public Const MAF_CHANNEL_DIGITAL_1 As Byte = 8              ' Constant for the MAF on frequency 1 channel.
+    Public Const MAF_CHANNEL_DIGITAL_2 As Byte = 9              ' Constant for the MAF on frequency 2 channel.
+    Public Const MAF_CHANNEL_DIGITAL_3 As Byte = 10              ' Constant for the MAF on frequency 3 channel.
+    Public Const MAF_CHANNEL_DIGITAL_4 As Byte = 11              ' Constant for the MAF on frequency 4 channel.
+    Public Const MAF_CHANNEL_DIGITAL_5 As Byte = 12              ' Constant for the MAF on frequency 5 channel.
+    Public Const MAF_CHANNEL_DIGITAL_6 As Byte = 13              ' Constant for the MAF on frequency 6 channel.
+    Public Const MAF_CHANNEL_DIGITAL_7 As Byte = 14              ' Constant for the MAF on frequency 7 channel.
 
     ' Constants for the analog channel ranges.
     Public Const ANALOG_CHANNEL_RANGE_4 As Integer = 0           ' Constant for the analog channel range -4 to 4 volts.
@@ -818,19 +822,19 @@ Partial Module frmGlobal
     Public HBRIDGE_TYPE_MAP
     Public hbridgeTypeArray() As String            ' Type of H-Bridge.
 
-    Public HBRIDGE_LOGIC_GREATER
-    Public HBRIDGE_LOGIC_LESS
+    Public Const HBRIDGE_LOGIC_GREATER As Byte = 0
+    Public Const HBRIDGE_LOGIC_LESS As Byte = 1
     Public hbridgeLogicArray() As String
 
     ' IAC Type
-    Public IAC_TYPE_PWM_0              ' IAC set for normal pwm 0 type.
-    Public IAC_TYPE_PWM_1              ' IAC set for normal pwm 1 type.
-    Public IAC_TYPE_PWM_2              ' IAC set for normal pwm 2 type.
-    Public IAC_TYPE_PWM_3              ' IAC set for normal pwm 3 type.
-    Public IAC_TYPE_PWM_4              ' IAC set for normal pwm 4 type.
-    Public IAC_TYPE_PWM_5              ' IAC set for normal pwm 5 type.
-    Public IAC_TYPE_PWM_6              ' IAC set for normal pwm 6 type.
-    Public IAC_TYPE_PWM_7              ' IAC set for normal pwm 7 type.
+    Public Const IAC_TYPE_PWM_0 As Byte = 0              ' IAC set for normal pwm 0 type.
+    Public Const IAC_TYPE_PWM_1 As Byte = 1              ' IAC set for normal pwm 1 type.
+    Public Const IAC_TYPE_PWM_2 As Byte = 2              ' IAC set for normal pwm 2 type.
+    Public Const IAC_TYPE_PWM_3 As Byte = 3              ' IAC set for normal pwm 3 type.
+    Public Const IAC_TYPE_PWM_4 As Byte = 4              ' IAC set for normal pwm 4 type.
+    Public Const IAC_TYPE_PWM_5 As Byte = 5              ' IAC set for normal pwm 5 type.
+    Public Const IAC_TYPE_PWM_6 As Byte = 6              ' IAC set for normal pwm 6 type.
+    Public Const IAC_TYPE_PWM_7 As Byte = 7              ' IAC set for normal pwm 7 type.
     Public IAC_TYPE_STEPPER              ' IAC set for stepper type.
     Public IAC_TYPE_STAR              ' IAC set for star type.
     Public IAC_TYPE_THREE_WIRE              ' IAC set for three wire type.
@@ -846,20 +850,20 @@ Partial Module frmGlobal
     ' IAC Temp Type
     Public IAC_TEMP_TYPE_WATER            ' IAC temperature for water temperature sensor.
     Public IAC_TEMP_TYPE_AIR              ' IAC temperature for air temperature sensor.
-    Public IAC_TEMP_TYPE_USER_1           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_2           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_3           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_4           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_5           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_6           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_7           ' IAC temperature for user defined temperature sensor.
-    Public IAC_TEMP_TYPE_USER_8           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_1 As Byte = 2           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_2 As Byte = 3           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_3 As Byte = 4           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_4 As Byte = 5           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_5 As Byte = 6           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_6 As Byte = 7           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_7 As Byte = 8           ' IAC temperature for user defined temperature sensor.
+    Public Const IAC_TEMP_TYPE_USER_8 As Byte = 9           ' IAC temperature for user defined temperature sensor.
     Public iacTempTypeArray() As String
 
     ' IAC Load Type
-    Public IAC_LOAD_TYPE_TPS              ' IAC load type is tps.
-    Public IAC_LOAD_TYPE_MAP              ' IAC load type is map.
-    Public IAC_LOAD_TYPE_MAF              ' IAC load type is maf.
+    Public Const IAC_LOAD_TYPE_TPS As Byte = 0              ' IAC load type is tps.
+    Public Const IAC_LOAD_TYPE_MAP As Byte = 1              ' IAC load type is map.
+    Public Const IAC_LOAD_TYPE_MAF As Byte = 2              ' IAC load type is maf.
     Public iacLoadTypeArray() As String
 
     ' IAC Mode
@@ -881,15 +885,15 @@ Partial Module frmGlobal
     Public IAC_STEP_RATE_025              ' 25 steps per second are used for zeroing the IAC 
     Public iacStepRateArray() As String              ' IAC Step Rate array.
 
-    Public IAC_DISABLE_CHANNEL_NONE              ' IAC disable channel is not used.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_1   ' IAC disable channel is digital input 0.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_2   ' IAC disable channel is digital input 1.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_3   ' IAC disable channel is digital input 2.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_4   ' IAC disable channel is digital input 3.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_5   ' IAC disable channel is digital input 4.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_6   ' IAC disable channel is digital input 5.
-    Public IAC_DISABLE_CHANNEL_DIGITAL_IN_7   ' IAC disable channel is digital input 6.
-    Public IAC_DISABLE_CHANNEL_ANALOG_1       ' IAC disable channel is analog 0.
+    Public Const IAC_DISABLE_CHANNEL_NONE As Byte = 0              ' IAC disable channel is not used.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_1 As Byte = 1   ' IAC disable channel is digital input 0.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_2 As Byte = 2   ' IAC disable channel is digital input 1.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_3 As Byte = 3   ' IAC disable channel is digital input 2.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_4 As Byte = 4   ' IAC disable channel is digital input 3.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_5 As Byte = 5   ' IAC disable channel is digital input 4.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_6 As Byte = 6   ' IAC disable channel is digital input 5.
+    Public Const IAC_DISABLE_CHANNEL_DIGITAL_IN_7 As Byte = 7   ' IAC disable channel is digital input 6.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_1 As Byte = 8       ' IAC disable channel is analog 0.
     Public IAC_DISABLE_CHANNEL_ANALOG_2       ' IAC disable channel is analog 1.
     Public IAC_DISABLE_CHANNEL_ANALOG_3       ' IAC disable channel is analog 2.
     Public IAC_DISABLE_CHANNEL_ANALOG_4       ' IAC disable channel is analog 3.

@@ -361,7 +361,7 @@ Partial Public Class frmMain
         baroSensorArray = mapSensorArray
         baroChannelArray = {"None", "MAP"}.Concat(numbered("Analog ", 8)).Concat(numbered("Digital ", 7)).ToArray()
         mafSensorTypeArray = blankList(2)
-        mafSensorChannelArray = blankList(14)
+        mafSensorChannelArray = {"None"}.Concat(numbered("Analog ", 7)).Concat(numbered("Frequency ", 7)).ToArray()
         analogChannelRangeArray = blankList(21)
         analogCutTypeArray = {"Off", "Fuel", "Ignition", "Fuel and Ignition", "Fuel Pump", "Fuel and Ignition and Fuel Pump"}
         analogCutChannelArray = {"None"}.Concat(numbered("Analog ", 8)).Concat({"Air Temp", "Water Temp", "User 1 Temp", "User 2 Temp"}).Concat(numbered("Frequency ", 4)).ToArray()
@@ -379,11 +379,11 @@ Partial Public Class frmMain
         pwmArmStartTypeArray = blankList(27)
         pwmDirectionArray = blankList(1)
         hbridgeTypeArray = blankList(3)
-        hbridgeLogicArray = blankList(1)
+        hbridgeLogicArray = {"Greater Than", "Less Than"}
         iacOutputTypeArray = blankList(11)
         iacDirectionTypeArray = blankList(1)
         iacTempTypeArray = blankList(9)
-        iacLoadTypeArray = blankList(2)
+        iacLoadTypeArray = {"TPS", "MAP", "MAF"}
         iacModeTypeArray = blankList(1)
         iacPowerLevelArray = blankList(2)
         iacStepRateArray = blankList(4)
