@@ -345,7 +345,6 @@ Partial Public Class frmMain
         pulse2SyncChannelArray = {"MAP"}.Concat(numbered("Analog ", 7)).ToArray()
         triggerWheelTypeArray = blankList(28)
         syncPulsesArray = blankList(7)
-        pulse2SyncChannelArray = blankList(8)  ' 0 is MAP, n is analog channel n (frmTriggerDiagnostics)
         triggerFilterTypeArray = blankList(0)
         injectionTypeArray = {"None", "Semi Sequential", "Sequential", "Throttle Body", "Random Sequential", "Throttle Body DP"}
         openTimeRangeArray = blankList(3)

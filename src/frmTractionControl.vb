@@ -1320,7 +1320,7 @@ Public Class frmTractionControl
             temp = EcuUnitsToPercent(data).ToString("F1")
         ElseIf dataType = TC_DESIRED_TYPE_MAP Then
             temp = EcuUnitsToPressure(data).ToString("F1")
-        ElseIf (dataType >= TC_DESIRED_TYPE_ANALOG_1 AndAlso dataType <= PWM_TYPE_ANALOG_7) Then
+        ElseIf (dataType >= TC_DESIRED_TYPE_ANALOG_1 AndAlso dataType <= TC_DESIRED_TYPE_ANALOG_7) Then
             temp = EcuUnitsToVolts(data).ToString("F2")
         ElseIf dataType = TC_DESIRED_TYPE_ANALOG_8 Then
             temp = EcuUnitsToVolts(data).ToString("F2")
@@ -1777,7 +1777,7 @@ Public Class frmTractionControl
                 value = 0
             End If
             value2 = CType(value * 10, Short)
-        ElseIf (type >= TC_DESIRED_TYPE_ANALOG_1 AndAlso type <= PWM_TYPE_ANALOG_7) Then
+        ElseIf (type >= TC_DESIRED_TYPE_ANALOG_1 AndAlso type <= TC_DESIRED_TYPE_ANALOG_7) Then
             If value > 5 Then
                 value = 5
             End If

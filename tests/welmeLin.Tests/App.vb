@@ -16,24 +16,34 @@ Public Module App
     ''' <summary>Handles any other modal dialog; returns False to let it be closed.</summary>
     Public OnDialog As Func(Of Form, Boolean)
     Private uiThread As Threading.Thread
+    ''' <summary>A control of the UI thread through which work and answers reach that thread.</summary>
+    Private pump As Control
     Private answerTimer As Threading.Timer
 
     Public Sub Start()
         If uiThread IsNot Nothing Then Return
         ' Every search goes to the stand-in's loopback address, never to the code's own addresses.
         welmeLin.My.MySettings.Default.EcuAddress = EcuAddress
-        Dim started As New Threading.ManualResetEvent(False)
+        Dim ready As New Threading.ManualResetEvent(False)
         uiThread = New Threading.Thread(
             Sub()
                 AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
-                Dim program = welmeLin.My.MyProject.Application
-                AddHandler program.Startup, Sub(s, e) started.Set()
+                pump = New Control()
+                pump.CreateControl()
+                Dim handle = pump.Handle
+                ready.Set()
                 AddHandler Application.Idle, AddressOf CatchMainForm
-                program.Run(New String() {})
+                Try
+                    welmeLin.My.MyProject.Application.Run(New String() {})
+                Catch ex As Exception
+                    Errors.Add(ex)
+                End Try
+                pump.Dispose()
             End Sub)
         uiThread.SetApartmentState(Threading.ApartmentState.STA)
         uiThread.IsBackground = True
         uiThread.Start()
+        ready.WaitOne()
         answerTimer = New Threading.Timer(AddressOf AnswerDialogs, Nothing, 200, 200)
         Dim deadline = DateTime.Now.AddSeconds(60)
         While (MainForm Is Nothing OrElse Not MainForm.Visible) AndAlso DateTime.Now < deadline
@@ -72,12 +82,20 @@ Public Module App
 
     ''' <summary>Runs code on the UI thread and returns its result.</summary>
     Public Function Ui(Of T)(ByVal work As Func(Of T)) As T
-        Return CType(MainForm.Invoke(work), T)
+        Return CType(Wait(pump.BeginInvoke(work)), T)
     End Function
 
     Public Sub Ui(ByVal work As Action)
-        MainForm.Invoke(work)
+        Wait(pump.BeginInvoke(work))
     End Sub
+
+    ''' <summary>The result of work sent to the UI thread; a stuck program fails the test instead of hanging it.</summary>
+    Private Function Wait(ByVal work As IAsyncResult) As Object
+        If Not work.AsyncWaitHandle.WaitOne(120000) Then
+            Throw New TimeoutException("The UI thread did not finish in 2 minutes (running: " & uiThread.IsAlive & "; last message: " & Messages.LastOrDefault() & "; last dialog: " & Dialogs.LastOrDefault() & "; errors: " & String.Join(" / ", Errors.Select(Function(e) e.Message)) & ")")
+        End If
+        Return pump.EndInvoke(work)
+    End Function
 
     ''' <summary>The program's default instance of frmMain on the UI thread.</summary>
     Public ReadOnly Property Main As welmeLin.frmMain
@@ -87,10 +105,8 @@ Public Module App
     End Property
 
     Private Sub AnswerDialogs(ByVal state As Object)
-        Dim form = MainForm
-        If form Is Nothing OrElse Not form.IsHandleCreated Then Return
         Try
-            form.BeginInvoke(New Action(AddressOf AnswerOpenDialogs))
+            pump.BeginInvoke(New Action(AddressOf AnswerOpenDialogs))
         Catch
         End Try
     End Sub

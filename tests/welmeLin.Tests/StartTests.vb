@@ -5,9 +5,10 @@ Public Class StartTests
     ''' </summary>
     <Fact>
     Public Sub ProgramStartsToFrmMainOffline()
+        App.Stop()
         Ecu.Stop()
         App.Answers.Enqueue(welmeLin.myMsgBoxAnswer.No)
-        App.Restart()
+        App.Start()
         Assert.True(Ui(Function() Main.IsMdiContainer))
         Assert.False(Ui(Function() welmeLin.frmGlobal.ecuOnline))
         Assert.Contains("Search for ECU?", App.Messages)

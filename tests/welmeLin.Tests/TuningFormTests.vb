@@ -15,6 +15,8 @@ Public Class TuningFormTests
                Main.openCompMap()
                Find(Of CheckBox)(Forms.frmCompMap)(0).Checked = True
                EditCell(Find(Of welmeLin.MyOtherDataGridView)(Forms.frmCompMap)(0), 5, 1, "12.5")
+               ' No menu opens this window, and SetupAllWindows has no slot for it: it is closed again.
+               Forms.frmCompMap.Close()
            End Sub)
         Assert.Equal(writes + 2, Ecu.Sent(&H1F).Count)
         Assert.Equal({150S, 125S}, Ui(Function()
