@@ -890,139 +890,139 @@ Partial Module frmGlobal
     Public IAC_DISABLE_CHANNEL_DIGITAL_IN_6   ' IAC disable channel is digital input 5.
     Public IAC_DISABLE_CHANNEL_DIGITAL_IN_7   ' IAC disable channel is digital input 6.
     Public IAC_DISABLE_CHANNEL_ANALOG_1       ' IAC disable channel is analog 0.
-    Public IAC_DISABLE_CHANNEL_ANALOG_2       ' IAC disable channel is analog 1.
-    Public IAC_DISABLE_CHANNEL_ANALOG_3       ' IAC disable channel is analog 2.
-    Public IAC_DISABLE_CHANNEL_ANALOG_4       ' IAC disable channel is analog 3.
-    Public IAC_DISABLE_CHANNEL_ANALOG_5       ' IAC disable channel is analog 4.
-    Public IAC_DISABLE_CHANNEL_ANALOG_6       ' IAC disable channel is analog 5.
-    Public IAC_DISABLE_CHANNEL_ANALOG_7       ' IAC disable channel is analog 6.
-    Public IAC_DISABLE_CHANNEL_ANALOG_8       ' IAC disable channel is analog 7.
-    Public IAC_DISABLE_CHANNEL_FREQ_1         ' IAC disable channel is frequency 0.
-    Public IAC_DISABLE_CHANNEL_FREQ_2         ' IAC disable channel is frequence 1.
-    Public IAC_DISABLE_CHANNEL_FREQ_3         ' IAC disable channel is frequency 2.
-    Public IAC_DISABLE_CHANNEL_FREQ_4         ' IAC disable channel is frequency 3.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_2 As Byte = 9       ' IAC disable channel is analog 1.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_3 As Byte = 10       ' IAC disable channel is analog 2.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_4 As Byte = 11       ' IAC disable channel is analog 3.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_5 As Byte = 12       ' IAC disable channel is analog 4.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_6 As Byte = 13       ' IAC disable channel is analog 5.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_7 As Byte = 14       ' IAC disable channel is analog 6.
+    Public Const IAC_DISABLE_CHANNEL_ANALOG_8 As Byte = 15       ' IAC disable channel is analog 7.
+    Public Const IAC_DISABLE_CHANNEL_FREQ_1 As Byte = 16         ' IAC disable channel is frequency 0.
+    Public Const IAC_DISABLE_CHANNEL_FREQ_2 As Byte = 17         ' IAC disable channel is frequence 1.
+    Public Const IAC_DISABLE_CHANNEL_FREQ_3 As Byte = 18         ' IAC disable channel is frequency 2.
+    Public Const IAC_DISABLE_CHANNEL_FREQ_4 As Byte = 19         ' IAC disable channel is frequency 3.
     Public iacDisableChannelArray() As String        ' IAC disable channels.
 
     ' IAC Range Extender
-    Public IAC_RANGE_ENTENDER_OFF              ' IAC range extender is off.
-    Public IAC_RANGE_ENTENDER_LOW              ' IAC range extender is low.
-    Public IAC_RANGE_ENTENDER_HIGH              ' IAC range extender is high.
+    Public Const IAC_RANGE_ENTENDER_OFF As Byte = 0              ' IAC range extender is off.
+    Public Const IAC_RANGE_ENTENDER_LOW As Byte = 1              ' IAC range extender is low.
+    Public Const IAC_RANGE_ENTENDER_HIGH As Byte = 2              ' IAC range extender is high.
     Public iacRangeExtenderArray() As String         ' IAC range extender types.
 
     ' IAC Bump Input
-    Public IAC_BUMP_INPUT_NONE              ' IAC bump input is not used.
-    Public IAC_BUMP_INPUT_DIGITAL_1              ' IAC bump input is digital input 0.
-    Public IAC_BUMP_INPUT_DIGITAL_2              ' IAC bump input is digital input 1.
-    Public IAC_BUMP_INPUT_DIGITAL_3              ' IAC bump input is digital input 2.
-    Public IAC_BUMP_INPUT_DIGITAL_4              ' IAC bump input is digital input 3.
-    Public IAC_BUMP_INPUT_DIGITAL_5              ' IAC bump input is digital input 4.
-    Public IAC_BUMP_INPUT_DIGITAL_6              ' IAC bump input is digital input 5.
-    Public IAC_BUMP_INPUT_DIGITAL_7              ' IAC bump input is digital input 6.
-    Public IAC_BUMP_INPUT_ANALOG_1              ' IAC bump input is analog 1.
-    Public IAC_BUMP_INPUT_ANALOG_2              ' IAC bump input is analog 2.
-    Public IAC_BUMP_INPUT_ANALOG_3              ' IAC bump input is analog 3.
-    Public IAC_BUMP_INPUT_ANALOG_4              ' IAC bump input is analog 4.
-    Public IAC_BUMP_INPUT_ANALOG_5              ' IAC bump input is analog 5.
-    Public IAC_BUMP_INPUT_ANALOG_6              ' IAC bump input is analog 6.
-    Public IAC_BUMP_INPUT_ANALOG_7              ' IAC bump input is analog 7.
-    Public IAC_BUMP_INPUT_ANALOG_8              ' IAC bump input is analog 8.
+    Public Const IAC_BUMP_INPUT_NONE As Byte = 0              ' IAC bump input is not used.
+    Public Const IAC_BUMP_INPUT_DIGITAL_1 As Byte = 1              ' IAC bump input is digital input 0.
+    Public Const IAC_BUMP_INPUT_DIGITAL_2 As Byte = 2              ' IAC bump input is digital input 1.
+    Public Const IAC_BUMP_INPUT_DIGITAL_3 As Byte = 3              ' IAC bump input is digital input 2.
+    Public Const IAC_BUMP_INPUT_DIGITAL_4 As Byte = 4              ' IAC bump input is digital input 3.
+    Public Const IAC_BUMP_INPUT_DIGITAL_5 As Byte = 5              ' IAC bump input is digital input 4.
+    Public Const IAC_BUMP_INPUT_DIGITAL_6 As Byte = 6              ' IAC bump input is digital input 5.
+    Public Const IAC_BUMP_INPUT_DIGITAL_7 As Byte = 7              ' IAC bump input is digital input 6.
+    Public Const IAC_BUMP_INPUT_ANALOG_1 As Byte = 8              ' IAC bump input is analog 1.
+    Public Const IAC_BUMP_INPUT_ANALOG_2 As Byte = 9              ' IAC bump input is analog 2.
+    Public Const IAC_BUMP_INPUT_ANALOG_3 As Byte = 10              ' IAC bump input is analog 3.
+    Public Const IAC_BUMP_INPUT_ANALOG_4 As Byte = 11              ' IAC bump input is analog 4.
+    Public Const IAC_BUMP_INPUT_ANALOG_5 As Byte = 12              ' IAC bump input is analog 5.
+    Public Const IAC_BUMP_INPUT_ANALOG_6 As Byte = 13              ' IAC bump input is analog 6.
+    Public Const IAC_BUMP_INPUT_ANALOG_7 As Byte = 14              ' IAC bump input is analog 7.
+    Public Const IAC_BUMP_INPUT_ANALOG_8 As Byte = 15              ' IAC bump input is analog 8.
     Public IacBumpInputArray() As String
 
     ' IAC Bump Output
-    Public IAC_BUMP_OUTPUT_DIGITAL_1              ' IAC bump output is digital output 1.
-    Public IAC_BUMP_OUTPUT_DIGITAL_2              ' IAC bump output is digital output 2.
-    Public IAC_BUMP_OUTPUT_DIGITAL_3              ' IAC bump output is digital output 3.
-    Public IAC_BUMP_OUTPUT_DIGITAL_4              ' IAC bump output is digital output 4.
-    Public IAC_BUMP_OUTPUT_DIGITAL_5              ' IAC bump output is digital output 5.
-    Public IAC_BUMP_OUTPUT_DIGITAL_6              ' IAC bump output is digital output 6.
-    Public IAC_BUMP_OUTPUT_DIGITAL_7              ' IAC bump output is digital output 7.
-    Public IAC_BUMP_OUTPUT_DIGITAL_8              ' IAC bump output is digital output 8.
-    Public IAC_BUMP_OUTPUT_DIGITAL_9              ' IAC bump output is digital output 9.
-    Public IAC_BUMP_OUTPUT_DIGITAL_10             ' IAC bump output is digital output 10.
-    Public IAC_BUMP_OUTPUT_NONE              ' IAC bump output is none active.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_1 As Byte = 0              ' IAC bump output is digital output 1.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_2 As Byte = 1              ' IAC bump output is digital output 2.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_3 As Byte = 2              ' IAC bump output is digital output 3.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_4 As Byte = 3              ' IAC bump output is digital output 4.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_5 As Byte = 4              ' IAC bump output is digital output 5.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_6 As Byte = 5              ' IAC bump output is digital output 6.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_7 As Byte = 6              ' IAC bump output is digital output 7.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_8 As Byte = 7              ' IAC bump output is digital output 8.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_9 As Byte = 8              ' IAC bump output is digital output 9.
+    Public Const IAC_BUMP_OUTPUT_DIGITAL_10 As Byte = 9             ' IAC bump output is digital output 10.
+    Public Const IAC_BUMP_OUTPUT_NONE As Byte = 10              ' IAC bump output is none active.
     Public IacBumpOutputArray() As String
 
     ' Starting Temp Type
-    Public STARTING_TEMP_TYPE_WATER            ' Starting temperature for water temperature sensor.
-    Public STARTING_TEMP_TYPE_AIR              ' Starting temperature for air temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_1           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_2           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_3           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_4           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_5           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_6           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_7           ' Starting temperature for user defined temperature sensor.
-    Public STARTING_TEMP_TYPE_USER_8           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_WATER As Byte = 0            ' Starting temperature for water temperature sensor.
+    Public Const STARTING_TEMP_TYPE_AIR As Byte = 1              ' Starting temperature for air temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_1 As Byte = 2           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_2 As Byte = 3           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_3 As Byte = 4           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_4 As Byte = 5           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_5 As Byte = 6           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_6 As Byte = 7           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_7 As Byte = 8           ' Starting temperature for user defined temperature sensor.
+    Public Const STARTING_TEMP_TYPE_USER_8 As Byte = 9           ' Starting temperature for user defined temperature sensor.
     Public startingTempTypeArray() As String
 
     ' Accel Temp Type
-    Public ACCEL_TEMP_TYPE_WATER            ' Accel temperature for water temperature sensor.
-    Public ACCEL_TEMP_TYPE_AIR              ' Accel temperature for air temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_1           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_2           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_3           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_4           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_5           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_6           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_7           ' Accel temperature for user defined temperature sensor.
-    Public ACCEL_TEMP_TYPE_USER_8           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_WATER As Byte = 0            ' Accel temperature for water temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_AIR As Byte = 1              ' Accel temperature for air temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_1 As Byte = 2           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_2 As Byte = 3           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_3 As Byte = 4           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_4 As Byte = 5           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_5 As Byte = 6           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_6 As Byte = 7           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_7 As Byte = 8           ' Accel temperature for user defined temperature sensor.
+    Public Const ACCEL_TEMP_TYPE_USER_8 As Byte = 9           ' Accel temperature for user defined temperature sensor.
     Public accelTempTypeArray() As String
 
     ' Acceleration Type constants
-    Public ACCEL_TYPE_TPS              ' Acceleration correction uses the TPS input
-    Public ACCEL_TYPE_MAP              ' Acceleration correction uses the MAP value
+    Public Const ACCEL_TYPE_TPS As Byte = 0              ' Acceleration correction uses the TPS input
+    Public Const ACCEL_TYPE_MAP As Byte = 1              ' Acceleration correction uses the MAP value
     Public accelTypeArray() As String        ' Acceleration correction type array
 
     ' Lambda Temp Type
-    Public LAMBDA_TEMP_TYPE_NONE            ' Lambda temperature for no lambda control.
-    Public LAMBDA_TEMP_TYPE_WATER            ' Lambda temperature for water temperature sensor.
-    Public LAMBDA_TEMP_TYPE_AIR              ' Lambda temperature for air temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_1           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_2           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_3           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_4           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_5           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_6           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_7           ' Lambda temperature for user defined temperature sensor.
-    Public LAMBDA_TEMP_TYPE_USER_8           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_NONE As Byte = 0            ' Lambda temperature for no lambda control.
+    Public Const LAMBDA_TEMP_TYPE_WATER As Byte = 1            ' Lambda temperature for water temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_AIR As Byte = 2              ' Lambda temperature for air temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_1 As Byte = 3           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_2 As Byte = 4           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_3 As Byte = 5           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_4 As Byte = 6           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_5 As Byte = 7           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_6 As Byte = 8           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_7 As Byte = 9           ' Lambda temperature for user defined temperature sensor.
+    Public Const LAMBDA_TEMP_TYPE_USER_8 As Byte = 10           ' Lambda temperature for user defined temperature sensor.
     Public lambdaTempTypeArray() As String
 
     ' Oil Injection Outpuy Type
-    Public OIL_INJECTION_OUTPUT_DIGITAL_1           ' Oil Injection output is digital output 1.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_2           ' Oil Injection output is digital output 2.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_3           ' Oil Injection output is digital output 3.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_4           ' Oil Injection output is digital output 4.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_5           ' Oil Injection output is digital output 5.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_6           ' Oil Injection output is digital output 6.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_7           ' Oil Injection output is digital output 7.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_8           ' Oil Injection output is digital output 8.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_9           ' Oil Injection output is digital output 9.
-    Public OIL_INJECTION_OUTPUT_DIGITAL_10          ' Oil Injection output is digital output 10.
-    Public OIL_INJECTION_OUTPUT_NONE                ' Oil Injection output is none active.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_1 As Byte = 0           ' Oil Injection output is digital output 1.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_2 As Byte = 1           ' Oil Injection output is digital output 2.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_3 As Byte = 2           ' Oil Injection output is digital output 3.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_4 As Byte = 3           ' Oil Injection output is digital output 4.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_5 As Byte = 4           ' Oil Injection output is digital output 5.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_6 As Byte = 5           ' Oil Injection output is digital output 6.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_7 As Byte = 6           ' Oil Injection output is digital output 7.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_8 As Byte = 7           ' Oil Injection output is digital output 8.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_9 As Byte = 8           ' Oil Injection output is digital output 9.
+    Public Const OIL_INJECTION_OUTPUT_DIGITAL_10 As Byte = 9          ' Oil Injection output is digital output 10.
+    Public Const OIL_INJECTION_OUTPUT_NONE As Byte = 10                ' Oil Injection output is none active.
     Public OilInjectionOutputArray() As String
 
     ' Speedometer Output Type
-    Public SPEEDO_OUTPUT_DIGITAL_1                  ' Speedo output is digital output 1.
-    Public SPEEDO_OUTPUT_DIGITAL_2                  ' Speedo injection output is digital output 2.
-    Public SPEEDO_OUTPUT_DIGITAL_3                  ' Speedo injection output is digital output 3.
-    Public SPEEDO_OUTPUT_DIGITAL_4                  ' Speedo injection output is digital output 4.
-    Public SPEEDO_OUTPUT_DIGITAL_5                  ' Speedo injection output is digital output 5.
-    Public SPEEDO_OUTPUT_DIGITAL_6                  ' Speedo injection output is digital output 6.
-    Public SPEEDO_OUTPUT_DIGITAL_7                  ' Speedo injection output is digital output 7.
-    Public SPEEDO_OUTPUT_DIGITAL_8                  ' Speedo injection output is digital output 8.
-    Public SPEEDO_OUTPUT_DIGITAL_9                  ' Speedo injection output is digital output 9.
-    Public SPEEDO_OUTPUT_DIGITAL_10                 ' Speedo injection output is digital output 10.
-    Public SPEEDO_OUTPUT_NONE                       ' Speedo injection output is none active.
+    Public Const SPEEDO_OUTPUT_DIGITAL_1 As Byte = 0                  ' Speedo output is digital output 1.
+    Public Const SPEEDO_OUTPUT_DIGITAL_2 As Byte = 1                  ' Speedo injection output is digital output 2.
+    Public Const SPEEDO_OUTPUT_DIGITAL_3 As Byte = 2                  ' Speedo injection output is digital output 3.
+    Public Const SPEEDO_OUTPUT_DIGITAL_4 As Byte = 3                  ' Speedo injection output is digital output 4.
+    Public Const SPEEDO_OUTPUT_DIGITAL_5 As Byte = 4                  ' Speedo injection output is digital output 5.
+    Public Const SPEEDO_OUTPUT_DIGITAL_6 As Byte = 5                  ' Speedo injection output is digital output 6.
+    Public Const SPEEDO_OUTPUT_DIGITAL_7 As Byte = 6                  ' Speedo injection output is digital output 7.
+    Public Const SPEEDO_OUTPUT_DIGITAL_8 As Byte = 7                  ' Speedo injection output is digital output 8.
+    Public Const SPEEDO_OUTPUT_DIGITAL_9 As Byte = 8                  ' Speedo injection output is digital output 9.
+    Public Const SPEEDO_OUTPUT_DIGITAL_10 As Byte = 9                 ' Speedo injection output is digital output 10.
+    Public Const SPEEDO_OUTPUT_NONE As Byte = 10                       ' Speedo injection output is none active.
     Public speedoOutputArray() As String
 
     ' Speedometer Rate type constants
     Public speedoFrequencyTypeArray() As String
 
-    Public SPEEDO_CHANNEL_OFF
-    Public SPEEDO_CHANNEL_1 
-    Public SPEEDO_CHANNEL_2 
-    Public SPEEDO_CHANNEL_3
-    Public SPEEDO_CHANNEL_4 
+    Public Const SPEEDO_CHANNEL_OFF As Byte = 0
+    Public Const SPEEDO_CHANNEL_1 As Byte = 1
+    Public Const SPEEDO_CHANNEL_2 As Byte = 2
+    Public Const SPEEDO_CHANNEL_3 As Byte = 3
+    Public Const SPEEDO_CHANNEL_4 As Byte = 4
 
     ' Constants for analog index's
     Public AIR_TEMP_HIGH_INDEX              ' Constant for the index of the air temperature high byte.
@@ -1060,39 +1060,39 @@ Partial Module frmGlobal
     Public MAF_BIT              ' Constant for the bit position of the maf sensor range flag.
 
     ' Constant for the user type.
-    Public USER_TYPE_MODIFY_FUEL              ' Constant for the user type to modify fuel.
-    Public USER_TYPE_MODIFY_IGNITION              ' Constant for the user type to modify ignition.
-    Public USER_TYPE_CUT_IGNITION_PERCENT              ' Constant for the user type to cut ignition by percent.
+    Public Const USER_TYPE_MODIFY_FUEL As Byte = 0              ' Constant for the user type to modify fuel.
+    Public Const USER_TYPE_MODIFY_IGNITION As Byte = 1              ' Constant for the user type to modify ignition.
+    Public Const USER_TYPE_CUT_IGNITION_PERCENT As Byte = 2              ' Constant for the user type to cut ignition by percent.
     Public userInputTypeArray() As String            ' Array for displaying the user input types.
     Public userInputChannelArray() As String         ' Array for storing the string names for the different user input channels.
     Public userInputChannelArrayShort() As String    ' Array for storing the string names for the different user input channels.
-    Public USER_CHANNEL_TPS              ' User channel is TPS.
-    Public USER_CHANNEL_IAC_POSITION              ' User channel is IAC position.
-    Public USER_CHANNEL_ANALOG_1              ' User channel is analog 1.
-    Public USER_CHANNEL_ANALOG_2              ' User channel is analog 2.
-    Public USER_CHANNEL_ANALOG_3              ' User channel is analog 3.
-    Public USER_CHANNEL_ANALOG_4              ' User channel is analog 4.
-    Public USER_CHANNEL_ANALOG_5              ' User channel is analog 5.
-    Public USER_CHANNEL_ANALOG_6              ' User channel is analog 6.
-    Public USER_CHANNEL_ANALOG_7              ' User channel is analog 7.
-    Public USER_CHANNEL_ANALOG_8              ' User channel is analog 8.
-    Public USER_CHANNEL_USER_TEMP_1           ' User channel is user temp 1.
-    Public USER_CHANNEL_USER_TEMP_2           ' User channel is user temp 2.
-    Public USER_CHANNEL_PWM_DUTY_1            ' User channel is PWM duty 1.
-    Public USER_CHANNEL_PWM_DUTY_2            ' User channel is PWM duty 2.
-    Public USER_CHANNEL_PWM_DUTY_3            ' User channel is PWM duty 3.
-    Public USER_CHANNEL_PWM_DUTY_4            ' User channel is PWM duty 4.
-    Public USER_CHANNEL_PWM_DUTY_5            ' User channel is PWM duty 5.
-    Public USER_CHANNEL_PWM_DUTY_6            ' User channel is PWM duty 6.
-    Public USER_CHANNEL_PWM_DUTY_7            ' User channel is PWM duty 7.
-    Public USER_CHANNEL_PWM_DUTY_8            ' User channel is PWM duty 8.
-    Public USER_CHANNEL_FREQUENCY_1           ' User channel is frequency 1.
-    Public USER_CHANNEL_FREQUENCY_2           ' User channel is frequency 2.
-    Public USER_CHANNEL_FREQUENCY_3           ' User channel is frequency 3.
-    Public USER_CHANNEL_FREQUENCY_4           ' User channel is frequency 4.
-    Public USER_CHANNEL_MAP              ' User channel is map.
-    Public USER_CHANNEL_BARO              ' User channel is baro.
-    Public USER_CHANNEL_RPM              ' User channel is rpm.
+    Public Const USER_CHANNEL_TPS As Byte = 1              ' User channel is TPS.
+    Public Const USER_CHANNEL_IAC_POSITION As Byte = 2              ' User channel is IAC position.
+    Public Const USER_CHANNEL_ANALOG_1 As Byte = 3              ' User channel is analog 1.
+    Public Const USER_CHANNEL_ANALOG_2 As Byte = 4              ' User channel is analog 2.
+    Public Const USER_CHANNEL_ANALOG_3 As Byte = 5              ' User channel is analog 3.
+    Public Const USER_CHANNEL_ANALOG_4 As Byte = 6              ' User channel is analog 4.
+    Public Const USER_CHANNEL_ANALOG_5 As Byte = 7              ' User channel is analog 5.
+    Public Const USER_CHANNEL_ANALOG_6 As Byte = 8              ' User channel is analog 6.
+    Public Const USER_CHANNEL_ANALOG_7 As Byte = 9              ' User channel is analog 7.
+    Public Const USER_CHANNEL_ANALOG_8 As Byte = 10              ' User channel is analog 8.
+    Public Const USER_CHANNEL_USER_TEMP_1 As Byte = 11           ' User channel is user temp 1.
+    Public Const USER_CHANNEL_USER_TEMP_2 As Byte = 12           ' User channel is user temp 2.
+    Public Const USER_CHANNEL_PWM_DUTY_1 As Byte = 13            ' User channel is PWM duty 1.
+    Public Const USER_CHANNEL_PWM_DUTY_2 As Byte = 14            ' User channel is PWM duty 2.
+    Public Const USER_CHANNEL_PWM_DUTY_3 As Byte = 15            ' User channel is PWM duty 3.
+    Public Const USER_CHANNEL_PWM_DUTY_4 As Byte = 16            ' User channel is PWM duty 4.
+    Public Const USER_CHANNEL_PWM_DUTY_5 As Byte = 17            ' User channel is PWM duty 5.
+    Public Const USER_CHANNEL_PWM_DUTY_6 As Byte = 18            ' User channel is PWM duty 6.
+    Public Const USER_CHANNEL_PWM_DUTY_7 As Byte = 19            ' User channel is PWM duty 7.
+    Public Const USER_CHANNEL_PWM_DUTY_8 As Byte = 20            ' User channel is PWM duty 8.
+    Public Const USER_CHANNEL_FREQUENCY_1 As Byte = 21           ' User channel is frequency 1.
+    Public Const USER_CHANNEL_FREQUENCY_2 As Byte = 22           ' User channel is frequency 2.
+    Public Const USER_CHANNEL_FREQUENCY_3 As Byte = 23           ' User channel is frequency 3.
+    Public Const USER_CHANNEL_FREQUENCY_4 As Byte = 24           ' User channel is frequency 4.
+    Public Const USER_CHANNEL_MAP As Byte = 25              ' User channel is map.
+    Public Const USER_CHANNEL_BARO As Byte = 26              ' User channel is baro.
+    Public Const USER_CHANNEL_RPM As Byte = 27              ' User channel is rpm.
 
     ' Constants for information light types.
     Public Const INFO_LIGHT_INJECTOR_OC As Integer = 0      ' Information light for injector open circuit.
@@ -1178,30 +1178,30 @@ Partial Module frmGlobal
     ' Launch Control Parameters
     Public LC_STATE_ARMED
     ''' <summary>
-    ''' Launch control names are untyped. LC_STATE_, LC_CHANNEL_ and LC_TYPE_ are three separate
-    ''' sets that only share a prefix.
+    ''' LC_STATE_ and LC_TYPE_ names are untyped; LC_CHANNEL_ codes are Const. The three are
+    ''' separate sets that only share a prefix.
     ''' </summary>
     Public LC_STATE_START
     Public LC_STATE_RUNNING
-    Public LC_CHANNEL_DIGITAL_INPUT_1 
-    Public LC_CHANNEL_DIGITAL_INPUT_2
-    Public LC_CHANNEL_DIGITAL_INPUT_3
-    Public LC_CHANNEL_DIGITAL_INPUT_4
-    Public LC_CHANNEL_DIGITAL_INPUT_5
-    Public LC_CHANNEL_DIGITAL_INPUT_6
-    Public LC_CHANNEL_DIGITAL_INPUT_7
-    Public LC_CHANNEL_ANALOG_1 
-    Public LC_CHANNEL_ANALOG_2 
-    Public LC_CHANNEL_ANALOG_3 
-    Public LC_CHANNEL_ANALOG_4 
-    Public LC_CHANNEL_ANALOG_5 
-    Public LC_CHANNEL_ANALOG_6 
-    Public LC_CHANNEL_ANALOG_7 
-    Public LC_CHANNEL_ANALOG_8 
-    Public LC_CHANNEL_TPS
-    Public LC_CHANNEL_MAP 
-    Public LC_CHANNEL_MAF 
-    Public LC_CHANNEL_RPM 
+    Public Const LC_CHANNEL_DIGITAL_INPUT_1 As Byte = 0
+    Public Const LC_CHANNEL_DIGITAL_INPUT_2 As Byte = 1
+    Public Const LC_CHANNEL_DIGITAL_INPUT_3 As Byte = 2
+    Public Const LC_CHANNEL_DIGITAL_INPUT_4 As Byte = 3
+    Public Const LC_CHANNEL_DIGITAL_INPUT_5 As Byte = 4
+    Public Const LC_CHANNEL_DIGITAL_INPUT_6 As Byte = 5
+    Public Const LC_CHANNEL_DIGITAL_INPUT_7 As Byte = 6
+    Public Const LC_CHANNEL_ANALOG_1 As Byte = 7
+    Public Const LC_CHANNEL_ANALOG_2 As Byte = 8
+    Public Const LC_CHANNEL_ANALOG_3 As Byte = 9
+    Public Const LC_CHANNEL_ANALOG_4 As Byte = 10
+    Public Const LC_CHANNEL_ANALOG_5 As Byte = 11
+    Public Const LC_CHANNEL_ANALOG_6 As Byte = 12
+    Public Const LC_CHANNEL_ANALOG_7 As Byte = 13
+    Public Const LC_CHANNEL_ANALOG_8 As Byte = 14
+    Public Const LC_CHANNEL_TPS As Byte = 15
+    Public Const LC_CHANNEL_MAP As Byte = 16
+    Public Const LC_CHANNEL_MAF As Byte = 17
+    Public Const LC_CHANNEL_RPM As Byte = 18
     Public lcChannelArray() As String
     Public LC_TYPE_IGNITION
     Public LC_TYPE_FUEL
@@ -1212,56 +1212,56 @@ Partial Module frmGlobal
     Public AL_STATE_ARMED
     Public AL_STATE_START
     Public AL_STATE_RUNNING
-    Public AL_TEMP_NOT_USED
-    Public AL_TEMP_TYPE_WATER
-    Public AL_TEMP_TYPE_AIR
-    Public AL_TEMP_TYPE_USER_1
-    Public AL_TEMP_TYPE_USER_2
+    Public Const AL_TEMP_NOT_USED As Byte = 0
+    Public Const AL_TEMP_TYPE_WATER As Byte = 1
+    Public Const AL_TEMP_TYPE_AIR As Byte = 2
+    Public Const AL_TEMP_TYPE_USER_1 As Byte = 3
+    Public Const AL_TEMP_TYPE_USER_2 As Byte = 4
     Public alTempTypeArray() As String
 
     ' Traction Control
     Public tcFrequencyTypeArray() As String
-    Public TC_CHANNEL_OFF
-    Public TC_CHANNEL_1 
-    Public TC_CHANNEL_2 
-    Public TC_CHANNEL_3
-    Public TC_CHANNEL_4 
+    Public Const TC_CHANNEL_OFF As Byte = 0
+    Public Const TC_CHANNEL_1 As Byte = 1
+    Public Const TC_CHANNEL_2 As Byte = 2
+    Public Const TC_CHANNEL_3 As Byte = 3
+    Public Const TC_CHANNEL_4 As Byte = 4
     Public tcTypeArray() As String
-    Public TC_TYPE_RATE
-    Public TC_TYPE_SLIP
+    Public Const TC_TYPE_RATE As Byte = 0
+    Public Const TC_TYPE_SLIP As Byte = 1
     Public TC_STATE_ARMED
     Public tcDesiredTypeArray() As String
-    Public TC_DESIRED_TYPE_RPM
-    Public TC_DESIRED_TYPE_TPS
-    Public TC_DESIRED_TYPE_MAP
-    Public TC_DESIRED_TYPE_DRIVEN_WHEEL
-    Public TC_DESIRED_TYPE_NON_DRIVEN_WHEEL
-    Public TC_DESIRED_TYPE_ANALOG_1
-    Public TC_DESIRED_TYPE_ANALOG_2
-    Public TC_DESIRED_TYPE_ANALOG_3
-    Public TC_DESIRED_TYPE_ANALOG_4
-    Public TC_DESIRED_TYPE_ANALOG_5
-    Public TC_DESIRED_TYPE_ANALOG_6
-    Public TC_DESIRED_TYPE_ANALOG_7
-    Public TC_DESIRED_TYPE_ANALOG_8
+    Public Const TC_DESIRED_TYPE_RPM As Byte = 0
+    Public Const TC_DESIRED_TYPE_TPS As Byte = 1
+    Public Const TC_DESIRED_TYPE_MAP As Byte = 2
+    Public Const TC_DESIRED_TYPE_DRIVEN_WHEEL As Byte = 3
+    Public Const TC_DESIRED_TYPE_NON_DRIVEN_WHEEL As Byte = 4
+    Public Const TC_DESIRED_TYPE_ANALOG_1 As Byte = 5
+    Public Const TC_DESIRED_TYPE_ANALOG_2 As Byte = 6
+    Public Const TC_DESIRED_TYPE_ANALOG_3 As Byte = 7
+    Public Const TC_DESIRED_TYPE_ANALOG_4 As Byte = 8
+    Public Const TC_DESIRED_TYPE_ANALOG_5 As Byte = 9
+    Public Const TC_DESIRED_TYPE_ANALOG_6 As Byte = 10
+    Public Const TC_DESIRED_TYPE_ANALOG_7 As Byte = 11
+    Public Const TC_DESIRED_TYPE_ANALOG_8 As Byte = 12
 
 
     ' Speed Limiter Parameters
-    Public SL_CHANNEL_DIGITAL_INPUT_1 
-    Public SL_CHANNEL_DIGITAL_INPUT_2 
-    Public SL_CHANNEL_DIGITAL_INPUT_3 
-    Public SL_CHANNEL_DIGITAL_INPUT_4 
-    Public SL_CHANNEL_DIGITAL_INPUT_5 
-    Public SL_CHANNEL_DIGITAL_INPUT_6 
-    Public SL_CHANNEL_DIGITAL_INPUT_7 
-    Public SL_CHANNEL_ANALOG_1 
-    Public SL_CHANNEL_ANALOG_2 
-    Public SL_CHANNEL_ANALOG_3 
-    Public SL_CHANNEL_ANALOG_4 
-    Public SL_CHANNEL_ANALOG_5 
-    Public SL_CHANNEL_ANALOG_6 
-    Public SL_CHANNEL_ANALOG_7 
-    Public SL_CHANNEL_ANALOG_8 
+    Public Const SL_CHANNEL_DIGITAL_INPUT_1 As Byte = 0
+    Public Const SL_CHANNEL_DIGITAL_INPUT_2 As Byte = 1
+    Public Const SL_CHANNEL_DIGITAL_INPUT_3 As Byte = 2
+    Public Const SL_CHANNEL_DIGITAL_INPUT_4 As Byte = 3
+    Public Const SL_CHANNEL_DIGITAL_INPUT_5 As Byte = 4
+    Public Const SL_CHANNEL_DIGITAL_INPUT_6 As Byte = 5
+    Public Const SL_CHANNEL_DIGITAL_INPUT_7 As Byte = 6
+    Public Const SL_CHANNEL_ANALOG_1 As Byte = 7
+    Public Const SL_CHANNEL_ANALOG_2 As Byte = 8
+    Public Const SL_CHANNEL_ANALOG_3 As Byte = 9
+    Public Const SL_CHANNEL_ANALOG_4 As Byte = 10
+    Public Const SL_CHANNEL_ANALOG_5 As Byte = 11
+    Public Const SL_CHANNEL_ANALOG_6 As Byte = 12
+    Public Const SL_CHANNEL_ANALOG_7 As Byte = 13
+    Public Const SL_CHANNEL_ANALOG_8 As Byte = 14
     Public slChannelArray() As String
     Public SL_TYPE_IGNITION
     Public SL_TYPE_FUEL
@@ -1270,17 +1270,17 @@ Partial Module frmGlobal
     Public SL_TYPE_IGNITION_CUT_FUEL
     Public slTypeArray() As String
     Public slFrequencyTypeArray() As String
-    Public SL_CHANNEL_NOT_DEFINED
-    Public SL_CHANNEL_1 
-    Public SL_CHANNEL_2 
-    Public SL_CHANNEL_3
-    Public SL_CHANNEL_4
+    Public Const SL_CHANNEL_NOT_DEFINED As Byte = 0
+    Public Const SL_CHANNEL_1 As Byte = 1
+    Public Const SL_CHANNEL_2 As Byte = 2
+    Public Const SL_CHANNEL_3 As Byte = 3
+    Public Const SL_CHANNEL_4 As Byte = 4
 
     ' ETC Parameters
     Public etcSensorTypeArray() As String
-    Public ETC_SENSOR_TYPE_NOT_DEFINED
-    Public ETC_SENSOR_TYPE_ANALOG
-    Public ETC_SENSOR_TYPE_PWM
+    Public Const ETC_SENSOR_TYPE_NOT_DEFINED As Byte = 0
+    Public Const ETC_SENSOR_TYPE_ANALOG As Byte = 1
+    Public Const ETC_SENSOR_TYPE_PWM As Byte = 2
 
     Public etcPriSecTypeArray() As String
     Public ETC_PRI_SEC_CHANNEL_NOT_DEFINED
@@ -1293,11 +1293,11 @@ Partial Module frmGlobal
     Public ETC_PRI_SEC_CHANNEL_7
 
     ' CE Parameters
-    Public CAN_BUS_RATE_OFF
-    Public CAN_BUS_RATE_125_K
-    Public CAN_BUS_RATE_250_K
-    Public CAN_BUS_RATE_500_K
-    Public CAN_BUS_RATE_1000_K
+    Public Const CAN_BUS_RATE_OFF As Byte = 0
+    Public Const CAN_BUS_RATE_125_K As Byte = 1
+    Public Const CAN_BUS_RATE_250_K As Byte = 2
+    Public Const CAN_BUS_RATE_500_K As Byte = 3
+    Public Const CAN_BUS_RATE_1000_K As Byte = 4
     Public canBusRateArray() As String
 
     Public canBusChannelArray() As String
@@ -1317,8 +1317,8 @@ Partial Module frmGlobal
 
     ' ETC mode for IAC like systems.
     Public etcModeArray() As String
-    Public ETC_MODE_MANUAL
-    Public ETC_MODE_CLOSED_LOOP
+    Public Const ETC_MODE_MANUAL As Byte = 0
+    Public Const ETC_MODE_CLOSED_LOOP As Byte = 1
 
     ' Selected load list for VVC
     Public vvcLoadTypeArray() As String
@@ -1329,35 +1329,35 @@ Partial Module frmGlobal
     Public Const VVC_LOAD_TYPE_MAP As Integer = 1
 
     ' Cylinder Compensation Fuel and Ignition Types
-    Public CYLINDER_COMP_FUEL_TYPE_RPM
-    Public CYLINDER_COMP_FUEL_TYPE_TPS
-    Public CYLINDER_COMP_FUEL_TYPE_MAP
+    Public Const CYLINDER_COMP_FUEL_TYPE_RPM As Byte = 0
+    Public Const CYLINDER_COMP_FUEL_TYPE_TPS As Byte = 1
+    Public Const CYLINDER_COMP_FUEL_TYPE_MAP As Byte = 2
     Public cylinderCompFuelTypeArray() As String
-    Public CYLINDER_COMP_IGNITION_TYPE_RPM
-    Public CYLINDER_COMP_IGNITION_TYPE_TPS
-    Public CYLINDER_COMP_IGNITION_TYPE_MAP
+    Public Const CYLINDER_COMP_IGNITION_TYPE_RPM As Byte = 0
+    Public Const CYLINDER_COMP_IGNITION_TYPE_TPS As Byte = 1
+    Public Const CYLINDER_COMP_IGNITION_TYPE_MAP As Byte = 2
     Public cylinderCompIgnitionTypeArray() As String
 
     ' Conditions for starting a data acquisition.
     Public dataAcqStartConditionArray() As String
-    Public DATA_ACQ_START_CONDITION_NOTHING
-    Public DATA_ACQ_START_CONDITION_RPM
-    Public DATA_ACQ_START_CONDITION_TPS
-    Public DATA_ACQ_START_CONDITION_MAP
-    Public DATA_ACQ_START_CONDITION_AIR
-    Public DATA_ACQ_START_CONDITION_WATER
-    Public DATA_ACQ_START_CONDITION_ANALOG_1
-    Public DATA_ACQ_START_CONDITION_ANALOG_2
-    Public DATA_ACQ_START_CONDITION_ANALOG_3
-    Public DATA_ACQ_START_CONDITION_ANALOG_4
-    Public DATA_ACQ_START_CONDITION_ANALOG_5
-    Public DATA_ACQ_START_CONDITION_ANALOG_6
-    Public DATA_ACQ_START_CONDITION_ANALOG_7
-    Public DATA_ACQ_START_CONDITION_ANALOG_8
-    Public DATA_ACQ_START_CONDITION_FREQ_1
-    Public DATA_ACQ_START_CONDITION_FREQ_2
-    Public DATA_ACQ_START_CONDITION_FREQ_3
-    Public DATA_ACQ_START_CONDITION_FREQ_4
+    Public Const DATA_ACQ_START_CONDITION_NOTHING As Byte = 0
+    Public Const DATA_ACQ_START_CONDITION_RPM As Byte = 1
+    Public Const DATA_ACQ_START_CONDITION_TPS As Byte = 2
+    Public Const DATA_ACQ_START_CONDITION_MAP As Byte = 3
+    Public Const DATA_ACQ_START_CONDITION_AIR As Byte = 4
+    Public Const DATA_ACQ_START_CONDITION_WATER As Byte = 5
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_1 As Byte = 6
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_2 As Byte = 7
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_3 As Byte = 8
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_4 As Byte = 9
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_5 As Byte = 10
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_6 As Byte = 11
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_7 As Byte = 12
+    Public Const DATA_ACQ_START_CONDITION_ANALOG_8 As Byte = 13
+    Public Const DATA_ACQ_START_CONDITION_FREQ_1 As Byte = 14
+    Public Const DATA_ACQ_START_CONDITION_FREQ_2 As Byte = 15
+    Public Const DATA_ACQ_START_CONDITION_FREQ_3 As Byte = 16
+    Public Const DATA_ACQ_START_CONDITION_FREQ_4 As Byte = 17
 
     ' Ethernet time out array used for configuring UDP timeout for P1 network communication.
     Public ethernetTimeOutArray() As String
@@ -2235,12 +2235,12 @@ Partial Module frmGlobal
     Public desiredLambdaGradient As myGradientStruct
 
     ' Flags for the reformatting the fuel and ignition tables.
-    Public GRADIENT_TYPE_MAGNITUDE            ' Gradient geager type on the u/d graph.
+    Public Const GRADIENT_TYPE_MAGNITUDE As Byte = 0            ' Gradient geager type on the u/d graph.
 
     ' Tracer types used for drawing the tables
-    Public TRACER_TYPE_REAL_TIME
-    Public TRACER_TYPE_AFR
-    Public TRACER_TYPE_DRIVE_2_TUNE
+    Public Const TRACER_TYPE_REAL_TIME As Byte = 0
+    Public Const TRACER_TYPE_AFR As Byte = 1
+    Public Const TRACER_TYPE_DRIVE_2_TUNE As Byte = 2
 
     ' Global variable for the configuration error string.
     Public configErrorString As String

@@ -369,8 +369,9 @@ Partial Public Class frmMain
         digitalInputTypeArray = blankList(18)
         digitalInputTypeArray_IGN = blankList(18)
         digitalOutputTypeArray = blankList(49)
-        userInputTypeArray = blankList(2)
-        userInputChannelArray = blankList(26)
+        userInputTypeArray = {"Modify Fuel", "Modify Ignition", "Cut Ignition Percent"}
+        userInputChannelArray = {"None", "TPS", "IAC Position"}.Concat(numbered("Analog ", 8)).Concat(numbered("User Temp ", 2)).Concat(numbered("PWM Duty ", 8)) _
+                                .Concat(numbered("Frequency ", 4)).Concat({"MAP", "Baro", "RPM"}).ToArray()
         uavFuelResetArray = blankList(0)
         uavTempArray = {"Not Defined"}
 
@@ -389,34 +390,34 @@ Partial Public Class frmMain
         iacStepRateArray = blankList(4)
         iacDisableChannelArray = blankList(19)
         iacRangeExtenderArray = blankList(2)
-        IacBumpInputArray = blankList(15)
-        IacBumpOutputArray = blankList(10)
-        startingTempTypeArray = blankList(9)
-        accelTempTypeArray = blankList(9)
-        accelTypeArray = blankList(1)
-        lambdaTempTypeArray = blankList(10)
-        OilInjectionOutputArray = blankList(10)
-        speedoOutputArray = blankList(10)
-        speedoFrequencyTypeArray = blankList(4)
+        IacBumpInputArray = {"None"}.Concat(numbered("Digital Input ", 7)).Concat(numbered("Analog ", 8)).ToArray()
+        IacBumpOutputArray = numbered("Digital Output ", 10).Concat({"None"}).ToArray()
+        startingTempTypeArray = {"Water", "Air"}.Concat(numbered("User ", 8)).ToArray()
+        accelTempTypeArray = startingTempTypeArray
+        accelTypeArray = {"TPS", "MAP"}
+        lambdaTempTypeArray = {"None"}.Concat(startingTempTypeArray).ToArray()
+        OilInjectionOutputArray = IacBumpOutputArray
+        speedoOutputArray = IacBumpOutputArray
+        speedoFrequencyTypeArray = {"Off"}.Concat(numbered("Frequency ", 4)).ToArray()
         knockAnalogChannelArray = {"Not Used"}.Concat(numbered("Analog ", 8)).ToArray()
         knockDigitalChannelArray = numbered("Digital Input ", 10)
         knockGainArray = blankList(0)
         knockFreqArray = blankList(0)
-        lcChannelArray = blankList(18)
+        slChannelArray = numbered("Digital Input ", 7).Concat(numbered("Analog ", 8)).ToArray()
+        lcChannelArray = slChannelArray.Concat({"TPS", "MAP", "MAF", "RPM"}).ToArray()
         lcTypeArray = blankList(2)
-        alTempTypeArray = blankList(4)
-        tcFrequencyTypeArray = blankList(4)
-        tcTypeArray = blankList(1)
-        tcDesiredTypeArray = blankList(12)
-        slChannelArray = blankList(14)
+        alTempTypeArray = {"Not Used", "Water", "Air", "User 1", "User 2"}
+        tcFrequencyTypeArray = speedoFrequencyTypeArray
+        tcTypeArray = {"Rate", "Slip"}
+        tcDesiredTypeArray = {"RPM", "TPS", "MAP", "Driven Wheel", "Non Driven Wheel"}.Concat(numbered("Analog ", 8)).ToArray()
         slTypeArray = blankList(4)
-        slFrequencyTypeArray = blankList(4)
-        etcSensorTypeArray = blankList(2)
-        canBusRateArray = blankList(4)
+        slFrequencyTypeArray = {"Not Defined"}.Concat(numbered("Frequency ", 4)).ToArray()
+        etcSensorTypeArray = {"Not Defined", "Analog", "PWM"}
+        canBusRateArray = {"Off", "125 K", "250 K", "500 K", "1000 K"}
         vvcLoadTypeArray = {"TPS", "MAP"}
-        cylinderCompFuelTypeArray = blankList(2)
-        cylinderCompIgnitionTypeArray = blankList(2)
-        dataAcqStartConditionArray = blankList(17)
+        cylinderCompFuelTypeArray = {"RPM", "TPS", "MAP"}
+        cylinderCompIgnitionTypeArray = cylinderCompFuelTypeArray
+        dataAcqStartConditionArray = {"Nothing", "RPM", "TPS", "MAP", "Air", "Water"}.Concat(numbered("Analog ", 8)).Concat(numbered("Frequency ", 4)).ToArray()
     End Sub
 
     ''' <summary>
