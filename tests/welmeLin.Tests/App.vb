@@ -65,6 +65,8 @@ Public Module App
     ''' <summary>Closes frmMain as a user would and waits until the program has ended.</summary>
     Public Sub [Stop]()
         If uiThread Is Nothing Then Return
+        ' Polling stops first, so no lost-connection question meets the close.
+        If Not MainForm.IsDisposed Then Ui(Sub() Main.Timer1.Enabled = False)
         If Not MainForm.IsDisposed Then MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
         Assert.True(uiThread.Join(60000), "the program did not end")
         answerTimer.Dispose()
@@ -113,7 +115,8 @@ Public Module App
 
     Private Sub AnswerOpenDialogs()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f.Visible OrElse Not f.Modal Then Continue For
+            ' Mono's MessageBox form (MsgBox) is answered like the modal dialogs.
+            If Not f.Visible OrElse Not (f.Modal OrElse f.GetType().Name = "MessageBoxForm") Then Continue For
             Dim box = TryCast(f, welmeLin.frmMsg)
             If box IsNot Nothing Then
                 Messages.Add(box.myMessageString)
