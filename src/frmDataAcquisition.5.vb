@@ -41,6 +41,20 @@ Partial Public Class frmDataAcquisition
         frmMain.BringToFront()
     End Sub
 
+    ' Get Directory, Manual Start, Erase Files and Bulk Erase each send their command to the unit.
+    Private Sub GetDirectoryButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GetDirectoryButton.Click
+        frmEthernet.ReadDataAcqDirectory()
+    End Sub
+    Private Sub StartButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles StartButton.Click
+        frmEthernet.DataAcqStartStop()
+    End Sub
+    Private Sub eraseButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles eraseButton.Click
+        frmEthernet.DataAcqErase()
+    End Sub
+    Private Sub BulkButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BulkButton.Click
+        frmEthernet.DataAcqBulkErase()
+    End Sub
+
     Private Sub FileLengthButtonCheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Only button 8 lets the user type a file length.
         If fileLengthButton(8).Checked Then

@@ -164,7 +164,8 @@ Public Class frmStatus
         flag = (realTimeData.systemStatus1 And SYSTEM_STATUS_FUEL_CLIP_BIT) <> 0
         addRow(row, "Fuel Array Clipped", If(flag, "Yes", "No"), flag)
         flag = (realTimeData.systemStatus1 And SYSTEM_STATUS_BOOT_BIT) <> 0
-        addRow(row, "Boot Mode", If(flag, "Yes", "No"), flag)
+        ' A clear bit is the reboot frmMain's polling reports; a running unit keeps it set.
+        addRow(row, "Reboot", If(flag, "No", "Detected"), Not flag)
 
         ' The co-processor bits mean nothing on a single processor unit.
         If singleProcessorFlag = False Then

@@ -19,8 +19,10 @@ Public Class StandIn
     Public ReadOnly Requests As New Collections.Concurrent.ConcurrentQueue(Of Byte())
 
     Private Shared ReadOnly Mac As Byte() = {&H2, &H45, 0, 0, 0, 1}
-    ' 256 pages of 256 bytes, 16 bytes a sample, 10 samples a second.
+    ' 256 pages of 256 bytes, 21 samples of 12 bytes a page, 10 samples a second.
     Private Const LogMax As Integer = 65536
+    ' Save-list byte 0 of the log: rpm, air and water temperature, TPS, MAP (real-time bytes 4-13).
+    Private Const LogChannels As Byte = &H5D
 
     ''' <summary>
     ''' Reads answered from kept writes: "CMD LENGTH rx-rx=SOURCE:p ...". The reply is LENGTH bytes
@@ -225,18 +227,14 @@ Public Class StandIn
                 rx = Reply(rq, 560)
                 Put16(rx, 4, 1152)
                 Array.Copy(capture, rq(6) * 512, rx, 6, 512)
-            Case &HA0   ' data-acquisition directory: word 0 = pages of log 0, the only log
+            Case &HA0   ' data-acquisition directory: word n = first page of log n; log 0, the only one, starts at 0
                 rx = Reply(rq, 306)
-                Put16(rx, 4, Pages())
-            Case &HA6   ' data-acquisition header of log rq(6): pages, samples, bytes a sample, ms a sample
+            Case &HA6   ' data-acquisition header section rq(6) of 4: its marker; section 0 has log 0 and its save list
                 rx = Reply(rq, 264)
-                If rq(6) = 0 Then
-                    Put16(rx, 4, Pages())
-                    Put16(rx, 6, log.Count \ 16)
-                    Put16(rx, 8, 16)
-                    Put16(rx, 10, 100)
-                End If
-            Case &HA1   ' data-acquisition page (bytes 6-7) * 16 + byte 9: samples of real-time bytes 4-19
+                rx(4) = CByte(&HAA + &H11 * rq(6))
+                rx(5) = CByte(&H55 + &H11 * rq(6))
+                If rq(6) = 0 Then rx(7) = LogChannels
+            Case &HA1   ' data-acquisition page (bytes 6-7) * 16 + byte 9
                 rx = Reply(rq, 264)
                 Dim first As Integer = ((rq(6) * 256 + rq(7)) * 16 + rq(9)) * 256
                 For i As Integer = 0 To 255
@@ -373,17 +371,22 @@ Public Class StandIn
             rx(at + 3) = rpm + 1
         Next
         Put16(rx, 126, CInt(t * 10) And &HFFFF)     ' time counter
-        Put16(rx, 506, Pages())                     ' data-acquisition sector
+        Dim page As Integer = Math.Max(Pages() - 1, 0)  ' data-acquisition page being written: sub-sector, sub-sub-sector
+        Put16(rx, 506, page \ 16)
+        rx(508) = CByte(page Mod 16)
     End Sub
 
     ''' <summary>
-    ''' Appends to the log the samples (real-time bytes 4-19, every 100 ms) due up to now.
+    ''' Appends to the log the samples due up to now, every 100 ms: the time counter (800 a second)
+    ''' and real-time bytes 4-13. A page ends with 4 erased bytes after its 21 samples.
     ''' </summary>
     Private Sub Record(ByVal now As Double)
         Dim sample(599) As Byte
         Do While logging AndAlso logTime <= now AndAlso log.Count < LogMax
             Fill(sample, logTime)
-            For i As Integer = 4 To 19
+            If log.Count Mod 256 = 252 Then log.AddRange({&HFF, &HFF, &HFF, &HFF})
+            Put16(sample, 2, CInt(logTime * 800) And &HFFFF)
+            For i As Integer = 2 To 13
                 log.Add(sample(i))
             Next
             logTime += 0.1
