@@ -84,11 +84,12 @@ Public Module App
 
     ''' <summary>Runs code on the UI thread and returns its result.</summary>
     Public Function Ui(Of T)(ByVal work As Func(Of T)) As T
+        If Not pump.InvokeRequired Then Return work()
         Return CType(Wait(pump.BeginInvoke(work)), T)
     End Function
 
     Public Sub Ui(ByVal work As Action)
-        Wait(pump.BeginInvoke(work))
+        If Not pump.InvokeRequired Then work() Else Wait(pump.BeginInvoke(work))
     End Sub
 
     ''' <summary>The result of work sent to the UI thread; a stuck program fails the test instead of hanging it.</summary>
