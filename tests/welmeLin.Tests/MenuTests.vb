@@ -45,7 +45,12 @@ Public Class MenuTests
                                   Return {.fuel.raw.Clone(), .rpmArray.Clone(), .loadArray.Clone()}
                               End With
                           End Function)
-        App.OnDialog = Answer(Of Form)(Sub(f) AnswerFileDialog(f, file))
+        ' The file dialogs are answered again until they close: one may be shown before its boxes are ready.
+        App.OnDialog = Function(f)
+                           If f.AcceptButton Is Nothing OrElse Not f.Controls.OfType(Of ComboBox)().Any() Then Return False
+                           AnswerFileDialog(f, file)
+                           Return True
+                       End Function
         Try
             Ui(Sub() Main.ExportFuelMenu.PerformClick())
             Ui(Sub() Array.Clear(welmeLin.frmGlobal.arrayData.fuel.raw, 0, welmeLin.frmGlobal.arrayData.fuel.raw.Length))
