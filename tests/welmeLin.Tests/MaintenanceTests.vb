@@ -14,15 +14,6 @@ Public Module DialogAnswers
                    Return True
                End Function
     End Function
-
-    ''' <summary>
-    ''' Answers an open or save file dialog as a user would: types the path into its file name box
-    ''' and clicks its Open/Save button.
-    ''' </summary>
-    Public Sub AnswerFileDialog(ByVal f As Form, ByVal path As String)
-        f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-        DirectCast(f.AcceptButton, Button).PerformClick()
-    End Sub
 End Module
 
 Public Class MaintenanceTests
