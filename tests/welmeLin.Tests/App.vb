@@ -22,6 +22,9 @@ Public Module App
 
     Public Sub Start()
         If uiThread IsNot Nothing Then Return
+        ' The start's own search is declined unless a test answers it: with no stand-in there, the
+        ' refused request would leave an error on the program's socket for the next search.
+        If Answers.Count = 0 Then Answers.Enqueue(welmeLin.myMsgBoxAnswer.No)
         ' Every search goes to the stand-in's loopback address, never to the code's own addresses.
         welmeLin.My.MySettings.Default.EcuAddress = EcuAddress
         Dim ready As New Threading.ManualResetEvent(False)

@@ -7,9 +7,13 @@ Public Module Ecu
 
     ''' <summary>Starts a fresh stand-in (a new memory), replacing any running one.</summary>
     Public Sub Start()
+        ' The program's polling waits while the stand-in is swapped, so no request meets a closed port.
+        Dim polling = App.MainForm IsNot Nothing AndAlso Not App.MainForm.IsDisposed
+        If polling Then Ui(Sub() Main.Timer1.Enabled = False)
         If Stub IsNot Nothing Then Stub.Stop()
         Stub = New EcuStub.StandIn()
         Stub.Start(App.EcuAddress)
+        If polling Then Ui(Sub() Main.Timer1.Enabled = True)
     End Sub
 
     ''' <summary>Takes the stand-in off the network.</summary>
