@@ -43,16 +43,13 @@ Namespace My
             End Get
         End Property
         
-        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("")>  _
-        Public Property EcuAddress() As String
+        Public ReadOnly Property EcuAddress() As String
             Get
                 Return CType(Me("EcuAddress"),String)
             End Get
-            Set
-                Me("EcuAddress") = value
-            End Set
         End Property
     End Class
 End Namespace

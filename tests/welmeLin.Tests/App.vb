@@ -26,7 +26,7 @@ Public Module App
         ' refused request would leave an error on the program's socket for the next search.
         If Answers.Count = 0 Then Answers.Enqueue(welmeLin.myMsgBoxAnswer.No)
         ' Every search goes to the stand-in's loopback address, never to the code's own addresses.
-        welmeLin.My.MySettings.Default.EcuAddress = EcuAddress
+        welmeLin.My.MySettings.Default("EcuAddress") = EcuAddress
         Dim ready As New Threading.ManualResetEvent(False)
         uiThread = New Threading.Thread(
             Sub()
