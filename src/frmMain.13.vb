@@ -67,6 +67,20 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' Marks the selection of the table with focus in the button's colour (set by SetupMarkers).
+    ''' </summary>
+    Private Sub MarkerButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MarkerButton1.Click, MarkerButton2.Click, MarkerButton3.Click, MarkerButton4.Click
+        Select Case windowWithFocus
+            Case 1
+                frmFuelGrid.updateMarker(sender.BackColor)
+            Case 2
+                frmIgnitionGrid.updateMarker(sender.BackColor)
+            Case 19
+                frmDesiredLambdaGrid.updateMarker(sender.BackColor)
+        End Select
+    End Sub
+
+    ''' <summary>
     ''' Enables the add, multiply and smooth tools for the window with focus (see
     ''' addMultSmoothIndex; 0 = none). The amounts typed for the window that had focus are kept in
     ''' AddSubFactor and MultDivideFactor, and the new window's amounts are shown. The lambda/AFR
