@@ -452,7 +452,7 @@ Public Class frmAntiLagControl
     ''' writing, so reloading the stored values sends nothing.
     ''' </summary>
     Private Sub loadData()
-        If frmGlobal.engineData.lcEnable > 0 Then
+        If frmGlobal.engineData.alEnable > 0 Then
             myEnable.Checked = True
         Else
             myEnable.Checked = False
@@ -478,7 +478,7 @@ Public Class frmAntiLagControl
 
         alDeadBandText.Text = frmGlobal.engineData.alRevLimitRpmDeadBand.ToString("F0")
         alTypeCombo.SelectedIndex = frmGlobal.engineData.alType
-        alRpmText.Text = 5000
+        alRpmText.Text = frmGlobal.engineData.alRevLimitRpm.ToString("F0")
 
         ' rowNum is passed as the column index, because the grid indexer takes the column first.
         ' Each grid is one row of 8 columns, so lcTimeArray may have at most 8 elements, and the
@@ -732,7 +732,7 @@ Public Class frmAntiLagControl
             .myMinValue = 0
             .myMaxValue = 1000
             .myFormat = "F0"
-            .myValue = frmGlobal.engineData.lcRevLimitRpmDeadBand
+            .myValue = frmGlobal.engineData.alRevLimitRpmDeadBand
             .Text = .myValue.ToString(.myFormat)
             .TextAlign = HorizontalAlignment.Center
         End With
@@ -747,12 +747,13 @@ Public Class frmAntiLagControl
 
         alRpmText = New MyTextBox()
         alFrame.Controls.Add(alRpmText)
+        AddHandler alRpmText.LostFocus, AddressOf rpmTextLostFocus
         With alRpmText
             .Width = 150
             .myMinValue = 0
             .myMaxValue = 30000
             .myFormat = "F0"
-            .myValue = frmGlobal.engineData.lcRevLimitRpmDeadBand
+            .myValue = frmGlobal.engineData.alRevLimitRpm
             .Text = .myValue.ToString(.myFormat)
             .TextAlign = HorizontalAlignment.Center
         End With
@@ -800,7 +801,7 @@ Public Class frmAntiLagControl
     End Sub
 
     ''' <summary>
-    ''' Colours the grids from engineData.lcEnable and sets their column widths and sizes. moveForm
+    ''' Colours the grids from engineData.alEnable and sets their column widths and sizes. moveForm
     ''' sizes the frames from these values. It runs again on every enable change and builds new
     ''' fonts each time.
     ''' </summary>
@@ -810,7 +811,7 @@ Public Class frmAntiLagControl
             Dim foreColor As Color
             Dim backColor As Color
 
-            If frmGlobal.engineData.lcEnable > 0 Then
+            If frmGlobal.engineData.alEnable > 0 Then
                 ' Enabled: the load grid uses axis colours and the comp grids use grid colours.
                 ' Disabled: every grid gets DISABLE_COLOR.
                 If frameIndex = GRID_LOAD_AL Then
@@ -1186,7 +1187,7 @@ Public Class frmAntiLagControl
 
     ''' <summary>
     ''' Writes only outside setup and only on a real change. setupEnable always runs, but it colours
-    ''' from engineData.lcEnable, which is updated only when the write path runs.
+    ''' from engineData.alEnable, which is updated only when the write path runs.
     ''' </summary>
     Private Sub myEnableCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not setupFlag Then
@@ -1196,8 +1197,8 @@ Public Class frmAntiLagControl
             Else
                 myData = 0
             End If
-            If myData <> frmGlobal.engineData.lcEnable Then
-                frmGlobal.engineData.lcEnable = myData
+            If myData <> frmGlobal.engineData.alEnable Then
+                frmGlobal.engineData.alEnable = myData
                 frmEthernet.WriteLaunchControl()
             End If
         End If
@@ -1208,8 +1209,8 @@ Public Class frmAntiLagControl
         Dim newData As Byte
         If Not setupFlag Then
             newData = alTypeCombo.SelectedIndex
-            If frmGlobal.engineData.lcType <> newData Then
-                frmGlobal.engineData.lcType = newData
+            If frmGlobal.engineData.alType <> newData Then
+                frmGlobal.engineData.alType = newData
                 frmEthernet.WriteLaunchControl()
             End If
         End If
@@ -1221,13 +1222,25 @@ Public Class frmAntiLagControl
         Dim needToUpdateFlag As Boolean = False
         If Not setupFlag Then
             newData = Convert.ToInt16(alDeadBandText.SingleValue)
-            If frmGlobal.engineData.lcRevLimitRpmDeadBand <> newData Then
-                frmGlobal.engineData.lcRevLimitRpmDeadBand = newData
+            If frmGlobal.engineData.alRevLimitRpmDeadBand <> newData Then
+                frmGlobal.engineData.alRevLimitRpmDeadBand = newData
                 frmEthernet.WriteLaunchControl()
             End If
             loadData()
         End If
 
+    End Sub
+
+    Private Sub rpmTextLostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim newData As Int16
+        If Not setupFlag Then
+            newData = Convert.ToInt16(alRpmText.SingleValue)
+            If frmGlobal.engineData.alRevLimitRpm <> newData Then
+                frmGlobal.engineData.alRevLimitRpm = newData
+                frmEthernet.WriteLaunchControl()
+            End If
+            loadData()
+        End If
     End Sub
 
     ''' <summary>
