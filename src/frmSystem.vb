@@ -84,6 +84,7 @@ Public Class frmSystem
             Case BUTTON_SAVE
                 save()
             Case BUTTON_COPY ' Copy
+                myClipBoard()
         End Select
     End Sub
 #End Region
@@ -120,6 +121,7 @@ Public Class frmSystem
         disp("                   ")
         disp("ECU Mac Address   " & myMacAddress)
         disp("ECU IP Address    " & myIpAddress)
+        myIPHost = Net.Dns.GetHostEntry(Net.Dns.GetHostName())
         ' Writes one line per entry; an empty list writes nothing.
         For i As Integer = 0 To myIPHost.AddressList.Length - 1
             disp("Local IP Address  " & myIPHost.AddressList(i).ToString)
