@@ -46,6 +46,7 @@ Partial Public Class frmMain
         frmStatus1.BringToFront()
     End Sub
     Sub OpenDataAcquisitionChannel()
+        frmDataAcquisitionChannel.ShowDialog(Me)
     End Sub
     Sub OpenDataAcquisition()
         frmDataAcquisition.SetupWindow()
