@@ -34,8 +34,8 @@ Partial Module frmGlobal
 
         msgBoxTitle = "NWUAVmonitor"
         ' The image path is relative to the current working directory, and a missing file throws.
-        ' Help file names are set here and in case 2 only, so the other modes keep whatever values
-        ' were there before.
+        ' Help file names are set in every mode but 4, which keeps whatever values were there
+        ' before.
         frmMain.BackgroundImage = Image.FromFile("PRIVOTRO_background.jpg")
         HELP_FILE_NAME_PDF = "PRIVOTROManual.pdf"
         HELP_FILE_WIRE_DIAGRAM = "PRIVOTROWireDiagram.pdf"
@@ -60,6 +60,9 @@ Partial Module frmGlobal
         Else
           mainWindowLabel = "welmeLin by Example Engineering Co  (Version: " & versionString & "." & frmEthernet.padZeros(0, 2) & ")"
         End If
+        HELP_FILE_NAME_PDF = "welmeLinManual.pdf"
+        HELP_FILE_WIRE_DIAGRAM = "welmeLinWireDiagram.pdf"
+        HELP_FILE_NAME_CHM = "welmeLinMonitorHelp.chm"
     End Select
 
   End Sub

@@ -102,14 +102,14 @@ Partial Public Class frmMain
             ' failure shows a message instead of ending the tool.
             Process.Start(startUpDirectory & "\" & HELP_FILE_NAME_PDF)
         Catch ex As Exception
-            myMsgBox("Can't load Help File!" & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Ok)
+            myMsgBox("Can't load Help File!" & vbCrLf & startUpDirectory & "\" & HELP_FILE_NAME_PDF & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Ok)
         End Try
     End Sub
     Sub OpenBrowserWireDiagram()
         Try
             Process.Start(startUpDirectory & "\" & HELP_FILE_WIRE_DIAGRAM)
         Catch ex As Exception
-            myMsgBox("Can't load Wiring Diagram!" & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Ok)
+            myMsgBox("Can't load Wiring Diagram!" & vbCrLf & startUpDirectory & "\" & HELP_FILE_WIRE_DIAGRAM & vbCrLf & vbCrLf & ex.Message, myMsgBoxType.Ok)
         End Try
     End Sub
 
