@@ -268,9 +268,9 @@ Partial Module frmEthernet
     End Function
 
     ''' <summary>
-    ''' Sends one 14-byte flash block to the ETC.
+    ''' Sends one flash block of bytesLen bytes to the ETC.
     ''' </summary>
-    Public Function sendEtcWriteFlash(ByVal buffer() As Byte) As Boolean
+    Public Function sendEtcWriteFlash(ByVal buffer() As Byte, ByVal bytesLen As UShort) As Boolean
 
 
         Dim UDPPacket As UShort
@@ -285,9 +285,9 @@ Partial Module frmEthernet
             ' The data-changed flag is set before the send, so it is raised even if the ECU
             ' rejects the block.
             frmGlobal.dataChangedFlag = True
-            UDPPacket = 14
-            ' The upper bound of UDPPacket + 6 gives 21 bytes. The header takes 0 to 5, the 14
-            ' payload bytes take 6 to 19, and byte 20 stays 0.
+            UDPPacket = bytesLen
+            ' The upper bound of UDPPacket + 6 gives UDPPacket + 7 bytes. The header takes 0 to 5,
+            ' the payload follows, and the last byte stays 0.
             ReDim command_a(UDPPacket + 6)
 
             command_a(0) = Asc("P")
@@ -297,8 +297,8 @@ Partial Module frmEthernet
             command_a(4) = HighByteUI(UDPPacket)
             command_a(5) = LowByteUI(UDPPacket)
 
-            ' Only the first 14 bytes of buffer are sent. A shorter buffer throws here.
-            For i = 0 To 13
+            ' A buffer shorter than bytesLen throws here.
+            For i = 0 To UDPPacket - 1
                 command_a(6 + i) = buffer(i)
             Next
 

@@ -566,14 +566,14 @@ Public Class frmLoadOther
                     Application.DoEvents()
 
                     bytesLen = memLocationOffset
-                    Result = sendEtcWriteFlash(sendbuffer)
+                    Result = sendEtcWriteFlash(sendbuffer, bytesLen)
                     'wait 1 ms for flash write to complete
                     frmMain.Delay1(1)
 
                 Else
                     ' The record that ended the loop is still written, including one with code 0
                     ' or an unknown code.
-                    Result = sendEtcWriteFlash(sendbuffer)
+                    Result = sendEtcWriteFlash(sendbuffer, bytesLen)
                 End If
 
             End While

@@ -86,17 +86,17 @@ Public Class MaintenanceTests
     End Sub
 
     ''' <summary>
-    ''' File › Update ETC Firmware: the loader switches the ETC to its boot loader, erases and sets up
-    ''' the flash, and sends the file's records.
+    ''' Help › Update ETC Firmware: the loader switches the ETC to its boot loader, erases and sets up
+    ''' the flash, and sends each of the file's records whole, in its own length.
     ''' </summary>
     <Fact>
     Public Sub EtcFirmwareUpdateSendsTheFileToTheEtc()
-        ' "PE " and "ETC" headers; from byte 100 one record (address &H9000, 4 words, location
+        ' "PE " and "ETC" headers; from byte 100 one record (address &H9000, 8 words, location
         ' &HFD, sent as &H7F with address - &H4000), then an all-zero end record.
         Dim bytes(139) As Byte
         Text.Encoding.ASCII.GetBytes("PE ").CopyTo(bytes, 0)
         Text.Encoding.ASCII.GetBytes("ETC").CopyTo(bytes, 12)
-        Array.Copy(New Byte() {0, &H90, 4, 0, &HFD, 0, 1, 2, 3, 4, 5, 6, 7, 8}, 0, bytes, 100, 14)
+        Array.Copy(New Byte() {0, &H90, 8, 0, &HFD, 0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16}, 0, bytes, 100, 22)
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "welmeLin-etc.peb")
         IO.File.WriteAllBytes(file, bytes)
         Ecu.Start()
@@ -118,6 +118,7 @@ Public Class MaintenanceTests
         End Try
         Assert.Contains("ETC Found: BootloadMode", info)
         Assert.Contains("Success!!", info)
-        Assert.Equal(New Byte() {0, &H50, 4, 0, &H7F, 0, 1, 2, 3, 4, 5, 6, 7, 8}, Ecu.Sent(&HCA)(0).Skip(6).Take(14))
+        ' Length 22, the record, then the packet's spare zero byte.
+        Assert.Equal(New Byte() {0, 22, 0, &H50, 8, 0, &H7F, 0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16, 0}, Ecu.Sent(&HCA)(0).Skip(4))
     End Sub
 End Class
