@@ -1,0 +1,130 @@
+''' <summary>
+''' Parts of frmMain's toolbar and menus that issue 16 joined, run as frmMain joins them: the
+''' marker buttons, Anti-Lag Control, System Diagnostics, Channel Selection and the help items.
+''' </summary>
+Public Class JoinedPartsTests
+    ''' <summary>
+    ''' Marker #3 colours the selected cells of the focused fuel table and sends the markers; the
+    ''' program's own read of the stand-in's extra array gives the colour back.
+    ''' </summary>
+    <Fact>
+    Public Sub MarkerButtonMarksTheSelectionOfTheFocusedTable()
+        Online()
+        Dim writes = Ecu.Sent(&H17).Count
+        Dim colors = Ui(Function()
+                            Main.MenuFuel.PerformClick()
+                            Dim grid As DataGridView = Main.frmFuelGrid.Grid
+                            Main.frmFuelGrid.Activate()
+                            grid.ClearSelection()
+                            grid(3, 2).Selected = True
+                            Main.MarkerButton3.PerformClick()
+                            Dim shown = grid(3, 2).Style.BackColor
+                            welmeLin.frmGlobal.arrayData.fuel.backgroundColor(3, 2) = Color.Empty
+                            Assert.True(welmeLin.frmEthernet.ReadExtraArray())
+                            Return {shown, welmeLin.frmGlobal.arrayData.fuel.backgroundColor(3, 2)}
+                        End Function)
+        Assert.Equal({welmeLin.frmGlobal.FuelArrayMarkerColor(2), welmeLin.frmGlobal.FuelArrayMarkerColor(2)}, colors)
+        Assert.Equal(writes + 1, Ecu.Sent(&H17).Count)
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' Tuning › Anti-Lag Control: enable, dead band and rev limit are sent and read back as
+    ''' Anti-Lag's own, and Launch Control's stay as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub AntiLagSendsItsOwnEnableDeadBandAndRevLimit()
+        Online()
+        Dim writes = Ecu.Sent(&H59).Count
+        Dim launch = Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand})
+        Ui(Sub()
+               Main.menuAntiLagControl.PerformClick()
+               Dim form = Forms.frmAntiLagControl
+               Field(Of CheckBox)(form, "myEnable").Checked = True
+               TypeInto(Field(Of welmeLin.MyTextBox)(form, "alDeadBandText"), "150")
+               TypeInto(Field(Of welmeLin.MyTextBox)(form, "alRpmText"), "6500")
+               form.Close()
+           End Sub)
+        Assert.Equal(writes + 3, Ecu.Sent(&H59).Count)
+        Assert.Equal({1, 150, 6500, launch(0), launch(1)},
+                     Ui(Function()
+                            With welmeLin.frmGlobal.engineData
+                                .alEnable = 0
+                                .alRevLimitRpmDeadBand = 0
+                                .alRevLimitRpm = 0
+                                Assert.True(welmeLin.frmEthernet.ReadlaunchControl())
+                                Return {CInt(.alEnable), .alRevLimitRpmDeadBand, .alRevLimitRpm, .lcEnable, .lcRevLimitRpmDeadBand}
+                            End With
+                        End Function))
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' Help › System Diagnostics: Info lists the local addresses, and Copy puts the text on the
+    ''' clipboard.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemDiagnosticsListsLocalAddressesAndCopiesThem()
+        App.Start()
+        App.Errors.Clear()
+        App.Messages.Clear()
+        Dim texts = Ui(Function()
+                           Main.menuSystemInfo.PerformClick()
+                           Dim form = Forms.frmSystem
+                           Dim buttons = Find(Of Button)(form)
+                           buttons.First(Function(b) b.Text = "Info").PerformClick()
+                           buttons.First(Function(b) b.Text = "Copy to Clipboard").PerformClick()
+                           Dim shown = form.TextBox1.Text
+                           form.Close()
+                           Return {shown, Clipboard.GetText()}
+                       End Function)
+        Assert.Contains("Local IP Address  ", texts(0))
+        Assert.Equal(texts(0), texts(1))
+        Assert.Contains("Data copied to the clipboard", App.Messages)
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>Data Acquisition › Channel Selection opens the channel dialog with its list.</summary>
+    <Fact>
+    Public Sub ChannelSelectionMenuOpensTheChannelDialog()
+        Online()
+        Dim channels As Integer = 0
+        App.OnDialog = Answer(Of welmeLin.frmDataAcquisitionChannel)(
+            Sub(f)
+                channels = Find(Of CheckedListBox)(f)(0).Items.Count
+                f.Close()
+            End Sub)
+        Try
+            Ui(Sub() Main.menuDataAcqChannel.PerformClick())
+        Finally
+            App.OnDialog = Nothing
+        End Try
+        Assert.True(channels > 0, "no channel dialog")
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' Help › Manual - PDF File, Manual - Windows Help File and Wire Diagram: the documents are not
+    ''' in the repository, so each says which file it looked for (this machine has no program that
+    ''' opens files by type, so the start fails).
+    ''' </summary>
+    <Fact>
+    Public Sub HelpItemsNameTheFileTheyLookFor()
+        App.Start()
+        App.Messages.Clear()
+        Ui(Sub()
+               Main.menuHelpManual.PerformClick()
+               Main.menuHelpChm.PerformClick()
+               Main.menuWireDiagram.PerformClick()
+           End Sub)
+        Assert.Equal(3, App.Messages.Count)
+        Assert.Contains("welmeLinManual.pdf", App.Messages(0))
+        Assert.Contains("welmeLinMonitorHelp.chm", App.Messages(1))
+        Assert.Contains("welmeLinWireDiagram.pdf", App.Messages(2))
+    End Sub
+
+    ''' <summary>A private control of a form, by its field name.</summary>
+    Private Shared Function Field(Of T)(ByVal form As Form, ByVal name As String) As T
+        Return CType(form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), T)
+    End Function
+End Class
