@@ -14,6 +14,7 @@ Public Class frmTriggerDiagnostics
     Dim plotGridPen As New Pen(plotGridColor, 0.1)
     Dim windowNumber As Integer
     Dim setupFinishedFlag As Boolean
+    Dim hidingPlotsFlag As Boolean
     Dim zoomButton, unZoomButton, getButton, redrawButton, saveButton As Button, readButton, extractButton As Button
     Dim armButton As Button, armedCounter As Short
     Public capturePulseWidth As Byte
@@ -445,6 +446,7 @@ Public Class frmTriggerDiagnostics
         Dim reLoop As Boolean
         Dim columns As Integer
 
+        hidingPlotsFlag = True
         With Grid
             For row = 0 To .RowCount - 1
                 .Rows(row).Visible = True
@@ -527,6 +529,7 @@ Public Class frmTriggerDiagnostics
             menuHideInjectors.Visible = True
             menuHideInjectors1.Visible = True
         End If
+        hidingPlotsFlag = False
     End Sub
 
     '*******************************************************
@@ -2337,10 +2340,12 @@ Public Class frmTriggerDiagnostics
     End Sub
 
     ''' <summary>
-    ''' Row height changes raise this event, and it redraws once setupFinishedFlag is set.
+    ''' Row height changes raise this event, and it redraws once setupFinishedFlag is set. The
+    ''' heights hidePlots sets draw nothing: Mono raises the event again for a height it holds at
+    ''' its minimum, and the redraw would run hidePlots without end.
     ''' </summary>
     Private Sub Grid_RowHeightChanged(sender As Object, e As DataGridViewRowEventArgs) Handles Grid.RowHeightChanged
-        If setupFinishedFlag Then
+        If setupFinishedFlag And Not hidingPlotsFlag Then
             reDrawGraph()
         End If
     End Sub

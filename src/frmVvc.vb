@@ -985,8 +985,8 @@ Public Class frmVvc
         gridWithFocus = NO_GRID
     End Sub
     Private Sub vvcTabControl_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles vvcTabControl.SelectedIndexChanged
-
-        clearAllGrids()
+        ' Adding the first tab in SetupFrame raises this before the grids exist.
+        If setupFlag = False Then clearAllGrids()
     End Sub
     ''' <summary>
     ''' Stored load points mean different things for each load type. Changing the type therefore

@@ -209,7 +209,7 @@ Public Class StandIn
                 rx = Reply(rq, 20)
                 rx(9) = If(logging, 1, 0)
                 Mac.CopyTo(rx, 13)
-            Case &H78   ' stop trigger diagnostics: capture 1152 samples of a 36-1 wheel at the current rpm
+            Case &H79   ' start trigger diagnostics: capture 1152 samples of a 36-1 wheel at the current rpm
                 For k As Integer = 0 To 1151
                     Dim tooth As Integer = (k \ 2) Mod 36
                     capture(8 * k) = If(k Mod 2 = 0 AndAlso tooth <> 35, 1, 0)             ' crank
@@ -220,6 +220,7 @@ Public Class StandIn
                     capture(8 * k + 6) = rt(4)
                     capture(8 * k + 7) = rt(5)
                 Next
+            Case &H78   ' stop trigger diagnostics: sample ticks, event; the blocks are read before it
                 rx = Reply(rq, 50)
                 rx(8) = 99      ' sample ticks - 1 (100 us); wrap index 16-17 stays 0
                 rx(15) = 1
