@@ -11,8 +11,9 @@ Public Class frmCompare
     Private file2Data(16000) As Byte
 
     ''' <summary>
-    ''' index holds the offsets of differing bytes packed from slot 0, with 0 meaning an empty slot.
-    ''' key maps each file offset from 0 to 16000 to a KEY_ constant.
+    ''' index holds the offsets of differing bytes packed from slot 0, with 0 meaning an empty slot;
+    ''' compareFiles sizes it to the file. key maps each file offset from 0 to 16000 to a KEY_
+    ''' constant; offsets past it, the saved file's text trailer, take its last key, Skip.
     ''' </summary>
     Private index(16000) As Integer
     Private key(16000) As Byte
@@ -189,10 +190,8 @@ Public Class frmCompare
         Dim numDiff As Integer
 
         ' The index is cleared before every compare because checkKeys treats any positive entry as
-        ' a difference.
-        For x = 0 To UBound(index)
-            index(x) = 0
-        Next x
+        ' a difference. It has a slot for every offset of the file.
+        ReDim index(file1Len)
         identicalFlag = True
         numDiff = 0
 
@@ -246,7 +245,7 @@ Public Class frmCompare
             ' Zero marks an empty slot, so only positive entries are looked up. Offset 0 lies in a
             ' Skip range in buildKey.
             If index(i) > 0 Then
-                count = key(index(i))
+                count = key(Math.Min(index(i), UBound(key)))
 
                 ' Any offset with a key, Skip included, is set to -1 so the unidentified pass
                 ' below passes over it. Only offsets whose key is Not Defined stay positive.
@@ -1030,10 +1029,6 @@ Public Class frmCompare
             .Columns(3).Width = 30
             .Columns(6).Width = 30
 
-            .Columns(1).Width = 0
-            .Columns(4).Width = 0
-            .Columns(7).Width = 0
-
             .Columns(1).Visible = False
             .Columns(4).Visible = False
             .Columns(7).Visible = False
@@ -1045,9 +1040,8 @@ Public Class frmCompare
             w = 0
 
             For i = 0 To .ColumnCount - 1
-                ' The hidden width-0 columns still add 1 each here: 3 × (30 + 0 + 200) + 9 = 699
-                ' pixels.
-                w = w + .Columns(i).Width + 1
+                ' Only the shown columns count: 3 × (30 + 200) + 6 = 696 pixels.
+                If .Columns(i).Visible Then w = w + .Columns(i).Width + 1
             Next i
 
             .ClearSelection()

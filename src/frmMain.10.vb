@@ -35,9 +35,9 @@ Partial Public Class frmMain
         ' An exception anywhere below leaves the Using and disposes the writer. The bytes already
         ' written stay in the file, so a failure can leave a partial record.
         Try
-            ' OpenWrite creates the file, or opens an existing one at offset 0 without truncating
-            ' it. With appendFlag False, any old bytes past the end of this write are kept.
-            Using fs As New BinaryWriter(SaveFile.OpenWrite())
+            ' Create empties an existing file, so it holds this record alone. OpenWrite, for
+            ' appendFlag, keeps what is there.
+            Using fs As New BinaryWriter(If(appendFlag, SaveFile.OpenWrite(), SaveFile.Create()))
 
                 If appendFlag = True Then
                     ' Positions the writer after the existing content, so this record follows

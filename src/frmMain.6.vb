@@ -251,7 +251,7 @@ Partial Public Class frmMain
             loadMode = LOAD_RPM_OK
             'so now we have array data that needs to be compared to the existing array data
             'first we check that the file contined valid data (so we dont overwrite new table data with old data)
-            If tableDataValidFlag = True Then
+            If tableDataValidFlag = True And isFileValidFlag = True Then
                 'is this a VALID AXIS?
                 'is RPM always increasing?
                 For rowIndex = 1 To colCount

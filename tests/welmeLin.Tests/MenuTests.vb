@@ -25,7 +25,8 @@ Public Class MenuTests
 
     ''' <summary>
     ''' The csv export, then the csv import of File › Import › Fuel Table from csv (sent to the ECU
-    ''' and read back), gives the same table and axes.
+    ''' and read back), gives the same table and axes; a csv with a cell that is no number leaves
+    ''' them as they were.
     ''' </summary>
     <Fact>
     Public Sub FuelTableExportedToCsvComesBackOnImport()
@@ -47,17 +48,27 @@ Public Class MenuTests
                           End Function)
         ' Mono's file dialog hangs now and then under Xvfb, so the test starts where the two menu
         ' handlers go once their dialog has given the file.
+        Dim import As Action = Sub() Ui(Sub() GetType(welmeLin.frmMain).GetMethod("ImportDataFromCsvFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, New Object() {file, CByte(1)}))
+        Dim current As Func(Of Object) = Function() Ui(Function() New Object() {welmeLin.frmGlobal.arrayData.fuel.raw, welmeLin.frmGlobal.arrayData.rpmArray, welmeLin.frmGlobal.arrayData.loadArray})
         Try
             Ui(Sub() Main.ExportDataToCsvFile(file, 1))
             Ui(Sub() Array.Clear(welmeLin.frmGlobal.arrayData.fuel.raw, 0, welmeLin.frmGlobal.arrayData.fuel.raw.Length))
             App.Messages.Clear()
-            Ui(Sub() GetType(welmeLin.frmMain).GetMethod("ImportDataFromCsvFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, New Object() {file, CByte(1)}))
+            import()
+            Assert.Contains("Send Data to ECU?", App.Messages)
+            Assert.True(Ui(Function() welmeLin.frmGlobal.ecuOnline))
+            Assert.Equal(expected, current())
+
+            Dim lines = IO.File.ReadAllLines(file)
+            lines(3) = lines(3).Substring(0, lines(3).LastIndexOf(","c) + 1) & "abc"
+            IO.File.WriteAllLines(file, lines)
+            App.Messages.Clear()
+            import()
+            Assert.StartsWith("File Error!", App.Messages.First())
+            Assert.Equal(expected, current())
         Finally
             IO.File.Delete(file)
         End Try
-        Assert.Contains("Send Data to ECU?", App.Messages)
-        Assert.True(Ui(Function() welmeLin.frmGlobal.ecuOnline))
-        Assert.Equal(expected, Ui(Function() New Object() {welmeLin.frmGlobal.arrayData.fuel.raw, welmeLin.frmGlobal.arrayData.rpmArray, welmeLin.frmGlobal.arrayData.loadArray}))
         Assert.Empty(App.Errors)
     End Sub
 End Class
