@@ -264,10 +264,10 @@ Partial Module frmGlobal
 
     ' Constants for Missing Tooth Sensitivity Types.
     Public missingToothSensitivityArray() As String      ' Names for Missing Tooth Sensitivity.
-    Public MISSING_TOOTH_SENSITIVITY_HIGH              ' Constant for Missing Tooth Sensitivity High.
-    Public MISSING_TOOTH_SENSITIVITY_NORMAL              ' Constant for Missing Tooth Sensitivity Normal.
-    Public MISSING_TOOTH_SENSITIVITY_LOW_1              ' Constant for Missing Tooth Sensitivity Low 1.
-    Public MISSING_TOOTH_SENSITIVITY_LOW_2              ' Constant for Missing Tooth Sensitivity Low 2.
+    Public Const MISSING_TOOTH_SENSITIVITY_HIGH As Byte = 0              ' Constant for Missing Tooth Sensitivity High.
+    Public Const MISSING_TOOTH_SENSITIVITY_NORMAL As Byte = 1              ' Constant for Missing Tooth Sensitivity Normal.
+    Public Const MISSING_TOOTH_SENSITIVITY_LOW_1 As Byte = 2              ' Constant for Missing Tooth Sensitivity Low 1.
+    Public Const MISSING_TOOTH_SENSITIVITY_LOW_2 As Byte = 3              ' Constant for Missing Tooth Sensitivity Low 2.
 
     Public tpsSensorArray() As String               ' TPS sensor array.
 
@@ -361,51 +361,51 @@ Partial Module frmGlobal
 
 
     ' Crank Wheel Type
-    Public CRANK_WHEEL_TYPE_2_0              ' Crank trigger wheel is 2 tooth without tooth missing. 0102-1003
+    Public Const CRANK_WHEEL_TYPE_2_0 As Byte = 0              ' Crank trigger wheel is 2 tooth without tooth missing. 0102-1003
     ''' <summary>
-    ''' The wheel type names are untyped variables. Their declared order here says nothing about the
-    ''' values they will hold.
+    ''' Wheel codes are positions in triggerWheelTypeArray, in the order declared here; the ECU
+    ''' gets the code as one byte of the setup block.
     ''' </summary>
-    Public CRANK_WHEEL_TYPE_3_0              ' Crank trigger wheel is 3 tooth without tooth missing. 
-    Public CRANK_WHEEL_TYPE_4_0              ' Crank trigger wheel is 4 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_8_0              ' Crank trigger wheel is 8 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_12_0              ' Crank trigger wheel is 12 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_12_1              ' Crank trigger wheel is 12 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_18_PLUS_1              ' Crank trigger wheel is 18 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_24_0              ' Crank trigger wheel is 24 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_24_1              ' Crank trigger wheel is 24 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_24_2              ' Crank trigger wheel is 24 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_24_PLUS_1              ' Crank trigger wheel is 24 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_30_2              ' Crank trigger wheel is 30 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_32_2              ' Crank trigger wheel is 32 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_36_2              ' Crank trigger wheel is 36 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_60_0              ' Crank trigger wheel is 60 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_60_2              ' Crank trigger wheel is 60 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_MERC              ' Crank trigger wheel is for 88.5 Merc. 
-    Public CRANK_WHEEL_TYPE_SUBARU              ' Crank trigger wheel is for subaru.
-    Public CRANK_WHEEL_TYPE_36_1              ' Crank trigger wheel is 36 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_9_0              ' Crank trigger wheel is 9 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_6_PLUS_1              ' Crank trigger wheel is 6 + 1 tooth.
-    Public CRANK_WHEEL_TYPE_4_0_A              ' Crank trigger wheel is 4 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_1_0              ' Crank trigger wheel is 1 tooth without tooth missing.
-    Public CRANK_WHEEL_TYPE_24_X              ' Crank trigger wheel is 24 tooth with many tooth missing.
-    Public CRANK_WHEEL_TYPE_V10              ' Crank trigger wheel is 20 tooth with tooth missing and phase encoder like ducatti.
-    Public CRANK_WHEEL_TYPE_24_2_2              ' Crank trigger wheel is 24 tooth with tooth missing.  
-    Public CRANK_WHEEL_TYPE_12_3              ' Crank trigger wheel is 12 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_15_2              ' Crank trigger wheel is 15 tooth with tooth missing.
-    Public CRANK_WHEEL_TYPE_24_2_KTM          ' Crank trigger wheel is 24 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_3_0 As Byte = 1              ' Crank trigger wheel is 3 tooth without tooth missing. 
+    Public Const CRANK_WHEEL_TYPE_4_0 As Byte = 2              ' Crank trigger wheel is 4 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_8_0 As Byte = 3              ' Crank trigger wheel is 8 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_12_0 As Byte = 4              ' Crank trigger wheel is 12 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_12_1 As Byte = 5              ' Crank trigger wheel is 12 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_18_PLUS_1 As Byte = 6              ' Crank trigger wheel is 18 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_24_0 As Byte = 7              ' Crank trigger wheel is 24 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_24_1 As Byte = 8              ' Crank trigger wheel is 24 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_24_2 As Byte = 9              ' Crank trigger wheel is 24 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_24_PLUS_1 As Byte = 10              ' Crank trigger wheel is 24 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_30_2 As Byte = 11              ' Crank trigger wheel is 30 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_32_2 As Byte = 12              ' Crank trigger wheel is 32 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_36_2 As Byte = 13              ' Crank trigger wheel is 36 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_60_0 As Byte = 14              ' Crank trigger wheel is 60 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_60_2 As Byte = 15              ' Crank trigger wheel is 60 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_MERC As Byte = 16              ' Crank trigger wheel is for 88.5 Merc. 
+    Public Const CRANK_WHEEL_TYPE_SUBARU As Byte = 17              ' Crank trigger wheel is for subaru.
+    Public Const CRANK_WHEEL_TYPE_36_1 As Byte = 18              ' Crank trigger wheel is 36 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_9_0 As Byte = 19              ' Crank trigger wheel is 9 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_6_PLUS_1 As Byte = 20              ' Crank trigger wheel is 6 + 1 tooth.
+    Public Const CRANK_WHEEL_TYPE_4_0_A As Byte = 21              ' Crank trigger wheel is 4 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_1_0 As Byte = 22              ' Crank trigger wheel is 1 tooth without tooth missing.
+    Public Const CRANK_WHEEL_TYPE_24_X As Byte = 23              ' Crank trigger wheel is 24 tooth with many tooth missing.
+    Public Const CRANK_WHEEL_TYPE_V10 As Byte = 24              ' Crank trigger wheel is 20 tooth with tooth missing and phase encoder like ducatti.
+    Public Const CRANK_WHEEL_TYPE_24_2_2 As Byte = 25              ' Crank trigger wheel is 24 tooth with tooth missing.  
+    Public Const CRANK_WHEEL_TYPE_12_3 As Byte = 26              ' Crank trigger wheel is 12 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_15_2 As Byte = 27              ' Crank trigger wheel is 15 tooth with tooth missing.
+    Public Const CRANK_WHEEL_TYPE_24_2_KTM As Byte = 28          ' Crank trigger wheel is 24 tooth with tooth missing.
 
     Public triggerWheelTypeArray() As String         ' Array of crank trigger wheel types.
 
     ' Cam Wheel type.
-    Public CAM_WHEEL_TYPE_1              ' Cam trigger is 1 tooth.
-    Public CAM_WHEEL_TYPE_HONDA_Y      ' Cam trigger is honda 4 cylinder.
-    Public CAM_WHEEL_TYPE_SUBARU      ' Cam trigger is subaru.
-    Public CAM_WHEEL_TYPE_ECOTEC      ' Cam trigger is ecotec.
-    Public CAM_WHEEL_TYPE_MAZDA_Y_A      ' Cam trigger is Mazda Y.
-    Public CAM_WHEEL_TYPE_MAZDA_Y_B      ' Cam trigger is Mazda Y.
-    Public CAM_WHEEL_TYPE_COYOTE      ' Cam trigger is Ford 5.0. 
-    Public CAM_WHEEL_TYPE_LS3      ' Cam trigger is GM LS3. 
+    Public Const CAM_WHEEL_TYPE_1 As Byte = 0              ' Cam trigger is 1 tooth.
+    Public Const CAM_WHEEL_TYPE_HONDA_Y As Byte = 1      ' Cam trigger is honda 4 cylinder.
+    Public Const CAM_WHEEL_TYPE_SUBARU As Byte = 2      ' Cam trigger is subaru.
+    Public Const CAM_WHEEL_TYPE_ECOTEC As Byte = 3      ' Cam trigger is ecotec.
+    Public Const CAM_WHEEL_TYPE_MAZDA_Y_A As Byte = 4      ' Cam trigger is Mazda Y.
+    Public Const CAM_WHEEL_TYPE_MAZDA_Y_B As Byte = 5      ' Cam trigger is Mazda Y.
+    Public Const CAM_WHEEL_TYPE_COYOTE As Byte = 6      ' Cam trigger is Ford 5.0. 
+    Public Const CAM_WHEEL_TYPE_LS3 As Byte = 7      ' Cam trigger is GM LS3. 
 
     ' Sync Pulses index
     Public syncPulsesArray() As String
@@ -454,23 +454,24 @@ Partial Module frmGlobal
 
     ' Digital input types.
     ''' <summary>
-    ''' Digital input types are untyped, and the list continues further down with
-    ''' DIGITAL_INPUT_TYPE_SPEED.
+    ''' Codes 0 to 14 are positions in digitalInputTypeArray. The fixed-function codes, which
+    ''' frmDigitalInput shows only above 200, are DIGITAL_INPUT_TYPE_SPEED further down, not usable,
+    ''' starter and clutch.
     ''' </summary>
-    Public DIGITAL_INPUT_TYPE_CUT_FUEL              ' Digital input type is Cut Fuel
-    Public DIGITAL_INPUT_TYPE_CUT_IGNITION              ' Digital input type is Cut Ignition
-    Public DIGITAL_INPUT_TYPE_CUT_ENGINE              ' Digital input type is cutting engine.
-    Public DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE              ' Enable secondary rev limit input.
-    Public DIGITAL_INPUT_TYPE_IDLE_BUMP              ' Enable IAC Bump control.
-    Public DIGITAL_INPUT_TYPE_SECONDARY_ARRAY              ' Digital input to select secondary maps.
-    Public DIGITAL_INPUT_TYPE_DISABLE_LAMBDA              ' Digital input to disable lambda control.
-    Public DIGITAL_INPUT_TYPE_SHIFT_CUT              ' Digital input for shift cut.
-    Public DIGITAL_INPUT_TYPE_TRACTION_CONTROL              ' Digital input for traction control.
-    Public DIGITAL_INPUT_TYPE_FIXED_ADVANCE              ' Digital input for fixed ignition advance (generates 10 degree advance).
-    Public DIGITAL_INPUT_TYPE_CLOSE_IAC              ' Digital input for IAC position closed.
-    Public DIGITAL_INPUT_TYPE_CUT_FUEL_PUMP              ' Digital input for cut fuel pump.
-    Public DIGITAL_INPUT_TYPE_CUT_FUEL_AND_IGNITION_AND_FUEL_PUMP              ' Digital input for cut fuel and ignition and fuel pump.
-    Public DIGITAL_INPUT_TYPE_FREQUENCY              ' Digital input for frequency.
+    Public Const DIGITAL_INPUT_TYPE_CUT_FUEL As Byte = 1              ' Digital input type is Cut Fuel
+    Public Const DIGITAL_INPUT_TYPE_CUT_IGNITION As Byte = 2              ' Digital input type is Cut Ignition
+    Public Const DIGITAL_INPUT_TYPE_CUT_ENGINE As Byte = 3              ' Digital input type is cutting engine.
+    Public Const DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE As Byte = 4              ' Enable secondary rev limit input.
+    Public Const DIGITAL_INPUT_TYPE_IDLE_BUMP As Byte = 5              ' Enable IAC Bump control.
+    Public Const DIGITAL_INPUT_TYPE_SECONDARY_ARRAY As Byte = 6              ' Digital input to select secondary maps.
+    Public Const DIGITAL_INPUT_TYPE_DISABLE_LAMBDA As Byte = 7              ' Digital input to disable lambda control.
+    Public Const DIGITAL_INPUT_TYPE_SHIFT_CUT As Byte = 8              ' Digital input for shift cut.
+    Public Const DIGITAL_INPUT_TYPE_TRACTION_CONTROL As Byte = 9              ' Digital input for traction control.
+    Public Const DIGITAL_INPUT_TYPE_FIXED_ADVANCE As Byte = 10              ' Digital input for fixed ignition advance (generates 10 degree advance).
+    Public Const DIGITAL_INPUT_TYPE_CLOSE_IAC As Byte = 11              ' Digital input for IAC position closed.
+    Public Const DIGITAL_INPUT_TYPE_CUT_FUEL_PUMP As Byte = 12              ' Digital input for cut fuel pump.
+    Public Const DIGITAL_INPUT_TYPE_CUT_FUEL_AND_IGNITION_AND_FUEL_PUMP As Byte = 13              ' Digital input for cut fuel and ignition and fuel pump.
+    Public Const DIGITAL_INPUT_TYPE_FREQUENCY As Byte = 14              ' Digital input for frequency.
 
     Public digitalInputTypeArray() As String
     Public digitalInputTypeArray_IGN() As String
@@ -544,9 +545,9 @@ Partial Module frmGlobal
     Public Const MAP_SENSOR_TYPE_FREQ_7 As Byte = 14              ' Constant for MAP sensor faster version of type 5.
 
     Public mafSensorTypeArray() As String
-    Public MAF_SENSOR_TYPE_USER_DEFINED              ' Constant for MAF sensor type for user defined.
-    Public MAF_SENSOR_TYPE_MUSTANG              ' Constant for MAF sensor type for Mustang.
-    Public MAF_SENSOR_TYPE_ECOTEC              ' Constant for MAF sensor type for GM ecotec 5 wire.
+    Public Const MAF_SENSOR_TYPE_USER_DEFINED As Byte = 0              ' Constant for MAF sensor type for user defined.
+    Public Const MAF_SENSOR_TYPE_MUSTANG As Byte = 1              ' Constant for MAF sensor type for Mustang.
+    Public Const MAF_SENSOR_TYPE_ECOTEC As Byte = 2              ' Constant for MAF sensor type for GM ecotec 5 wire.
 
     ' MAF channel
     Public mafSensorChannelArray() As String
@@ -659,167 +660,168 @@ Partial Module frmGlobal
 
     ' Digital output types.
     Public digitalOutputTypeArray() As String            ' Digital output types.
-    Public DIGITAL_OUTPUT_TYPE_AIR              ' Digital output following the set AIR temperature.
-    Public DIGITAL_OUTPUT_TYPE_WATER              ' Digital output following the set WATER temperature.
-    Public DIGITAL_OUTPUT_TYPE_RPM              ' Digital output following the set rpm value.
-    Public DIGITAL_OUTPUT_TYPE_MAP              ' Digital output following the set MAP value.
-    Public DIGITAL_OUTPUT_TYPE_TPS              ' Digital output following the set TPS value.
-    Public DIGITAL_OUTPUT_TYPE_FUEL_PUMP              ' Digital output for fuel pump.
-    Public DIGITAL_OUTPUT_TYPE_TACH              ' Digital output for tach output.
-    Public DIGITAL_OUTPUT_TYPE_INFO_LIGHT              ' Digital output is info light.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_1              ' Digital output using analog 1.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_2              ' Digital output using analog 2.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_3              ' Digital output using analog 3.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_4              ' Digital output using analog 4.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_5              ' Digital output using analog 5.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_6              ' Digital output using analog 6.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_7              ' Digital output using analog 7.
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_8              ' Digital output using analog 8.
-    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_1
-    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_2
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_1              ' Digital output using digital input 1.
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_2              ' Digital output using digital input 2
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_3              ' Digital output using digital input 3
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_4              ' Digital output using digital input 4.
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_5              ' Digital output using digital input 5.
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_6              ' Digital output using digital input 6.
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_7              ' Digital output using digital input 7.
-    Public DIGITAL_OUTPUT_TYPE_ALWAYS_ON              ' Digital output is always on.
-    Public DIGITAL_OUTPUT_TYPE_BATTERY_VOLTAGE              ' Digital output is Battery voltage.
-    Public DIGITAL_OUTPUT_TYPE_FREQUENCY_1
-    Public DIGITAL_OUTPUT_TYPE_FREQUENCY_2
-    Public DIGITAL_OUTPUT_TYPE_FREQUENCY_3
-    Public DIGITAL_OUTPUT_TYPE_FREQUENCY_4
-    Public DIGITAL_OUTPUT_TYPE_COOLANT_LIGHT
-    Public DIGITAL_OUTPUT_TYPE_STEPPER
-    Public DIGITAL_OUTPUT_TYPE_IDLE_PWM
-    Public DIGITAL_OUTPUT_TYPE_TABLE_PWM
-    Public DIGITAL_OUTPUT_TYPE_NOT_USABLE
-    Public DIGITAL_OUTPUT_TYPE_REVERSE_LIGHT
-    Public DIGITAL_OUTPUT_TYPE_STAR_IAC
-    Public DIGITAL_OUTPUT_TYPE_ETC_PWM
-    Public DIGITAL_OUTPUT_TYPE_ETC_DIRECTION
-    Public DIGITAL_OUTPUT_TYPE_THREE_WIRE_IAC
-    Public DIGITAL_OUTPUT_TYPE_IAC_BUMP
-    Public DIGITAL_OUTPUT_TYPE_OIL_INJECTION
-    Public DIGITAL_OUTPUT_TYPE_SPEEDO
-    Public DIGITAL_OUTPUT_TYPE_HBRIDGE_PWM
-    Public DIGITAL_OUTPUT_TYPE_HBRIDGE_DIRECTION
+    Public Const DIGITAL_OUTPUT_TYPE_AIR As Byte = 1              ' Digital output following the set AIR temperature.
+    Public Const DIGITAL_OUTPUT_TYPE_WATER As Byte = 2              ' Digital output following the set WATER temperature.
+    Public Const DIGITAL_OUTPUT_TYPE_RPM As Byte = 3              ' Digital output following the set rpm value.
+    Public Const DIGITAL_OUTPUT_TYPE_MAP As Byte = 4              ' Digital output following the set MAP value.
+    Public Const DIGITAL_OUTPUT_TYPE_TPS As Byte = 5              ' Digital output following the set TPS value.
+    Public Const DIGITAL_OUTPUT_TYPE_FUEL_PUMP As Byte = 6              ' Digital output for fuel pump.
+    Public Const DIGITAL_OUTPUT_TYPE_TACH As Byte = 7              ' Digital output for tach output.
+    Public Const DIGITAL_OUTPUT_TYPE_INFO_LIGHT As Byte = 8              ' Digital output is info light.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_1 As Byte = 9              ' Digital output using analog 1.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_2 As Byte = 10              ' Digital output using analog 2.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_3 As Byte = 11              ' Digital output using analog 3.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_4 As Byte = 12              ' Digital output using analog 4.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_5 As Byte = 13              ' Digital output using analog 5.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_6 As Byte = 14              ' Digital output using analog 6.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_7 As Byte = 15              ' Digital output using analog 7.
+    Public Const DIGITAL_OUTPUT_TYPE_ANALOG_8 As Byte = 16              ' Digital output using analog 8.
+    Public Const DIGITAL_OUTPUT_TYPE_USER_TEMP_1 As Byte = 17
+    Public Const DIGITAL_OUTPUT_TYPE_USER_TEMP_2 As Byte = 18
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_1 As Byte = 19              ' Digital output using digital input 1.
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_2 As Byte = 20              ' Digital output using digital input 2
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_3 As Byte = 21              ' Digital output using digital input 3
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_4 As Byte = 22              ' Digital output using digital input 4.
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_5 As Byte = 23              ' Digital output using digital input 5.
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_6 As Byte = 24              ' Digital output using digital input 6.
+    Public Const DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_7 As Byte = 25              ' Digital output using digital input 7.
+    Public Const DIGITAL_OUTPUT_TYPE_ALWAYS_ON As Byte = 26              ' Digital output is always on.
+    Public Const DIGITAL_OUTPUT_TYPE_BATTERY_VOLTAGE As Byte = 27              ' Digital output is Battery voltage.
+    Public Const DIGITAL_OUTPUT_TYPE_FREQUENCY_1 As Byte = 28
+    Public Const DIGITAL_OUTPUT_TYPE_FREQUENCY_2 As Byte = 29
+    Public Const DIGITAL_OUTPUT_TYPE_FREQUENCY_3 As Byte = 30
+    Public Const DIGITAL_OUTPUT_TYPE_FREQUENCY_4 As Byte = 31
+    Public Const DIGITAL_OUTPUT_TYPE_COOLANT_LIGHT As Byte = 32
+    Public Const DIGITAL_OUTPUT_TYPE_STEPPER As Byte = 33
+    Public Const DIGITAL_OUTPUT_TYPE_IDLE_PWM As Byte = 34
+    Public Const DIGITAL_OUTPUT_TYPE_TABLE_PWM As Byte = 35
+    Public Const DIGITAL_OUTPUT_TYPE_NOT_USABLE As Byte = 36
+    Public Const DIGITAL_OUTPUT_TYPE_REVERSE_LIGHT As Byte = 37
+    Public Const DIGITAL_OUTPUT_TYPE_STAR_IAC As Byte = 38
+    Public Const DIGITAL_OUTPUT_TYPE_ETC_PWM As Byte = 39
+    Public Const DIGITAL_OUTPUT_TYPE_ETC_DIRECTION As Byte = 40
+    Public Const DIGITAL_OUTPUT_TYPE_THREE_WIRE_IAC As Byte = 41
+    Public Const DIGITAL_OUTPUT_TYPE_IAC_BUMP As Byte = 42
+    Public Const DIGITAL_OUTPUT_TYPE_OIL_INJECTION As Byte = 43
+    Public Const DIGITAL_OUTPUT_TYPE_SPEEDO As Byte = 44
+    Public Const DIGITAL_OUTPUT_TYPE_HBRIDGE_PWM As Byte = 45
+    Public Const DIGITAL_OUTPUT_TYPE_HBRIDGE_DIRECTION As Byte = 46
 
     ' Define digital input types.
-    Public DIGITAL_INPUT_TYPE_SPEED              ' Used to program the digital input as speed for internal speed governor.
-    Public DIGITAL_INPUT_TYPE_NOT_USABLE              ' Digital input channel is not usable.
+    Public Const DIGITAL_INPUT_TYPE_SPEED As Byte = 201              ' Used to program the digital input as speed for internal speed governor.
+    Public Const DIGITAL_INPUT_TYPE_NOT_USABLE As Byte = 202              ' Digital input channel is not usable.
 
     ' Define analog input types.
-    Public ANALOG_INPUT_TYPE_OFF              ' Used to indicate that the analog input is an analog input.
-    Public ANALOG_INPUT_TYPE_FUEL              ' Used to blink the fuel light
-    Public ANALOG_INPUT_TYPE_IGNITION              ' Used to blink the ignition light.
-    Public ANALOG_INPUT_TYPE_WB_SENSOR              ' Used to indicate that this input is for the Wide Band Sensor.
-    Public ANALOG_INPUT_TYPE_NB_SENSOR              ' Used to indicate that this input is for the Narrow Band Sensor.
-    Public ANALOG_INPUT_TYPE_FUEL_SENDER              ' Input for a fuel sender.
-    Public ANALOG_INPUT_TYPE_TILT_SENSOR              ' Used to indicate that this input is for a tilt sensor.
-    Public ANALOG_INPUT_TYPE_VOLTAGE           ' Used to indicate that pin 18 is used as a voltage input and no checking will be done.
+    Public Const ANALOG_INPUT_TYPE_OFF As Byte = 0              ' Used to indicate that the analog input is an analog input.
+    Public Const ANALOG_INPUT_TYPE_FUEL As Byte = 1              ' Used to blink the fuel light
+    Public Const ANALOG_INPUT_TYPE_IGNITION As Byte = 2              ' Used to blink the ignition light.
+    Public Const ANALOG_INPUT_TYPE_WB_SENSOR As Byte = 3              ' Used to indicate that this input is for the Wide Band Sensor.
+    Public Const ANALOG_INPUT_TYPE_NB_SENSOR As Byte = 4              ' Used to indicate that this input is for the Narrow Band Sensor.
+    Public Const ANALOG_INPUT_TYPE_FUEL_SENDER As Byte = 5              ' Input for a fuel sender.
+    Public Const ANALOG_INPUT_TYPE_TILT_SENSOR As Byte = 6              ' Used to indicate that this input is for a tilt sensor.
+    Public Const ANALOG_INPUT_TYPE_VOLTAGE As Byte = 7           ' Used to indicate that pin 18 is used as a voltage input and no checking will be done.
 
     ' Define PWM types.
     Public pwmTypeArray() As String            ' Type of PWM.
     ''' <summary>
-    ''' PWM type codes are untyped, so their values are only those assigned at run time.
+    ''' Positions in pwmTypeArray, in the order declared here: ANALOG_1 to _7 and FREQ_1 to _4 are
+    ''' Case ranges.
     ''' </summary>
-    Public PWM_TYPE_RPM
-    Public PWM_TYPE_TPS
-    Public PWM_TYPE_MAP
-    Public PWM_TYPE_AIR_TEMP
-    Public PWM_TYPE_WATER_TEMP
-    Public PWM_TYPE_BATTERY_VOLT
-    Public PWM_TYPE_ANALOG_1
-    Public PWM_TYPE_ANALOG_2
-    Public PWM_TYPE_ANALOG_3
-    Public PWM_TYPE_ANALOG_4
-    Public PWM_TYPE_ANALOG_5
-    Public PWM_TYPE_ANALOG_6
-    Public PWM_TYPE_ANALOG_7
-    Public PWM_TYPE_ANALOG_8
-    Public PWM_TYPE_USER_1_TEMP
-    Public PWM_TYPE_USER_2_TEMP
-    Public PWM_TYPE_FREQ_1
-    Public PWM_TYPE_FREQ_2
-    Public PWM_TYPE_FREQ_3
-    Public PWM_TYPE_FREQ_4
-    Public PWM_TYPE_TIME
-    Public PWM_TYPE_TRACTION_CONTROL_IGNITION
-    Public PWM_TYPE_IAC
-    Public PWM_TYPE_BAROMETER
+    Public Const PWM_TYPE_RPM As Byte = 0
+    Public Const PWM_TYPE_TPS As Byte = 1
+    Public Const PWM_TYPE_MAP As Byte = 2
+    Public Const PWM_TYPE_AIR_TEMP As Byte = 3
+    Public Const PWM_TYPE_WATER_TEMP As Byte = 4
+    Public Const PWM_TYPE_BATTERY_VOLT As Byte = 5
+    Public Const PWM_TYPE_ANALOG_1 As Byte = 6
+    Public Const PWM_TYPE_ANALOG_2 As Byte = 7
+    Public Const PWM_TYPE_ANALOG_3 As Byte = 8
+    Public Const PWM_TYPE_ANALOG_4 As Byte = 9
+    Public Const PWM_TYPE_ANALOG_5 As Byte = 10
+    Public Const PWM_TYPE_ANALOG_6 As Byte = 11
+    Public Const PWM_TYPE_ANALOG_7 As Byte = 12
+    Public Const PWM_TYPE_ANALOG_8 As Byte = 13
+    Public Const PWM_TYPE_USER_1_TEMP As Byte = 14
+    Public Const PWM_TYPE_USER_2_TEMP As Byte = 15
+    Public Const PWM_TYPE_FREQ_1 As Byte = 16
+    Public Const PWM_TYPE_FREQ_2 As Byte = 17
+    Public Const PWM_TYPE_FREQ_3 As Byte = 18
+    Public Const PWM_TYPE_FREQ_4 As Byte = 19
+    Public Const PWM_TYPE_TIME As Byte = 20
+    Public Const PWM_TYPE_TRACTION_CONTROL_IGNITION As Byte = 21
+    Public Const PWM_TYPE_IAC As Byte = 22
+    Public Const PWM_TYPE_BAROMETER As Byte = 23
 
     ' Define PWM closed loop types.
     Public pwmClosedLoopTypeArray() As String      ' Closed Loop type array.
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_1
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_2
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_3
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_4
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_5
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_6
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_7
-    Public PWM_CLOSED_LOOP_TYPE_ANALOG_8
-    Public PWM_CLOSED_LOOP_TYPE_USER_1              ' Set User 1 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_2              ' Set User 2 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_3              ' Set User 3 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_4              ' Set User 4 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_5              ' Set User 5 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_6              ' Set User 6 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_7              ' Set User 7 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_USER_8              ' Set User 8 type as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_TPS              ' Set TPS as closed loop type.
-    Public PWM_CLOSED_LOOP_TYPE_MAP
-    Public PWM_CLOSED_LOOP_TYPE_WATER
-    Public PWM_CLOSED_LOOP_TYPE_AIR
-    Public PWM_CLOSED_LOOP_TYPE_RPM
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_1 As Byte = 0
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_2 As Byte = 1
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_3 As Byte = 2
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_4 As Byte = 3
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_5 As Byte = 4
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_6 As Byte = 5
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_7 As Byte = 6
+    Public Const PWM_CLOSED_LOOP_TYPE_ANALOG_8 As Byte = 7
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_1 As Byte = 8              ' Set User 1 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_2 As Byte = 9              ' Set User 2 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_3 As Byte = 10              ' Set User 3 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_4 As Byte = 11              ' Set User 4 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_5 As Byte = 12              ' Set User 5 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_6 As Byte = 13              ' Set User 6 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_7 As Byte = 14              ' Set User 7 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_USER_8 As Byte = 15              ' Set User 8 type as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_TPS As Byte = 16              ' Set TPS as closed loop type.
+    Public Const PWM_CLOSED_LOOP_TYPE_MAP As Byte = 17
+    Public Const PWM_CLOSED_LOOP_TYPE_WATER As Byte = 18
+    Public Const PWM_CLOSED_LOOP_TYPE_AIR As Byte = 19
+    Public Const PWM_CLOSED_LOOP_TYPE_RPM As Byte = 20
 
     ' Define PWM Arm Start selections
     Public pwmArmStartTypeArray() As String              ' PWM arm start array.
 
-    Public PWM_ARM_START_TYPE_ALWAYS        ' PWM arm start for always.
-    Public PWM_ARM_START_TYPE_RPM        ' PWM arm start for RPM.
-    Public PWM_ARM_START_TYPE_TPS        ' PWM arm start for TPS.
-    Public PWM_ARM_START_TYPE_MAP        ' PWM arm start for MAP.
-    Public PWM_ARM_START_TYPE_AIR        ' PWM arm start for Air temp.
-    Public PWM_ARM_START_TYPE_WATER        ' PWM arm start for water temp.
-    Public PWM_ARM_START_TYPE_BAT        ' PWM arm start for battery.
-    Public PWM_ARM_START_TYPE_ANALOG_1        ' PWM arm start for Analog 0.
-    Public PWM_ARM_START_TYPE_ANALOG_2        ' PWM arm start for Analog 1.
-    Public PWM_ARM_START_TYPE_ANALOG_3        ' PWM arm start for Analog 2.
-    Public PWM_ARM_START_TYPE_ANALOG_4        ' PWM arm start for Analog 3.
-    Public PWM_ARM_START_TYPE_ANALOG_5        ' PWM arm start for Analog 4.
-    Public PWM_ARM_START_TYPE_ANALOG_6        ' PWM arm start for Analog 5.
-    Public PWM_ARM_START_TYPE_ANALOG_7        ' PWM arm start for Analog 6.
-    Public PWM_ARM_START_TYPE_ANALOG_8        ' PWM arm start for Analog 7.
-    Public PWM_ARM_START_TYPE_USER_TEMP_1
-    Public PWM_ARM_START_TYPE_USER_TEMP_2
-    Public PWM_ARM_START_TYPE_FREQ_1        ' PWM arm start for frequency 0.
-    Public PWM_ARM_START_TYPE_FREQ_2        ' PWM arm start for frequency 1.
-    Public PWM_ARM_START_TYPE_FREQ_3        ' PWM arm start for frequency 2.
-    Public PWM_ARM_START_TYPE_FREQ_4        ' PWM arm start for frequency 3.
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_1
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_2
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_3
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_4
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_5
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_6
-    Public PWM_ARM_START_TYPE_DIGITAL_IN_7
+    Public Const PWM_ARM_START_TYPE_ALWAYS As Byte = 0        ' PWM arm start for always.
+    Public Const PWM_ARM_START_TYPE_RPM As Byte = 1        ' PWM arm start for RPM.
+    Public Const PWM_ARM_START_TYPE_TPS As Byte = 2        ' PWM arm start for TPS.
+    Public Const PWM_ARM_START_TYPE_MAP As Byte = 3        ' PWM arm start for MAP.
+    Public Const PWM_ARM_START_TYPE_AIR As Byte = 4        ' PWM arm start for Air temp.
+    Public Const PWM_ARM_START_TYPE_WATER As Byte = 5        ' PWM arm start for water temp.
+    Public Const PWM_ARM_START_TYPE_BAT As Byte = 6        ' PWM arm start for battery.
+    Public Const PWM_ARM_START_TYPE_ANALOG_1 As Byte = 7        ' PWM arm start for Analog 0.
+    Public Const PWM_ARM_START_TYPE_ANALOG_2 As Byte = 8        ' PWM arm start for Analog 1.
+    Public Const PWM_ARM_START_TYPE_ANALOG_3 As Byte = 9        ' PWM arm start for Analog 2.
+    Public Const PWM_ARM_START_TYPE_ANALOG_4 As Byte = 10        ' PWM arm start for Analog 3.
+    Public Const PWM_ARM_START_TYPE_ANALOG_5 As Byte = 11        ' PWM arm start for Analog 4.
+    Public Const PWM_ARM_START_TYPE_ANALOG_6 As Byte = 12        ' PWM arm start for Analog 5.
+    Public Const PWM_ARM_START_TYPE_ANALOG_7 As Byte = 13        ' PWM arm start for Analog 6.
+    Public Const PWM_ARM_START_TYPE_ANALOG_8 As Byte = 14        ' PWM arm start for Analog 7.
+    Public Const PWM_ARM_START_TYPE_USER_TEMP_1 As Byte = 15
+    Public Const PWM_ARM_START_TYPE_USER_TEMP_2 As Byte = 16
+    Public Const PWM_ARM_START_TYPE_FREQ_1 As Byte = 17        ' PWM arm start for frequency 0.
+    Public Const PWM_ARM_START_TYPE_FREQ_2 As Byte = 18        ' PWM arm start for frequency 1.
+    Public Const PWM_ARM_START_TYPE_FREQ_3 As Byte = 19        ' PWM arm start for frequency 2.
+    Public Const PWM_ARM_START_TYPE_FREQ_4 As Byte = 20        ' PWM arm start for frequency 3.
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_1 As Byte = 21
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_2 As Byte = 22
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_3 As Byte = 23
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_4 As Byte = 24
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_5 As Byte = 25
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_6 As Byte = 26
+    Public Const PWM_ARM_START_TYPE_DIGITAL_IN_7 As Byte = 27
     ''' <summary>
     ''' The PWM state names share the PWM_ prefix but are a separate set from the arm start types
     ''' above.
     ''' </summary>
-    Public PWM_STATE_OFF
-    Public PWM_STATE_ARMED
-    Public PWM_STATE_START
-    Public PWM_STATE_ON
+    Public Const PWM_STATE_OFF As Byte = 0
+    Public Const PWM_STATE_ARMED As Byte = 1
+    Public Const PWM_STATE_START As Byte = 2
+    Public Const PWM_STATE_ON As Byte = 3
     Public pwmDirectionArray() As String            ' PWM direction selection.
 
     ' H-Bridge constants
-    Public HBRIDGE_TYPE_OFF
-    Public HBRIDGE_TYPE_RPM
-    Public HBRIDGE_TYPE_TPS
-    Public HBRIDGE_TYPE_MAP
+    Public Const HBRIDGE_TYPE_OFF As Byte = 0
+    Public Const HBRIDGE_TYPE_RPM As Byte = 1
+    Public Const HBRIDGE_TYPE_TPS As Byte = 2
+    Public Const HBRIDGE_TYPE_MAP As Byte = 3
     Public hbridgeTypeArray() As String            ' Type of H-Bridge.
 
     Public Const HBRIDGE_LOGIC_GREATER As Byte = 0
@@ -835,21 +837,21 @@ Partial Module frmGlobal
     Public Const IAC_TYPE_PWM_5 As Byte = 5              ' IAC set for normal pwm 5 type.
     Public Const IAC_TYPE_PWM_6 As Byte = 6              ' IAC set for normal pwm 6 type.
     Public Const IAC_TYPE_PWM_7 As Byte = 7              ' IAC set for normal pwm 7 type.
-    Public IAC_TYPE_STEPPER              ' IAC set for stepper type.
-    Public IAC_TYPE_STAR              ' IAC set for star type.
-    Public IAC_TYPE_THREE_WIRE              ' IAC set for three wire type.
-    Public IAC_TYPE_NOT_USED              ' IAC not used.
+    Public Const IAC_TYPE_STEPPER As Byte = 8              ' IAC set for stepper type.
+    Public Const IAC_TYPE_STAR As Byte = 9              ' IAC set for star type.
+    Public Const IAC_TYPE_THREE_WIRE As Byte = 10              ' IAC set for three wire type.
+    Public Const IAC_TYPE_NOT_USED As Byte = 11              ' IAC not used.
 
     Public iacOutputTypeArray() As String            ' IAC output type.
 
     ' IAC Direction type.
-    Public IAC_SPEED_INCREASE              ' Value to increase the speed of the motor.
-    Public IAC_SPEED_DECREASE              ' Value to decrease the speed of the motor.
+    Public Const IAC_SPEED_INCREASE As Byte = 0              ' Value to increase the speed of the motor.
+    Public Const IAC_SPEED_DECREASE As Byte = 1              ' Value to decrease the speed of the motor.
     Public iacDirectionTypeArray() As String         ' IAC Direction type.
 
     ' IAC Temp Type
-    Public IAC_TEMP_TYPE_WATER            ' IAC temperature for water temperature sensor.
-    Public IAC_TEMP_TYPE_AIR              ' IAC temperature for air temperature sensor.
+    Public Const IAC_TEMP_TYPE_WATER As Byte = 0            ' IAC temperature for water temperature sensor.
+    Public Const IAC_TEMP_TYPE_AIR As Byte = 1              ' IAC temperature for air temperature sensor.
     Public Const IAC_TEMP_TYPE_USER_1 As Byte = 2           ' IAC temperature for user defined temperature sensor.
     Public Const IAC_TEMP_TYPE_USER_2 As Byte = 3           ' IAC temperature for user defined temperature sensor.
     Public Const IAC_TEMP_TYPE_USER_3 As Byte = 4           ' IAC temperature for user defined temperature sensor.
@@ -867,22 +869,22 @@ Partial Module frmGlobal
     Public iacLoadTypeArray() As String
 
     ' IAC Mode
-    Public IAC_MODE_MANUAL              ' IAC mode is manual.
-    Public IAC_MODE_RPM_CONTROL              ' IAC mode is rpm control.
+    Public Const IAC_MODE_MANUAL As Byte = 0              ' IAC mode is manual.
+    Public Const IAC_MODE_RPM_CONTROL As Byte = 1              ' IAC mode is rpm control.
     Public iacModeTypeArray() As String
 
     ' IAC Power Level
-    Public IAC_POWER_LEVEL_ON              ' IAC is always on
-    Public IAC_POWER_LEVEL_OFF_AFTER_100_MS              ' IAC power is off after 100 ms.
-    Public IAC_POWER_LEVEL_OFF_AFTER_1000_MS              ' IAC power is off after 1000 ms.
+    Public Const IAC_POWER_LEVEL_ON As Byte = 0              ' IAC is always on
+    Public Const IAC_POWER_LEVEL_OFF_AFTER_100_MS As Byte = 1              ' IAC power is off after 100 ms.
+    Public Const IAC_POWER_LEVEL_OFF_AFTER_1000_MS As Byte = 2              ' IAC power is off after 1000 ms.
     Public iacPowerLevelArray() As String            ' IAC Power Level array.
 
     ' IAC Step Rate
-    Public IAC_STEP_RATE_400              ' 400 steps per second are used for zeroing the IAC 
-    Public IAC_STEP_RATE_200              ' 200 steps per second are used for zeroing the IAC 
-    Public IAC_STEP_RATE_100              ' 100 steps per second are used for zeroing the IAC 
-    Public IAC_STEP_RATE_050              ' 50 steps per second are used for zeroing the IAC 
-    Public IAC_STEP_RATE_025              ' 25 steps per second are used for zeroing the IAC 
+    Public Const IAC_STEP_RATE_400 As Byte = 0              ' 400 steps per second are used for zeroing the IAC 
+    Public Const IAC_STEP_RATE_200 As Byte = 1              ' 200 steps per second are used for zeroing the IAC 
+    Public Const IAC_STEP_RATE_100 As Byte = 2              ' 100 steps per second are used for zeroing the IAC 
+    Public Const IAC_STEP_RATE_050 As Byte = 3              ' 50 steps per second are used for zeroing the IAC 
+    Public Const IAC_STEP_RATE_025 As Byte = 4              ' 25 steps per second are used for zeroing the IAC 
     Public iacStepRateArray() As String              ' IAC Step Rate array.
 
     Public Const IAC_DISABLE_CHANNEL_NONE As Byte = 0              ' IAC disable channel is not used.
@@ -1029,39 +1031,38 @@ Partial Module frmGlobal
     Public Const SPEEDO_CHANNEL_4 As Byte = 4
 
     ' Constants for analog index's
-    Public AIR_TEMP_HIGH_INDEX              ' Constant for the index of the air temperature high byte.
+    Public Const AIR_TEMP_HIGH_INDEX As Byte = 0              ' Constant for the index of the air temperature high byte.
     ''' <summary>
     ''' Each HIGH and LOW pair locates the two bytes of one 16-bit reading. The reading is high ×
     ''' 256 + low, so high 3 with low 232 gives 1000.
     ''' </summary>
-    Public AIR_TEMP_LOW_INDEX              ' Constant for the index of the air temperature low byte.
-    Public WATER_TEMP_HIGH_INDEX              ' Constant for the index of the water temperature high byte.
-    Public WATER_TEMP_LOW_INDEX              ' Constant for the index of the water temperature low byte.
-    Public TPS_HIGH_INDEX              ' Constant for the index of the TPS high byte.
-    Public TPS_LOW_INDEX              ' Constant for the index of the TPS low byte.
-    Public MAP_HIGH_INDEX              ' Constant for the index of the MAP high byte.
-    Public MAP_LOW_INDEX              ' Constant for the index of the MAP low byte.
-    Public BAROMETER_HIGH_INDEX              ' Constant for the index of the barometer high byte.
-    Public BAROMETER_LOW_INDEX              ' Constant for the index of the barometer low byte.
-    Public LAMBDA1_HIGH_INDEX              ' Constant for the index of the lambda 1 high byte.
-    Public LAMBDA1_LOW_INDEX              ' Constant for the index of the lambda 1 low byte.
-    Public LAMBDA2_HIGH_INDEX              ' Constant for the index of the lambda 2 high byte.
-    Public LAMBDA2_LOW_INDEX              ' Constant for the index of the lambda 2 low byte.
-    Public MAF_HIGH_INDEX              ' Constant for the index of the maf high byte.
-    Public MAF_LOW_INDEX              ' Constant for the index of the maf low byte.
+    Public Const AIR_TEMP_LOW_INDEX As Byte = 1              ' Constant for the index of the air temperature low byte.
+    Public Const WATER_TEMP_HIGH_INDEX As Byte = 2              ' Constant for the index of the water temperature high byte.
+    Public Const WATER_TEMP_LOW_INDEX As Byte = 3              ' Constant for the index of the water temperature low byte.
+    Public Const TPS_HIGH_INDEX As Byte = 4              ' Constant for the index of the TPS high byte.
+    Public Const TPS_LOW_INDEX As Byte = 5              ' Constant for the index of the TPS low byte.
+    Public Const MAP_HIGH_INDEX As Byte = 6              ' Constant for the index of the MAP high byte.
+    Public Const MAP_LOW_INDEX As Byte = 7              ' Constant for the index of the MAP low byte.
+    Public Const BAROMETER_HIGH_INDEX As Byte = 8              ' Constant for the index of the barometer high byte.
+    Public Const BAROMETER_LOW_INDEX As Byte = 9              ' Constant for the index of the barometer low byte.
+    Public Const LAMBDA1_HIGH_INDEX As Byte = 10              ' Constant for the index of the lambda 1 high byte.
+    Public Const LAMBDA1_LOW_INDEX As Byte = 11              ' Constant for the index of the lambda 1 low byte.
+    Public Const LAMBDA2_HIGH_INDEX As Byte = 12              ' Constant for the index of the lambda 2 high byte.
+    Public Const LAMBDA2_LOW_INDEX As Byte = 13              ' Constant for the index of the lambda 2 low byte.
+    Public Const MAF_HIGH_INDEX As Byte = 14              ' Constant for the index of the maf high byte.
+    Public Const MAF_LOW_INDEX As Byte = 15              ' Constant for the index of the maf low byte.
 
     ''' <summary>
-    ''' Unlike the Const *_BIT masks further down, these are untyped, and their bit numbers exist
-    ''' only after assignment.
+    ''' One bit each of the sensor high and low status bytes, in the order of the indexes above.
     ''' </summary>
-    Public AIR_TEMP_BIT              ' Constant for the bit position of the air temperature sensor range flag.
-    Public WATER_TEMP_BIT              ' Constant for the bit position of the water temperature sensor range flag.
-    Public TPS_BIT              ' Constant for the bit position of the tps sensor range flag.
-    Public MAP_BIT              ' Constant for the bit position of the map sensor range flag.
-    Public BAROMETER_BIT              ' Constant for the bit position of the barometer sensor range flag.
-    Public LAMBDA1_BIT              ' Constant for the bit position of lambda 1 valid flag.
-    Public LAMBDA2_BIT              ' Constant for the bit position of lambda 2 valid flag.
-    Public MAF_BIT              ' Constant for the bit position of the maf sensor range flag.
+    Public Const AIR_TEMP_BIT As Byte = 1              ' Constant for the bit position of the air temperature sensor range flag.
+    Public Const WATER_TEMP_BIT As Byte = 2              ' Constant for the bit position of the water temperature sensor range flag.
+    Public Const TPS_BIT As Byte = 4              ' Constant for the bit position of the tps sensor range flag.
+    Public Const MAP_BIT As Byte = 8              ' Constant for the bit position of the map sensor range flag.
+    Public Const BAROMETER_BIT As Byte = 16              ' Constant for the bit position of the barometer sensor range flag.
+    Public Const LAMBDA1_BIT As Byte = 32              ' Constant for the bit position of lambda 1 valid flag.
+    Public Const LAMBDA2_BIT As Byte = 64              ' Constant for the bit position of lambda 2 valid flag.
+    Public Const MAF_BIT As Byte = 128              ' Constant for the bit position of the maf sensor range flag.
 
     ' Constant for the user type.
     Public Const USER_TYPE_MODIFY_FUEL As Byte = 0              ' Constant for the user type to modify fuel.
@@ -1180,13 +1181,13 @@ Partial Module frmGlobal
     Public knockFreqArray() As String
 
     ' Launch Control Parameters
-    Public LC_STATE_ARMED
+    Public Const LC_STATE_ARMED As Byte = 1
     ''' <summary>
-    ''' LC_STATE_ and LC_TYPE_ names are untyped; LC_CHANNEL_ codes are Const. The three are
-    ''' separate sets that only share a prefix.
+    ''' LC_STATE_ codes are bits of the launch control state; LC_CHANNEL_ and LC_TYPE_ codes are
+    ''' list positions. The three are separate sets that only share a prefix.
     ''' </summary>
-    Public LC_STATE_START
-    Public LC_STATE_RUNNING
+    Public Const LC_STATE_START As Byte = 2
+    Public Const LC_STATE_RUNNING As Byte = 4
     Public Const LC_CHANNEL_DIGITAL_INPUT_1 As Byte = 0
     Public Const LC_CHANNEL_DIGITAL_INPUT_2 As Byte = 1
     Public Const LC_CHANNEL_DIGITAL_INPUT_3 As Byte = 2
@@ -1207,15 +1208,15 @@ Partial Module frmGlobal
     Public Const LC_CHANNEL_MAF As Byte = 17
     Public Const LC_CHANNEL_RPM As Byte = 18
     Public lcChannelArray() As String
-    Public LC_TYPE_IGNITION
-    Public LC_TYPE_FUEL
-    Public LC_TYPE_FUEL_IGNITION
+    Public Const LC_TYPE_IGNITION As Byte = 0
+    Public Const LC_TYPE_FUEL As Byte = 1
+    Public Const LC_TYPE_FUEL_IGNITION As Byte = 2
     Public lcTypeArray() As String
 
     ' Anti-Lag Control Parameters
-    Public AL_STATE_ARMED
-    Public AL_STATE_START
-    Public AL_STATE_RUNNING
+    Public Const AL_STATE_ARMED As Byte = 1
+    Public Const AL_STATE_START As Byte = 2
+    Public Const AL_STATE_RUNNING As Byte = 4
     Public Const AL_TEMP_NOT_USED As Byte = 0
     Public Const AL_TEMP_TYPE_WATER As Byte = 1
     Public Const AL_TEMP_TYPE_AIR As Byte = 2
@@ -1233,7 +1234,7 @@ Partial Module frmGlobal
     Public tcTypeArray() As String
     Public Const TC_TYPE_RATE As Byte = 0
     Public Const TC_TYPE_SLIP As Byte = 1
-    Public TC_STATE_ARMED
+    Public Const TC_STATE_ARMED As Byte = 1
     Public tcDesiredTypeArray() As String
     Public Const TC_DESIRED_TYPE_RPM As Byte = 0
     Public Const TC_DESIRED_TYPE_TPS As Byte = 1
@@ -1267,11 +1268,11 @@ Partial Module frmGlobal
     Public Const SL_CHANNEL_ANALOG_7 As Byte = 13
     Public Const SL_CHANNEL_ANALOG_8 As Byte = 14
     Public slChannelArray() As String
-    Public SL_TYPE_IGNITION
-    Public SL_TYPE_FUEL
-    Public SL_TYPE_FUEL_IGNITION
-    Public SL_TYPE_IGNITION_CUT
-    Public SL_TYPE_IGNITION_CUT_FUEL
+    Public Const SL_TYPE_IGNITION As Byte = 0
+    Public Const SL_TYPE_FUEL As Byte = 1
+    Public Const SL_TYPE_FUEL_IGNITION As Byte = 2
+    Public Const SL_TYPE_IGNITION_CUT As Byte = 3
+    Public Const SL_TYPE_IGNITION_CUT_FUEL As Byte = 4
     Public slTypeArray() As String
     Public slFrequencyTypeArray() As String
     Public Const SL_CHANNEL_NOT_DEFINED As Byte = 0
@@ -1287,14 +1288,14 @@ Partial Module frmGlobal
     Public Const ETC_SENSOR_TYPE_PWM As Byte = 2
 
     Public etcPriSecTypeArray() As String
-    Public ETC_PRI_SEC_CHANNEL_NOT_DEFINED
-    Public ETC_PRI_SEC_CHANNEL_1
-    Public ETC_PRI_SEC_CHANNEL_2
-    Public ETC_PRI_SEC_CHANNEL_3
-    Public ETC_PRI_SEC_CHANNEL_4
-    Public ETC_PRI_SEC_CHANNEL_5
-    Public ETC_PRI_SEC_CHANNEL_6
-    Public ETC_PRI_SEC_CHANNEL_7
+    Public Const ETC_PRI_SEC_CHANNEL_NOT_DEFINED As Byte = 0
+    Public Const ETC_PRI_SEC_CHANNEL_1 As Byte = 1
+    Public Const ETC_PRI_SEC_CHANNEL_2 As Byte = 2
+    Public Const ETC_PRI_SEC_CHANNEL_3 As Byte = 3
+    Public Const ETC_PRI_SEC_CHANNEL_4 As Byte = 4
+    Public Const ETC_PRI_SEC_CHANNEL_5 As Byte = 5
+    Public Const ETC_PRI_SEC_CHANNEL_6 As Byte = 6
+    Public Const ETC_PRI_SEC_CHANNEL_7 As Byte = 7
 
     ' CE Parameters
     Public Const CAN_BUS_RATE_OFF As Byte = 0
@@ -1305,15 +1306,15 @@ Partial Module frmGlobal
     Public canBusRateArray() As String
 
     Public canBusChannelArray() As String
-    Public CAN_BUS_CHANNAL_NONE
-    Public CAN_BUS_CHANNAL_USER_1
-    Public CAN_BUS_CHANNAL_USER_2
-    Public CAN_BUS_CHANNAL_USER_3
-    Public CAN_BUS_CHANNAL_USER_4
-    Public CAN_BUS_CHANNAL_USER_5
-    Public CAN_BUS_CHANNAL_USER_6
-    Public CAN_BUS_CHANNAL_USER_7
-    Public CAN_BUS_CHANNAL_USER_8
+    Public Const CAN_BUS_CHANNAL_NONE As Byte = 0
+    Public Const CAN_BUS_CHANNAL_USER_1 As Byte = 1
+    Public Const CAN_BUS_CHANNAL_USER_2 As Byte = 2
+    Public Const CAN_BUS_CHANNAL_USER_3 As Byte = 3
+    Public Const CAN_BUS_CHANNAL_USER_4 As Byte = 4
+    Public Const CAN_BUS_CHANNAL_USER_5 As Byte = 5
+    Public Const CAN_BUS_CHANNAL_USER_6 As Byte = 6
+    Public Const CAN_BUS_CHANNAL_USER_7 As Byte = 7
+    Public Const CAN_BUS_CHANNAL_USER_8 As Byte = 8
 
     ' Password Setup Selections list
     Public Const PW_SETUP_ENGINE As Integer = 0
@@ -2036,11 +2037,11 @@ Partial Module frmGlobal
     Public Const LAMBDA_CONTROL_IGNITION_BIT As Integer = 64        ' Ignition error
     Public Const LAMBDA_CONTROL_DELAY_TIME_BIT As Integer = 128        ' Delay time greater than 40 ms
 
-    Public OTHER_OPEN_TIME_CLIP_BIT      ' Open Time is greater than allowed value.
+    Public Const OTHER_OPEN_TIME_CLIP_BIT As Byte = 1      ' Open Time is greater than allowed value.
     ''' <summary>
-    ''' Untyped clip flags, separate from the Const status masks above.
+    ''' Bits of the other status byte, separate from the status masks above.
     ''' </summary>
-    Public OTHER_CHARGE_TIME_CLIP_BIT      ' Charge Time is greater than allowed value.
+    Public Const OTHER_CHARGE_TIME_CLIP_BIT As Byte = 2      ' Charge Time is greater than allowed value.
 
     ' Frammed missed  counte 
     Public frameMissedCount As Single        ' Keep track of the number of missed data frames between sample intervals.

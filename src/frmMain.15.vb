@@ -334,7 +334,7 @@ Partial Public Class frmMain
         infoLightArray = {"Injector Open Circuit", "Coil Open Circuit", "Digital Output Open Circuit", "Air Temperature Out of Range",
                           "Water Temperature Out of Range", "TPS Out of Range", "MAP Out of Range", "Barometric Pressure Out of Range", "Data Acquisition Running"}
 
-        missingToothSensitivityArray = blankList(3)
+        missingToothSensitivityArray = {"High", "Normal", "Low 1", "Low 2"}
         numberOfTachPulsesArray = blankList(1)
         loadControlArray = {LOAD_TYPE_TPS_STRING, LOAD_TYPE_MAP_PSI_STRING, LOAD_TYPE_MAF_STRING}
         tpsSensorArray = blankList(1)
@@ -343,8 +343,9 @@ Partial Public Class frmMain
         triggerSensorTypeArray = {"2 Wire", "Hall"}
         syncSensorTypeArray = {"Not Used", "2 Wire", "Hall", "Opposite", "Pulse-2-Sync"}
         pulse2SyncChannelArray = {"MAP"}.Concat(numbered("Analog ", 7)).ToArray()
-        triggerWheelTypeArray = blankList(28)
-        syncPulsesArray = blankList(7)
+        triggerWheelTypeArray = {"2-0", "3-0", "4-0", "8-0", "12-0", "12-1", "18+1", "24-0", "24-1", "24-2", "24+1", "30-2", "32-2", "36-2", "60-0", "60-2",
+                                 "88.5 Merc", "Subaru", "36-1", "9-0", "6+1", "4-0 A", "1-0", "24-X", "V10", "24-2-2", "12-3", "15-2", "24-2 KTM"}
+        syncPulsesArray = {"1 Tooth", "Honda Y", "Subaru", "Ecotec", "Mazda Y A", "Mazda Y B", "Ford 5.0 Coyote", "GM LS3"}   ' the CAM_WHEEL_TYPE_ codes
         triggerFilterTypeArray = blankList(0)
         injectionTypeArray = {"None", "Semi Sequential", "Sequential", "Throttle Body", "Random Sequential", "Throttle Body DP"}
         openTimeRangeArray = blankList(3)
@@ -360,40 +361,48 @@ Partial Public Class frmMain
         mapSensorArray = {"None", "User Defined", "1 ATM", "2 ATM", "3 ATM", "", "", ""}.Concat(numbered("Frequency ", 7)).ToArray()
         baroSensorArray = mapSensorArray
         baroChannelArray = {"None", "MAP"}.Concat(numbered("Analog ", 8)).Concat(numbered("Digital ", 7)).ToArray()
-        mafSensorTypeArray = blankList(2)
+        mafSensorTypeArray = {"User Defined", "Mustang", "GM Ecotec"}
         mafSensorChannelArray = {"None"}.Concat(numbered("Analog ", 7)).Concat(numbered("Frequency ", 7)).ToArray()
         analogChannelRangeArray = blankList(21)
         analogCutTypeArray = {"Off", "Fuel", "Ignition", "Fuel and Ignition", "Fuel Pump", "Fuel and Ignition and Fuel Pump"}
         analogCutChannelArray = {"None"}.Concat(numbered("Analog ", 8)).Concat({"Air Temp", "Water Temp", "User 1 Temp", "User 2 Temp"}).Concat(numbered("Frequency ", 4)).ToArray()
         filterTypeArray = blankList(0)
-        digitalInputTypeArray = blankList(18)
-        digitalInputTypeArray_IGN = blankList(18)
-        digitalOutputTypeArray = blankList(49)
+        ' Input codes above 200 (speed, not usable, starter, clutch) are fixed and not in the list.
+        digitalInputTypeArray = {"Off", "Cut Fuel", "Cut Ignition", "Cut Engine", "Secondary Rev Limit", "Idle Bump", "Secondary Tables", "Disable Lambda",
+                                 "Shift Cut", "Traction Control", "Fixed Advance", "Close IAC", "Cut Fuel Pump", "Cut Fuel and Ignition and Fuel Pump", "Frequency"}
+        digitalInputTypeArray_IGN = digitalInputTypeArray
+        digitalOutputTypeArray = {"Off", "Air Temp", "Water Temp", "RPM", "MAP", "TPS", "Fuel Pump", "Tach", "Info Light"}.Concat(numbered("Analog ", 8)) _
+                                 .Concat(numbered("User Temp ", 2)).Concat(numbered("Digital Input ", 7)).Concat({"Always On", "Battery Voltage"}).Concat(numbered("Frequency ", 4)) _
+                                 .Concat({"Coolant Light", "Stepper", "Idle PWM", "Table PWM", "Not Usable", "Reverse Light", "Star IAC", "ETC PWM", "ETC Direction",
+                                          "Three Wire IAC", "IAC Bump", "Oil Injection", "Speedo", "H-Bridge PWM", "H-Bridge Direction", "Starter", "Fuel Light", "Smart Coil"}).ToArray()
         userInputTypeArray = {"Modify Fuel", "Modify Ignition", "Cut Ignition Percent"}
         userInputChannelArray = {"None", "TPS", "IAC Position"}.Concat(numbered("Analog ", 8)).Concat(numbered("User Temp ", 2)).Concat(numbered("PWM Duty ", 8)) _
                                 .Concat(numbered("Frequency ", 4)).Concat({"MAP", "Baro", "RPM"}).ToArray()
         uavFuelResetArray = blankList(0)
         uavTempArray = {"Not Defined"}
 
-        pwmTypeArray = blankList(23)
-        pwmClosedLoopTypeArray = blankList(20)
-        pwmArmStartTypeArray = blankList(27)
+        pwmTypeArray = {"RPM", "TPS", "MAP", "Air Temp", "Water Temp", "Battery Volt"}.Concat(numbered("Analog ", 8)).Concat({"User 1 Temp", "User 2 Temp"}) _
+                       .Concat(numbered("Frequency ", 4)).Concat({"Time", "Traction Control Ignition", "IAC", "Barometer"}).ToArray()
+        pwmClosedLoopTypeArray = numbered("Analog ", 8).Concat(numbered("User ", 8)).Concat({"TPS", "MAP", "Water", "Air", "RPM"}).ToArray()
+        pwmArmStartTypeArray = {"Always", "RPM", "TPS", "MAP", "Air", "Water", "Battery"}.Concat(numbered("Analog ", 8)).Concat(numbered("User Temp ", 2)) _
+                               .Concat(numbered("Frequency ", 4)).Concat(numbered("Digital Input ", 7)).ToArray()
         pwmDirectionArray = blankList(1)
-        hbridgeTypeArray = blankList(3)
+        hbridgeTypeArray = {"Off", "RPM", "TPS", "MAP"}
         hbridgeLogicArray = {"Greater Than", "Less Than"}
-        iacOutputTypeArray = blankList(11)
-        iacDirectionTypeArray = blankList(1)
-        iacTempTypeArray = blankList(9)
+        ' IAC_TYPE_PWM_0 to _7 drive outputs #1 to #8, which the PWM menu calls PWM 1 to PWM 8.
+        iacOutputTypeArray = numbered("PWM ", 8).Concat({"Stepper", "Star", "Three Wire", "Not Used"}).ToArray()
+        iacDirectionTypeArray = {"Increase", "Decrease"}
         iacLoadTypeArray = {"TPS", "MAP", "MAF"}
-        iacModeTypeArray = blankList(1)
-        iacPowerLevelArray = blankList(2)
-        iacStepRateArray = blankList(4)
+        iacModeTypeArray = {"Manual", "RPM Control"}
+        iacPowerLevelArray = {"Always On", "Off After 100 ms", "Off After 1000 ms"}
+        iacStepRateArray = {"400 Steps/s", "200 Steps/s", "100 Steps/s", "50 Steps/s", "25 Steps/s"}
         iacDisableChannelArray = blankList(19)
         iacRangeExtenderArray = blankList(2)
         IacBumpInputArray = {"None"}.Concat(numbered("Digital Input ", 7)).Concat(numbered("Analog ", 8)).ToArray()
         IacBumpOutputArray = numbered("Digital Output ", 10).Concat({"None"}).ToArray()
         startingTempTypeArray = {"Water", "Air"}.Concat(numbered("User ", 8)).ToArray()
         accelTempTypeArray = startingTempTypeArray
+        iacTempTypeArray = startingTempTypeArray
         accelTypeArray = {"TPS", "MAP"}
         lambdaTempTypeArray = {"None"}.Concat(startingTempTypeArray).ToArray()
         OilInjectionOutputArray = IacBumpOutputArray
@@ -405,12 +414,12 @@ Partial Public Class frmMain
         knockFreqArray = blankList(0)
         slChannelArray = numbered("Digital Input ", 7).Concat(numbered("Analog ", 8)).ToArray()
         lcChannelArray = slChannelArray.Concat({"TPS", "MAP", "MAF", "RPM"}).ToArray()
-        lcTypeArray = blankList(2)
+        lcTypeArray = {"Ignition", "Fuel", "Fuel and Ignition"}
         alTempTypeArray = {"Not Used", "Water", "Air", "User 1", "User 2"}
         tcFrequencyTypeArray = speedoFrequencyTypeArray
         tcTypeArray = {"Rate", "Slip"}
         tcDesiredTypeArray = {"RPM", "TPS", "MAP", "Driven Wheel", "Non Driven Wheel"}.Concat(numbered("Analog ", 8)).ToArray()
-        slTypeArray = blankList(4)
+        slTypeArray = lcTypeArray.Concat({"Ignition Cut", "Ignition Cut and Fuel"}).ToArray()
         slFrequencyTypeArray = {"Not Defined"}.Concat(numbered("Frequency ", 4)).ToArray()
         etcSensorTypeArray = {"Not Defined", "Analog", "PWM"}
         canBusRateArray = {"Off", "125 K", "250 K", "500 K", "1000 K"}
