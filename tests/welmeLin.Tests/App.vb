@@ -72,6 +72,9 @@ Public Module App
         If Not MainForm.IsDisposed Then Ui(Sub() Main.Timer1.Enabled = False)
         If Not MainForm.IsDisposed Then MainForm.BeginInvoke(New Action(Sub() MainForm.Close()))
         Assert.True(uiThread.Join(60000), "the program did not end")
+        ' Fonts the program left to the finalizer go now, while nothing draws (see test.runsettings).
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         answerTimer.Dispose()
         ' The process would end here, which frees the program's UDP ports.
         welmeLin.frmEthernet.sendingUdpClient.Close()
