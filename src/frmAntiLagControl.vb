@@ -339,14 +339,14 @@ Public Class frmAntiLagControl
     ''' </summary>
     Private Sub updateEnable()
         Dim showFlag As Boolean
-        If frmGlobal.engineData.lcStartChannel > frmGlobal.LC_CHANNEL_DIGITAL_INPUT_7 Then
+        If frmGlobal.engineData.alStartChannel > frmGlobal.LC_CHANNEL_DIGITAL_INPUT_7 Then
             showFlag = True
         Else
             showFlag = False
         End If
         channelValueText(1).Visible = showFlag
         channelValueLabel(1).Visible = showFlag
-        If frmGlobal.engineData.lcArmChannel > frmGlobal.LC_CHANNEL_DIGITAL_INPUT_7 Then
+        If frmGlobal.engineData.alArmChannel > frmGlobal.LC_CHANNEL_DIGITAL_INPUT_7 Then
             showFlag = True
         Else
             showFlag = False
@@ -458,12 +458,12 @@ Public Class frmAntiLagControl
             myEnable.Checked = False
         End If
 
-        If frmGlobal.engineData.lcArmInvertFlag > 0 Then
+        If frmGlobal.engineData.alArmInvertFlag > 0 Then
             channelCheck(0).Checked = True
         Else
             channelCheck(0).Checked = False
         End If
-        If frmGlobal.engineData.lcStartInvertFlag > 0 Then
+        If frmGlobal.engineData.alStartInvertFlag > 0 Then
             channelCheck(1).Checked = True
         Else
             channelCheck(1).Checked = False
@@ -473,8 +473,8 @@ Public Class frmAntiLagControl
         ' SelectedIndex is the channel number itself, so lcChannelArray must be ordered by
         ' LC_CHANNEL_* value. A number past the item count makes SelectedIndex throw
         ' ArgumentOutOfRangeException.
-        channelCombo(0).SelectedIndex = frmGlobal.engineData.lcArmChannel
-        channelCombo(1).SelectedIndex = frmGlobal.engineData.lcStartChannel
+        channelCombo(0).SelectedIndex = frmGlobal.engineData.alArmChannel
+        channelCombo(1).SelectedIndex = frmGlobal.engineData.alStartChannel
 
         alDeadBandText.Text = frmGlobal.engineData.alRevLimitRpmDeadBand.ToString("F0")
         alTypeCombo.SelectedIndex = frmGlobal.engineData.alType
@@ -504,12 +504,12 @@ Public Class frmAntiLagControl
         Dim myData As Single
         ' myFormat and myUnit are overwritten by each call. The second call starts from the format
         ' the first call returned.
-        myData = ecuUnitsToLc(frmGlobal.engineData.lcArmChannel, frmGlobal.engineData.lcArmValue, myFormat, myUnit)
+        myData = ecuUnitsToLc(frmGlobal.engineData.alArmChannel, frmGlobal.engineData.alArmValue, myFormat, myUnit)
 
         channelValueText(0).Text = myData.ToString(myFormat)
         channelValueLabel(0).Text = "Value " + myUnit
 
-        myData = ecuUnitsToLc(frmGlobal.engineData.lcStartChannel, frmGlobal.engineData.lcStartValue, myFormat, myUnit)
+        myData = ecuUnitsToLc(frmGlobal.engineData.alStartChannel, frmGlobal.engineData.alStartValue, myFormat, myUnit)
         channelValueText(1).Text = myData.ToString(myFormat)
         channelValueLabel(1).Text = "Value " + myUnit
 
@@ -765,6 +765,7 @@ Public Class frmAntiLagControl
 
         tempCombo = New MyComboBox
         tempFrame.Controls.Add(tempCombo)
+        AddHandler tempCombo.SelectedIndexChanged, AddressOf tempComboSelectedIndexChanged
         With tempCombo
             .Width = tempFrame.Width - 20
             .Items.Clear()
@@ -776,6 +777,7 @@ Public Class frmAntiLagControl
 
         tempValue = New MyTextBox()
         tempFrame.Controls.Add(tempValue)
+        AddHandler tempValue.LostFocus, AddressOf tempValueLostFocus
         With tempValue
             .Width = 10
             .myMinValue = 0
@@ -946,10 +948,13 @@ Public Class frmAntiLagControl
                 .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
             End If
 
-            Select Case tmpTag
-                Case Else
-                    MsgBox("unknown")
-            End Select
+            Try
+                newValue = .Item(e.ColumnIndex, e.RowIndex).Value
+            Catch
+                ' Text that is not a number keeps the stored values.
+                loadData()
+                Exit Sub
+            End Try
         End With
 
         ' The whole rectangle captured in myGridBeginEdit is passed to adjustArray, not only the
@@ -961,6 +966,7 @@ Public Class frmAntiLagControl
         Next
 
         frmEthernet.WriteLaunchControl()
+        loadData()
 
     End Sub
 
@@ -975,26 +981,33 @@ Public Class frmAntiLagControl
 
         Select Case index
             Case GRID_LOAD_AL
-                Dim myTime As UShort
-                myTime = frmGlobal.TimeToEcuUnits(newValue)
+                Dim myLoad As Short
+                Select Case frmGlobal.engineData.loadType
+                    Case frmGlobal.LOAD_TYPE_TPS
+                        myLoad = frmGlobal.PercentToEcuUnits(newValue)
+                    Case frmGlobal.LOAD_TYPE_MAP
+                        myLoad = frmGlobal.PressureToEcuUnits(newValue)
+                    Case frmGlobal.LOAD_TYPE_MAF
+                        myLoad = frmGlobal.GramsPerRevToEcuUnits(newValue)
+                End Select
 
                 If checkForIncreasingFlag Then
                     changeOkay = False
 
                     Select Case col
                         Case 0
-                            If myTime < frmGlobal.engineData.lcTimeArray(col + 1) Then
+                            If myLoad < frmGlobal.engineData.alLoadArray(col + 1) Then
                                 changeOkay = True
                             End If
                         Case 7
-                            If myTime > frmGlobal.engineData.lcTimeArray(col - 1) Then
+                            If myLoad > frmGlobal.engineData.alLoadArray(col - 1) Then
                                 changeOkay = True
                             End If
                         Case Else
                             ' And evaluates both sides. Here that is harmless, because columns 1
                             ' to 6 have both neighbours.
-                            If (myTime < frmGlobal.engineData.lcTimeArray(col + 1) And _
-                                myTime > frmGlobal.engineData.lcTimeArray(col - 1)) Then
+                            If (myLoad < frmGlobal.engineData.alLoadArray(col + 1) And _
+                                myLoad > frmGlobal.engineData.alLoadArray(col - 1)) Then
                                 changeOkay = True
                             End If
                     End Select
@@ -1003,27 +1016,17 @@ Public Class frmAntiLagControl
                 End If
 
                 If changeOkay Then
-                    frmGlobal.engineData.lcTimeArray(col) = myTime
-                    myGrid(index)(col, row).Value = frmGlobal.EcuUnitsToTime(myTime).ToString("F2")
+                    frmGlobal.engineData.alLoadArray(col) = myLoad
                 Else
-                    frmMain.myMsgBox("Time axis must be increasing", myMsgBoxType.Ok)
+                    frmMain.myMsgBox("Load axis must be increasing", myMsgBoxType.Ok)
                     ' restore grid with previous values
                     loadData()
 
                 End If
             Case GRID_FUEL_AL
-                ' Clamped to 0 to 30000 first so the UShort assignment cannot overflow. Fractions
-                ' round to the nearest value, ties to even.
-                If newValue > 30000 Then
-                    newValue = 30000
-                End If
-                If newValue < 0 Then
-                    newValue = 0
-                End If
-                Dim myRPM As UShort
-                myRPM = newValue
-                frmGlobal.engineData.lcRevLimitRpmArray(col) = myRPM
-                myGrid(index)(col, row).Value = myRPM.ToString("F0")
+                frmGlobal.engineData.alFuelCompArray(col) = frmGlobal.PercentToEcuUnits(newValue)
+            Case GRID_IGN_AL
+                frmGlobal.engineData.alIgnitionCompArray(col) = frmGlobal.AngleToEcuUnits(newValue)
 
             Case Else
                 MsgBox("unknown")
@@ -1180,6 +1183,7 @@ Public Class frmAntiLagControl
                 adjustArray(tmpData, index, 0, GRID_LOAD_AL, False)
             Next
             frmEthernet.WriteLaunchControl()
+            loadData()
         Else
             frmMain.myMsgBox("min must be less than max", myMsgBoxType.Ok)
         End If
@@ -1243,6 +1247,29 @@ Public Class frmAntiLagControl
         End If
     End Sub
 
+    Private Sub tempComboSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim newData As Byte
+        If Not setupFlag Then
+            newData = tempCombo.SelectedIndex
+            If frmGlobal.engineData.alTempType <> newData Then
+                frmGlobal.engineData.alTempType = newData
+                frmEthernet.WriteLaunchControl()
+            End If
+        End If
+    End Sub
+
+    Private Sub tempValueLostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim newData As Int16
+        If Not setupFlag Then
+            newData = frmGlobal.TemperatureToEcuUnits(tempValue.SingleValue)
+            If frmGlobal.engineData.alTempLimit <> newData Then
+                frmGlobal.engineData.alTempLimit = newData
+                frmEthernet.WriteLaunchControl()
+            End If
+            loadData()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Tag 0 is the arm invert and 1 the start invert. Each writes only when its flag changes.
     ''' </summary>
@@ -1257,13 +1284,13 @@ Public Class frmAntiLagControl
             End If
             Select Case tmpIndex
                 Case 0
-                    If frmGlobal.engineData.lcArmInvertFlag <> tmpData Then
-                        frmGlobal.engineData.lcArmInvertFlag = tmpData
+                    If frmGlobal.engineData.alArmInvertFlag <> tmpData Then
+                        frmGlobal.engineData.alArmInvertFlag = tmpData
                         frmEthernet.WriteLaunchControl()
                     End If
                 Case 1
-                    If frmGlobal.engineData.lcStartInvertFlag <> tmpData Then
-                        frmGlobal.engineData.lcStartInvertFlag = tmpData
+                    If frmGlobal.engineData.alStartInvertFlag <> tmpData Then
+                        frmGlobal.engineData.alStartInvertFlag = tmpData
                         frmEthernet.WriteLaunchControl()
                     End If
             End Select
@@ -1273,7 +1300,7 @@ Public Class frmAntiLagControl
 
     ''' <summary>
     ''' Stores the new channel, then reloads. Reloading refreshes the threshold format and unit and
-    ''' lets updateEnable show or hide the box. lcArmValue and lcStartValue stay as stored unit
+    ''' lets updateEnable show or hide the box. alArmValue and alStartValue stay as stored unit
     ''' values and are read again under the new channel type.
     ''' </summary>
     Private Sub channelComboSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -1284,13 +1311,13 @@ Public Class frmAntiLagControl
             tmpData = channelCombo(tmpIndex).SelectedIndex
             Select Case tmpIndex
                 Case 0
-                    If frmGlobal.engineData.lcArmChannel <> tmpData Then
-                        frmGlobal.engineData.lcArmChannel = tmpData
+                    If frmGlobal.engineData.alArmChannel <> tmpData Then
+                        frmGlobal.engineData.alArmChannel = tmpData
                         frmEthernet.WriteLaunchControl()
                     End If
                 Case 1
-                    If frmGlobal.engineData.lcStartChannel <> tmpData Then
-                        frmGlobal.engineData.lcStartChannel = tmpData
+                    If frmGlobal.engineData.alStartChannel <> tmpData Then
+                        frmGlobal.engineData.alStartChannel = tmpData
                         frmEthernet.WriteLaunchControl()
                     End If
             End Select
@@ -1311,16 +1338,16 @@ Public Class frmAntiLagControl
             Select Case tmpIndex
                 Case 0
                     newData = channelValueText(tmpIndex).myValue
-                    newDataEcu = lcToEcuUnits(frmGlobal.engineData.lcArmChannel, newData)
-                    If frmGlobal.engineData.lcArmValue <> newDataEcu Then
-                        frmGlobal.engineData.lcArmValue = newDataEcu
+                    newDataEcu = lcToEcuUnits(frmGlobal.engineData.alArmChannel, newData)
+                    If frmGlobal.engineData.alArmValue <> newDataEcu Then
+                        frmGlobal.engineData.alArmValue = newDataEcu
                         frmEthernet.WriteLaunchControl()
                     End If
                 Case 1
                     newData = channelValueText(tmpIndex).myValue
-                    newDataEcu = lcToEcuUnits(frmGlobal.engineData.lcStartChannel, newData)
-                    If frmGlobal.engineData.lcStartValue <> newDataEcu Then
-                        frmGlobal.engineData.lcStartValue = newDataEcu
+                    newDataEcu = lcToEcuUnits(frmGlobal.engineData.alStartChannel, newData)
+                    If frmGlobal.engineData.alStartValue <> newDataEcu Then
+                        frmGlobal.engineData.alStartValue = newDataEcu
                         frmEthernet.WriteLaunchControl()
                     End If
             End Select

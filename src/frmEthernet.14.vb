@@ -277,8 +277,8 @@ Partial Module frmEthernet
                 engineData.alRevLimitRpmDeadBand = SignedIntConversion(returnDataByte(index + 10), returnDataByte((index + 11)))
                 engineData.alRevLimitRpm = SignedIntConversion(returnDataByte(index + 12), returnDataByte((index + 13)))
 
-                engineData.alTempLimit = SignedIntConversion(returnDataByte(index + 14), returnDataByte((index + 15)))
-                engineData.alTempType = returnDataByte(index + 16)
+                engineData.alTempType = returnDataByte(index + 14)
+                engineData.alTempLimit = SignedIntConversion(returnDataByte(index + 15), returnDataByte((index + 16)))
 
                 index = index + 17
 

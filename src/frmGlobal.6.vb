@@ -20,9 +20,9 @@ Partial Module frmGlobal
     Public Const MAP_SENSOR_TYPE_1_ATM As Byte = 2
     Public Const MAP_SENSOR_TYPE_2_ATM As Byte = 3
     Public Const MAP_SENSOR_TYPE_3_ATM As Byte = 4
-    Public MAP_SENSOR_TYPE_YAMAHA_1 As Object
-    Public MAP_SENSOR_TYPE_YAHAHA_2 As Object
-    Public MAP_SENSOR_TYPE_KAWASAKI_1 As Object
+    Public Const MAP_SENSOR_TYPE_YAMAHA_1 As Byte = 5
+    Public Const MAP_SENSOR_TYPE_YAHAHA_2 As Byte = 6
+    Public Const MAP_SENSOR_TYPE_KAWASAKI_1 As Byte = 7
     Public Const MAP_SENSOR_TYPE_FREQ_1 As Byte = 8
     Public Const MAP_SENSOR_TYPE_FREQ_2 As Byte = 9
     Public Const MAP_SENSOR_TYPE_FREQ_3 As Byte = 10

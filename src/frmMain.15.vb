@@ -328,7 +328,7 @@ Partial Public Class frmMain
         displayFontArray = New String() {"8", "9", "10", "12"}
         displaySizeArray = {"1x1", "1x2", "1x3", "1x4", "1x5", "1x6", "2x1", "2x2", "2x3", "2x4", "2x5", "2x6",
                             "3x1", "3x2", "3x3", "3x4", "4x1", "4x2", "4x3", "5x1", "5x2", "6x1", "6x2"}
-        ethernetTimeOutArray = blankList(10)    ' entry n is n seconds
+        ethernetTimeOutArray = Enumerable.Range(0, 11).Select(Function(n) n & " s").ToArray()    ' entry n is n seconds
         passwordFeatureArray = blankList(31)    ' an empty entry hides its box (frmPassword2)
         modelConfigArray = {"Not Specified", "YMH YFZ450", "Kawasaki KFX450", "Suzuki LTR450", "Suzuki DS450", "Yamaha YFM700R"}
         infoLightArray = {"Injector Open Circuit", "Coil Open Circuit", "Digital Output Open Circuit", "Air Temperature Out of Range",
@@ -357,8 +357,8 @@ Partial Public Class frmMain
         lambdaDisplayTypeArray = {DESIRED_LAMBDA_LAMBDA_STRING, DESIRED_LAMBDA_AFR_STRING}
         lambdaSensorTypeArray = blankList(0)
         lambdaSensorChannelArray = {"None"}.Concat(numbered("Analog ", 7)).ToArray()
-        ' Codes 5 to 7 (Yamaha 1 and 2, Kawasaki 1) are in no known order. The barometer uses the same codes.
-        mapSensorArray = {"None", "User Defined", "1 ATM", "2 ATM", "3 ATM", "", "", ""}.Concat(numbered("Frequency ", 7)).ToArray()
+        ' The barometer uses the same codes.
+        mapSensorArray = {"None", "User Defined", "1 ATM", "2 ATM", "3 ATM", "Yamaha 1", "Yamaha 2", "Kawasaki 1"}.Concat(numbered("Frequency ", 7)).ToArray()
         baroSensorArray = mapSensorArray
         baroChannelArray = {"None", "MAP"}.Concat(numbered("Analog ", 8)).Concat(numbered("Digital ", 7)).ToArray()
         mafSensorTypeArray = {"User Defined", "Mustang", "GM Ecotec"}
@@ -396,8 +396,8 @@ Partial Public Class frmMain
         iacModeTypeArray = {"Manual", "RPM Control"}
         iacPowerLevelArray = {"Always On", "Off After 100 ms", "Off After 1000 ms"}
         iacStepRateArray = {"400 Steps/s", "200 Steps/s", "100 Steps/s", "50 Steps/s", "25 Steps/s"}
-        iacDisableChannelArray = blankList(19)
-        iacRangeExtenderArray = blankList(2)
+        iacDisableChannelArray = {"None"}.Concat(numbered("Digital Input ", 7)).Concat(numbered("Analog ", 8)).Concat(numbered("Frequency ", 4)).ToArray()
+        iacRangeExtenderArray = {"Off", "Low", "High"}
         IacBumpInputArray = {"None"}.Concat(numbered("Digital Input ", 7)).Concat(numbered("Analog ", 8)).ToArray()
         IacBumpOutputArray = numbered("Digital Output ", 10).Concat({"None"}).ToArray()
         startingTempTypeArray = {"Water", "Air"}.Concat(numbered("User ", 8)).ToArray()

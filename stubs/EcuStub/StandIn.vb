@@ -39,7 +39,7 @@ Public Class StandIn
         "45 200 5-199=56:0", "47 350 5-349=57:0", "48 100 5-99=58:0", "4A 100 5-99=5A:0",
         "4D 100 5-99=5C:0", "4E 60 5-59=5D:0", "82 100 5-99=83:0", "4F 600 6-173=5E00:0",
         "44 300 5-134=23:0 135-141:170 143-174:138 175-176:177 177-189:180 190-205:209 206-221:193 222-254:225",
-        "49 160 5-103=59:0 104-105:100 106:99 107-154:102 156-158:156",
+        "49 160 5-154=59:0 156-158:156",
         "08 700 5-21=1E:0 22:55 24:58 25-27:20 29-40:24 41:18 42:17 43-53:38 54-59:49 60:79 61:80 " &
         "62-95=1F:0 96-97=1E:56 98:94 99:95 101-106=25:47 108-111:53 112=1E:117 113:118 114=25:57 " &
         "115=1E:78 116-117:76 118-121:71 122:75 123-128:81 129-134:63 135-136=25:60 137-142=1E:302 " &
@@ -365,6 +365,8 @@ Public Class StandIn
         Dim rpm As Integer = Math.Min((rx(4) * 256 + rx(5)) \ 500, 23)
         rx(48) = &H3    ' systemStatus1: 0x01 running (clear = reboot detected), 0x02 co-processor OK
         rx(53) = &H5    ' p2SystemStatus: 0x01 valid configuration, 0x04 valid state
+        rx(57) = &HFF   ' digitalOutputEnable1 and 2: every digital output enabled, none tripped
+        rx(58) = &HFF
         For Each at As Integer In {49, 240}     ' ignition and fuel lookups: load1, load2, rpm1, rpm2
             rx(at) = load
             rx(at + 1) = load + 1

@@ -29,33 +29,65 @@ Public Class JoinedPartsTests
     End Sub
 
     ''' <summary>
-    ''' Tuning › Anti-Lag Control: enable, dead band and rev limit are sent and read back as
-    ''' Anti-Lag's own, and Launch Control's stay as they were.
+    ''' Tuning › Anti-Lag Control: enable, dead band, rev limit, arm channel, one cell of each grid
+    ''' (the load axis auto-filled first, 0 to 100) and the temperature type and limit are sent and read back as Anti-Lag's own, with no
+    ''' message, and Launch Control's stay as they were.
     ''' </summary>
     <Fact>
-    Public Sub AntiLagSendsItsOwnEnableDeadBandAndRevLimit()
+    Public Sub AntiLagSendsItsOwnSettingsGridsAndTemperature()
         Online()
         Dim writes = Ecu.Sent(&H59).Count
-        Dim launch = Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand})
+        Dim shownDialogs = App.Dialogs.Count
+        Dim launch = Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand,
+                                    welmeLin.frmGlobal.engineData.lcArmChannel, welmeLin.frmGlobal.engineData.lcTimeArray(3),
+                                    welmeLin.frmGlobal.engineData.lcRevLimitRpmArray(3), welmeLin.frmGlobal.engineData.lcIgnitionCompArray(3)})
         Ui(Sub()
                Main.menuAntiLagControl.PerformClick()
                Dim form = Forms.frmAntiLagControl
                Field(Of CheckBox)(form, "myEnable").Checked = True
                TypeInto(Field(Of welmeLin.MyTextBox)(form, "alDeadBandText"), "150")
                TypeInto(Field(Of welmeLin.MyTextBox)(form, "alRpmText"), "6500")
+               Field(Of welmeLin.MyComboBox())(form, "channelCombo")(0).SelectedIndex = 3
+               Dim grids = Field(Of welmeLin.simpleGrid())(form, "myGrid")
+               EditCell(grids(0), 3, 0, "12.5")
+               EditCell(grids(1), 3, 0, "-5")
+               Field(Of Button())(form, "afButton")(0).PerformClick()
+               EditCell(grids(2), 3, 0, "40")
+               Field(Of welmeLin.MyComboBox)(form, "tempCombo").SelectedIndex = 1
+               TypeInto(Field(Of welmeLin.MyTextBox)(form, "tempValue"), "95")
                form.Close()
            End Sub)
-        Assert.Equal(writes + 3, Ecu.Sent(&H59).Count)
-        Assert.Equal({1, 150, 6500, launch(0), launch(1)},
+        Assert.Equal(writes + 10, Ecu.Sent(&H59).Count)
+        Assert.Equal(shownDialogs, App.Dialogs.Count)
+        Assert.Equal({"1", "150", "6500", "3", "12.5", "-5.0", "40.0", "1", "95.0"},
                      Ui(Function()
                             With welmeLin.frmGlobal.engineData
                                 .alEnable = 0
                                 .alRevLimitRpmDeadBand = 0
                                 .alRevLimitRpm = 0
+                                .alArmChannel = 0
+                                .alTempType = 0
+                                .alTempLimit = 0
+                                .alFuelCompArray(3) = 0
+                                .alIgnitionCompArray(3) = 0
+                                .alLoadArray(3) = 0
                                 Assert.True(welmeLin.frmEthernet.ReadlaunchControl())
-                                Return {CInt(.alEnable), .alRevLimitRpmDeadBand, .alRevLimitRpm, .lcEnable, .lcRevLimitRpmDeadBand}
                             End With
+                            Main.menuAntiLagControl.PerformClick()
+                            Dim form = Forms.frmAntiLagControl
+                            Dim grids = Field(Of welmeLin.simpleGrid())(form, "myGrid")
+                            Dim shown = {CStr(welmeLin.frmGlobal.engineData.alEnable), Field(Of welmeLin.MyTextBox)(form, "alDeadBandText").Text,
+                                         Field(Of welmeLin.MyTextBox)(form, "alRpmText").Text,
+                                         CStr(Field(Of welmeLin.MyComboBox())(form, "channelCombo")(0).SelectedIndex),
+                                         grids(0)(3, 0).Value, grids(1)(3, 0).Value, grids(2)(3, 0).Value,
+                                         CStr(Field(Of welmeLin.MyComboBox)(form, "tempCombo").SelectedIndex),
+                                         Field(Of welmeLin.MyTextBox)(form, "tempValue").Text}
+                            form.Close()
+                            Return shown
                         End Function))
+        Assert.Equal(launch, Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand,
+                                            welmeLin.frmGlobal.engineData.lcArmChannel, welmeLin.frmGlobal.engineData.lcTimeArray(3),
+                                            welmeLin.frmGlobal.engineData.lcRevLimitRpmArray(3), welmeLin.frmGlobal.engineData.lcIgnitionCompArray(3)}))
         Assert.Empty(App.Errors)
     End Sub
 

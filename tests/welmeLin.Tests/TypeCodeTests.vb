@@ -97,6 +97,28 @@ Public Class TypeCodeTests
         Assert.Empty(App.Errors)
     End Sub
 
+    ''' <summary>
+    ''' Setup › Sensors: MAP type Kawasaki 1, chosen by name, takes its own calibration points and
+    ''' sends them, with no unknown-type message.
+    ''' </summary>
+    <Fact>
+    Public Sub MapTypeChosenByNameTakesItsCalibration()
+        Online()
+        Dim shownDialogs = App.Dialogs.Count
+        Dim setupWrites = Ecu.Sent(&H1E).Count
+        Ui(Sub()
+               Main.MenuSetupSensors.PerformClick()
+               Dim combo = CType(GetType(welmeLin.frmSensor).GetField("mapCombo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Forms.frmSensor), welmeLin.MyComboBox)
+               combo.SelectedIndex = combo.Items.IndexOf("Kawasaki 1")
+               Forms.frmSensor.Close()
+           End Sub)
+        Assert.Equal(shownDialogs, App.Dialogs.Count)
+        Assert.Equal(setupWrites + 1, Ecu.Sent(&H1E).Count)
+        Assert.Equal({7, CInt(CShort(welmeLin.frmGlobal.kpa2psi(1189))), CInt(CShort(welmeLin.frmGlobal.kpa2psi(11409)))},
+                     Ui(Function() {CInt(welmeLin.frmGlobal.engineData.mapSensorType), CInt(welmeLin.frmGlobal.engineData.mapSensorLowerCal), CInt(welmeLin.frmGlobal.engineData.mapSensorUpperCal)}))
+        Assert.Empty(App.Errors)
+    End Sub
+
     ''' <summary>The frame of digital output #1 in On/Off Control (use inside Ui).</summary>
     Private Shared Function OutputFrame() As welmeLin.MyFrameBox
         Return Find(Of welmeLin.MyFrameBox)(Forms.frmDigitalOutput).First(Function(f) f.Text.StartsWith("Digital Output #1 "))

@@ -148,6 +148,29 @@ Public Class WindowTests
         Assert.Empty(App.Errors)
     End Sub
 
+    ''' <summary>
+    ''' Diagnostics › Output: firing digital output #3 sends it, and once its time is up (Timer1's
+    ''' turnAllOff) the ECU's status leaves its box enabled with no over-current message.
+    ''' </summary>
+    <Fact>
+    Public Sub DigitalOutputFiresWithNoOverCurrent()
+        Ecu.Start()
+        Assert.True(Ecu.Connect())
+        Dim fires = Ecu.Sent(&H2E).Count
+        Dim boxEnabled = Ui(Function()
+                                Main.MenuOutputDiagnostics.PerformClick()
+                                With Forms.frmOutputDiagnostics
+                                    .digitalOutputbutton(2).PerformClick()
+                                    .turnAllOff()
+                                    Return .digitalOutputCheck(2).Enabled
+                                End With
+                            End Function)
+        Assert.True(Ecu.Sent(&H2E).Count > fires, "nothing fired")
+        Assert.True(boxEnabled, "output #3 locked out")
+        Assert.DoesNotContain(App.Messages, Function(m) m.Contains("Over Current"))
+        Assert.Empty(App.Errors)
+    End Sub
+
     <Fact>
     Public Sub ConfigurationErrorShowsFrmConfigUntilMended()
         Ecu.Start()
