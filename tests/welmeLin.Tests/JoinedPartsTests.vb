@@ -38,9 +38,10 @@ Public Class JoinedPartsTests
         Online()
         Dim writes = Ecu.Sent(&H59).Count
         Dim shownDialogs = App.Dialogs.Count
-        Dim launch = Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand,
-                                    welmeLin.frmGlobal.engineData.lcArmChannel, welmeLin.frmGlobal.engineData.lcTimeArray(3),
-                                    welmeLin.frmGlobal.engineData.lcRevLimitRpmArray(3), welmeLin.frmGlobal.engineData.lcIgnitionCompArray(3)})
+        Dim launchFields = Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand,
+                                       welmeLin.frmGlobal.engineData.lcArmChannel, welmeLin.frmGlobal.engineData.lcTimeArray(3),
+                                       welmeLin.frmGlobal.engineData.lcRevLimitRpmArray(3), welmeLin.frmGlobal.engineData.lcIgnitionCompArray(3)}
+        Dim launch = Ui(launchFields)
         Ui(Sub()
                Main.menuAntiLagControl.PerformClick()
                Dim form = Forms.frmAntiLagControl
@@ -85,9 +86,7 @@ Public Class JoinedPartsTests
                             form.Close()
                             Return shown
                         End Function))
-        Assert.Equal(launch, Ui(Function() {CInt(welmeLin.frmGlobal.engineData.lcEnable), welmeLin.frmGlobal.engineData.lcRevLimitRpmDeadBand,
-                                            welmeLin.frmGlobal.engineData.lcArmChannel, welmeLin.frmGlobal.engineData.lcTimeArray(3),
-                                            welmeLin.frmGlobal.engineData.lcRevLimitRpmArray(3), welmeLin.frmGlobal.engineData.lcIgnitionCompArray(3)}))
+        Assert.Equal(launch, Ui(launchFields))
         Assert.Empty(App.Errors)
     End Sub
 
@@ -154,9 +153,4 @@ Public Class JoinedPartsTests
         Assert.Contains("welmeLinMonitorHelp.chm", App.Messages(1))
         Assert.Contains("welmeLinWireDiagram.pdf", App.Messages(2))
     End Sub
-
-    ''' <summary>A private control of a form, by its field name.</summary>
-    Private Shared Function Field(Of T)(ByVal form As Form, ByVal name As String) As T
-        Return CType(form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), T)
-    End Function
 End Class

@@ -212,6 +212,11 @@ Friend Module FormHelp
         Assert.True(box.Parent.SelectNextControl(box, True, True, True, True))
     End Sub
 
+    ''' <summary>A private control of a form, by its field name.</summary>
+    Public Function Field(Of T)(ByVal form As Form, ByVal name As String) As T
+        Return CType(form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), T)
+    End Function
+
     ''' <summary>Types text into a grid cell and presses Enter; other selected cells stay selected.</summary>
     Public Sub EditCell(ByVal grid As DataGridView, ByVal col As Integer, ByVal row As Integer, ByVal text As String)
         grid.CurrentCell = grid(col, row)

@@ -108,7 +108,7 @@ Public Class TypeCodeTests
         Dim setupWrites = Ecu.Sent(&H1E).Count
         Ui(Sub()
                Main.MenuSetupSensors.PerformClick()
-               Dim combo = CType(GetType(welmeLin.frmSensor).GetField("mapCombo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Forms.frmSensor), welmeLin.MyComboBox)
+               Dim combo = Field(Of welmeLin.MyComboBox)(Forms.frmSensor, "mapCombo")
                combo.SelectedIndex = combo.Items.IndexOf("Kawasaki 1")
                Forms.frmSensor.Close()
            End Sub)
