@@ -91,7 +91,7 @@ Public Class MyFrameBox
 End Class
 
 ''' <summary>
-''' Grid sized by its owner: the user adds and deletes no rows.
+''' Grid sized by its owner: the user adds and deletes no rows, and it shows no row or column headers.
 ''' </summary>
 Public Class simpleGrid
     Inherits DataGridView
@@ -100,12 +100,14 @@ Public Class simpleGrid
         MyBase.New()
         AllowUserToAddRows = False
         AllowUserToDeleteRows = False
+        RowHeadersVisible = False
+        ColumnHeadersVisible = False
     End Sub
 End Class
 
 ''' <summary>
 ''' Grid that tells its CellEndEdit handler, through myEscKeyPressedFlag, that Esc cancelled the
-''' edit. The flag stays set until the next edit begins.
+''' edit. The flag stays set until the next edit begins. It shows row and column headers.
 ''' </summary>
 Public Class MyOtherDataGridView
     Inherits simpleGrid
@@ -113,6 +115,12 @@ Public Class MyOtherDataGridView
     Public myEscKeyPressedFlag As Boolean
     Public MyTypeFlag As Byte
     Public MyUnitFlag As Byte
+
+    Public Sub New()
+        MyBase.New()
+        RowHeadersVisible = True
+        ColumnHeadersVisible = True
+    End Sub
 
     Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
         myEscKeyPressedFlag = False

@@ -82,7 +82,8 @@ Public Class frmTables
 
     ''' <summary>
     ''' With overrideDisposeFlag set, the close is cancelled and the form is only hidden, which
-    ''' keeps this instance. open is cleared only for user closes.
+    ''' keeps this instance; shown with ShowDialog it closes, as that only hides it and ends the
+    ''' dialog. open is cleared only for user closes.
     ''' </summary>
     Private Sub frmFormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
@@ -90,7 +91,7 @@ Public Class frmTables
         End If
         'always save the state so we can minimize/maximize with main form
         saveWindow(windowNumber).windowState = Me.WindowState
-        If overrideDisposeFlag = True Then
+        If overrideDisposeFlag = True And Not Me.Modal Then
             e.Cancel = True
             Me.Visible = False
         End If

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Parts of frmMain's toolbar and menus that issue 16 joined, run as frmMain joins them: the
-''' marker buttons, Anti-Lag Control, System Diagnostics, Channel Selection and the help items.
+''' marker buttons, Anti-Lag Control, System Diagnostics, Channel Selection, the help items and the viewer.
 ''' </summary>
 Public Class JoinedPartsTests
     ''' <summary>
@@ -152,5 +152,20 @@ Public Class JoinedPartsTests
         Assert.Contains("welmeLinManual.pdf", App.Messages(0))
         Assert.Contains("welmeLinMonitorHelp.chm", App.Messages(1))
         Assert.Contains("welmeLinWireDiagram.pdf", App.Messages(2))
+    End Sub
+
+    ''' <summary>Help › peViewer starts the viewer program found on the PATH (stubs/peViewer) with no message.</summary>
+    <Fact>
+    Public Sub ViewerItemStartsTheViewerOnThePath()
+        App.Start()
+        App.Messages.Clear()
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", IO.Path.GetFullPath(IO.Path.Combine(AppContext.BaseDirectory, "../../../../../stubs")) & IO.Path.PathSeparator & path)
+        Try
+            Ui(Sub() Main.menuViewer.PerformClick())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+        End Try
+        Assert.Empty(App.Messages)
     End Sub
 End Class
