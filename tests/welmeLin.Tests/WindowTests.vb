@@ -154,8 +154,7 @@ Public Class WindowTests
     ''' </summary>
     <Fact>
     Public Sub DigitalOutputFiresWithNoOverCurrent()
-        Ecu.Start()
-        Assert.True(Ecu.Connect())
+        Online()
         Dim fires = Ecu.Sent(&H2E).Count
         Dim boxEnabled = Ui(Function()
                                 Main.MenuOutputDiagnostics.PerformClick()
