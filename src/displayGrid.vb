@@ -84,6 +84,11 @@ Public Class displayGrid
                                         bForecolour, _
                                         e.CellBounds, sFormat)
         Catch
+        Finally
+            bBackcolour.Dispose()
+            striptingPen.Dispose()
+            bForecolour.Dispose()
+            sFormat.Dispose()
         End Try
 
         If e.Handled = False Then
