@@ -254,9 +254,9 @@ Public Class frm3dPlot
                         ReDim zData(UBound(engineData.comp(0).array, 2), UBound(engineData.comp(0).array, 1))
                         graphIndex = windowWithFocus - wWNewCompFuel
                     Case wTCDesiredT
-                        ReDim xData(UBound(engineData.tcDesiredArray.xArray))
-                        ReDim yData(UBound(engineData.tcDesiredArray.yArray))
-                        ReDim zData(UBound(engineData.tcDesiredArray.array, 2), UBound(engineData.tcDesiredArray.array, 1))
+                        ReDim xData(UBound(engineData.tcDesiredArray.yArray))
+                        ReDim yData(UBound(engineData.tcDesiredArray.xArray))
+                        ReDim zData(UBound(engineData.tcDesiredArray.array, 1), UBound(engineData.tcDesiredArray.array, 2))
                         graphIndex = 0
 
                 End Select
@@ -410,7 +410,7 @@ Public Class frm3dPlot
         For i = 1 To iMax
             investigate = xData(i)
             If investigate > xMax Then xMax = investigate
-            If investigate < xMin Then xMin = 0
+            If investigate < xMin Then xMin = investigate
         Next i
 
         yMax = yData(0)
@@ -941,6 +941,7 @@ Public Class frm3dPlot
                             e.FillEllipse(br, X1 - radius, Y1 - radius, 2 * radius, 2 * radius)
 
                     End Select
+                    If br IsNot Nothing Then br.Dispose()
 
                 Next
             Next
@@ -1096,6 +1097,12 @@ Public Class frm3dPlot
                 Debug.Print("fix this")
 
         End Select
+
+        scaleBrush.Dispose()
+        xBrush.Dispose()
+        yBrush.Dispose()
+        plotPaint.Dispose()
+        plotMeshPaint.Dispose()
 
 
     End Sub
