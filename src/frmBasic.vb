@@ -333,6 +333,7 @@ Public Class frmBasic
             newText = myTrackBar(i).Value.ToString("F0") & " " & frmGlobal.myDegChar
         End If
         Dim size As SizeF = graphics.MeasureString(newText, font)
+        graphics.Dispose()
         myTrackBarLabel(i).Text = newText
         Dim left As Single = myTrackBarFrame(i).Width - size.Width - 20
         Dim top As Single = myTrackBar(i).Top + (myTrackBar(i).Height / 2) - (size.Height / 2)
@@ -348,6 +349,7 @@ Public Class frmBasic
         newText = "Idle" & vbCrLf & "Rpm" & vbCrLf & "Bump" & vbCrLf
         newText &= myIdleTrackBar.Value.ToString("F0")
         Dim size As SizeF = graphics.MeasureString(newText, font)
+        graphics.Dispose()
         myIdleTrackBarLabel.Text = newText
         Dim left As Single = myIdleTrackBar.Right + 10
         Dim top As Single = myIdleTrackBar.Top + (myIdleTrackBar.Height / 2) - (size.Height / 2)
