@@ -303,6 +303,7 @@ Public Class frmBrowser
                 ' The percent sign becomes a space before conversion, so "150%" gives 150 and a
                 ' zoom factor of 1.5. Text that cannot be converted keeps the current factor.
                 newZoomValue = CSng(zoomStr)
+                rtb.ZoomFactor = newZoomValue / 100
             Catch
                 newZoomValue = rtb.ZoomFactor * 100
             End Try
