@@ -1214,7 +1214,14 @@ Public Class frmCompA
             Try
                 value = CSng(loadGrid(0, e.RowIndex).Value)
             Catch
-                value = engineData.comp(myIndex).loadArray(e.RowIndex)
+                Select Case engineData.loadType
+                    Case LOAD_TYPE_TPS
+                        value = EcuUnitsToPercent(engineData.comp(myIndex).loadArray(e.RowIndex))
+                    Case LOAD_TYPE_MAP
+                        value = EcuUnitsToPressure(engineData.comp(myIndex).loadArray(e.RowIndex))
+                    Case LOAD_TYPE_MAF
+                        value = EcuUnitsToGramsPerRev(engineData.comp(myIndex).loadArray(e.RowIndex))
+                End Select
             End Try
 
             ' adjust the value in the array as necessary
@@ -1250,7 +1257,7 @@ Public Class frmCompA
             Try
                 value = CSng(tempGrid(e.ColumnIndex, 0).Value)
             Catch
-                value = engineData.comp(myIndex).tempArray(e.ColumnIndex)
+                value = EcuUnitsToTemperature(engineData.comp(myIndex).tempArray(e.ColumnIndex))
             End Try
             ' adjust the value in the array as necessary
 
@@ -1581,7 +1588,7 @@ Public Class frmCompA
             If myEnable = True Then
                 Me.SuspendLayout()
                 If backGroundFlag = True Then
-                    tempColor = Color.Aquamarine
+                    tempColor = myColor
                 Else
                     tempColor = Color.Red
                 End If
