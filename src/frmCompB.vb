@@ -1208,7 +1208,7 @@ Public Class frmCompB
             Try
                 myValue = tpsGrid(0, e.RowIndex).Value
             Catch
-                myValue = engineData.pComp(myIndex).tpsArray(e.RowIndex)
+                myValue = EcuUnitsToPercent(engineData.pComp(myIndex).tpsArray(e.RowIndex))
 
             End Try
 
@@ -1239,7 +1239,7 @@ Public Class frmCompB
                 myValue = pressureGrid(e.ColumnIndex, 0).Value
 
             Catch
-                myValue = engineData.pComp(myIndex).pressureArray(e.ColumnIndex)
+                myValue = EcuUnitsToPressure(engineData.pComp(myIndex).pressureArray(e.ColumnIndex))
 
             End Try
 
@@ -1477,7 +1477,9 @@ Public Class frmCompB
         Dim yNum As Byte = 3
         'find values
         lookupX1 = 0
+        lookupX2 = 0
         lookupY1 = 0
+        lookupY2 = 0
 
         'find value -- use pressure
         Select Case myIndex
@@ -1526,8 +1528,9 @@ Public Class frmCompB
     End Sub
 
     ''' <summary>
-    ''' True paints the four bracketing cells Aquamarine and False paints them red as the live
-    ''' lookup marker. Nothing is painted while the unit is offline or compensation is disabled.
+    ''' True paints the four bracketing cells in the table colour and False paints them red as the
+    ''' live lookup marker. Nothing is painted while the unit is offline or compensation is
+    ''' disabled.
     ''' </summary>
     Private Sub HighlightGrid(ByVal backGroundFlag As Boolean)
         'remove old lookup
@@ -1539,7 +1542,7 @@ Public Class frmCompB
                 Me.SuspendLayout()
 
                 If backGroundFlag Then
-                    highLightColor = Color.Aquamarine
+                    highLightColor = myColor
                 Else
                     highLightColor = Color.Red
                 End If
