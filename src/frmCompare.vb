@@ -209,8 +209,9 @@ Public Class frmCompare
             Exit Sub
         End If
 
-        ' With no differing bytes, checkKeys is not called and the grid is not refilled.
+        ' With no differing bytes, checkKeys still runs so the grid is refilled with zero counts.
         If identicalFlag Then
+            checkKeys()
             Label1.Text = "Files are the same!"
         Else
 
@@ -225,7 +226,7 @@ Public Class frmCompare
     End Sub
 
     Private Sub display(ByVal tmpStr As String)
-        ' Each call adds one line to TextBox3. Nothing in this form clears it.
+        ' Each call adds one line to TextBox3. checkKeys clears it before each compare.
         TextBox3.AppendText(tmpStr & Chr(13) & Chr(10))
     End Sub
 
@@ -240,6 +241,8 @@ Public Class frmCompare
             keyCount(count) = 0
 
         Next count
+        TextBox3.Clear()
+        TextBox3.Visible = False
         display("")
         For i = 0 To UBound(index)
             ' Zero marks an empty slot, so only positive entries are looked up. Offset 0 lies in a
@@ -330,6 +333,11 @@ Public Class frmCompare
             dataGrid.Item(j + 2, y).Style.BackColor = Color.Yellow
             dataGrid.Item(j + 2, y).Style.ForeColor = Color.Black
 
+        Else
+            dataGrid.Item(j, y).Value = Nothing
+            dataGrid.Item(j + 2, y).Value = Nothing
+            dataGrid.Item(j + 2, y).Style.BackColor = Color.Blue
+            dataGrid.Item(j + 2, y).Style.ForeColor = Color.White
         End If
     End Sub
 
