@@ -701,7 +701,11 @@ Public Class frmCylinderFuel
         index = CType(sender, simpleGrid).Tag
 
         'Restore the color
-        compGrid(index).Item(e.ColumnIndex, 0).Style.BackColor = Color.Aquamarine
+        If (frmGlobal.engineData.cylinderCompFuelEnable = 0) Then
+            compGrid(index).Item(e.ColumnIndex, 0).Style.BackColor = DISABLE_COLOR
+        Else
+            compGrid(index).Item(e.ColumnIndex, 0).Style.BackColor = Color.Aquamarine
+        End If
 
 
         ' If the cell text cannot convert to Single, the stored compensation is used instead.
