@@ -85,8 +85,8 @@ Public Class frmCylinderIgnition
 
         frmGlobal.saveWindow(windowNumber).open = True
 
-        ' The saved position and size are applied only in Normal state, before the saved
-        ' WindowState, so they become the restore bounds.
+        ' The saved position is applied only in Normal state, before the saved WindowState, so it
+        ' becomes the restore bounds. The size is fixed (FixedSingle border).
         If Me.WindowState = FormWindowState.Normal Then
             Me.Top = frmGlobal.saveWindow(windowNumber).top
             Me.Left = frmGlobal.saveWindow(windowNumber).left
@@ -192,7 +192,7 @@ Public Class frmCylinderIgnition
             ElseIf timingMapType = frmGlobal.CYLINDER_COMP_IGNITION_TYPE_RPM Then
                 inputGrid(i, 0).Value = (frmGlobal.engineData.cylinderCompIgnitionInputArray(i)).ToString("F0")
             ElseIf timingMapType = frmGlobal.CYLINDER_COMP_IGNITION_TYPE_TPS Then
-                inputGrid(i, 0).Value = (frmGlobal.EcuUnitsToAngle(frmGlobal.engineData.cylinderCompIgnitionInputArray(i))).ToString("F1")
+                inputGrid(i, 0).Value = (frmGlobal.EcuUnitsToPercent(frmGlobal.engineData.cylinderCompIgnitionInputArray(i))).ToString("F1")
             Else
                 MsgBox("bad data")
             End If
