@@ -875,7 +875,7 @@ Partial Public Class frmDataAcquisition
             End If
 
             If (dataAcquisitionSaveList(15) And 1) = 1 Then
-                DecodeFileHeader = DecodeFileHeader & "pwmCtrlDesired[0],"
+                DecodeFileHeader = DecodeFileHeader & "pwmCtrlDesired[1],"
                 dataAcquisitionListCount = dataAcquisitionListCount + 1
             End If
             If (dataAcquisitionSaveList(15) And 2) = 2 Then
