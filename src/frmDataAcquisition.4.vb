@@ -429,7 +429,7 @@ Partial Public Class frmDataAcquisition
                 ' Same two forms as the &H20 channel. The column count does not depend on
                 ' userTempEnable.
                 If frmGlobal.engineData.userTempEnable > 0 Then
-                    tmpFloat = (((x(j) * 256 + x(j + 1)) / 10.0) - frmGlobal.dataAcquisitionAnalogOffset(4).calValue) * frmGlobal.dataAcquisitionAnalogScale(4).calValue
+                    tmpFloat = (((x(j) * 256 + x(j + 1)) / 10.0) - frmGlobal.dataAcquisitionAnalogOffset(6).calValue) * frmGlobal.dataAcquisitionAnalogScale(6).calValue
                     If frmGlobal.dataAcquisitionTemperatureType = 1 Then
                         tmpFloat = (tmpFloat - 32.2) * 5.0 / 9.0
                     End If
