@@ -328,9 +328,10 @@ Public Class frmDigitalInput
                         Combo(index).Items.Add("Not Available")
                     Case Else
                         MsgBox("Unknown digital Input " & engineData.digitalInputType(index))
+                        Combo(index).Items.Clear()
                         engineData.digitalInputType(index) = DIGITAL_INPUT_TYPE_OFF
                 End Select
-                Combo(index).SelectedIndex = 0
+                If Combo(index).Items.Count > 0 Then Combo(index).SelectedIndex = 0
             Else
                 'Setup input type combo boxes
                 Frame(index).Enabled = True
@@ -507,7 +508,6 @@ Public Class frmDigitalInput
                 End If
             Next
         Else
-            engineData.digitalInputType(digitalInputChannel) = DIGITAL_INPUT_TYPE_OFF
             MsgBox("Shit Cut Only on Channel 1")
             returnValue = False
         End If
