@@ -8,6 +8,7 @@ Public Class frmDisplay
     Private displaySizeCombo As ToolStripComboBox
     Private displayFontSize As Byte
     Private displayFontCombo As ToolStripComboBox
+    Private cellFont As Font
     ''' <summary>
     ''' This holds the per-position text, colours and tooltip computed in updateValues and copied
     ''' into the grid cell pair.
@@ -1112,12 +1113,15 @@ Public Class frmDisplay
             ' Labels are looked up by the stored code. A code outside 0 to 105 throws here.
             value(index).name = displayNameArray(myDisplayNames(index, myIndex))
         Next index
+        Dim oldFont As Font = cellFont
+        cellFont = New Font("Arial", displayFontSize, FontStyle.Regular)
         For rowIndex = 0 To grid.RowCount - 1
             For columnIndex = 0 To grid.ColumnCount - 1
                 ' Every cell gets the selected font, so a size or font change needs a full reload.
-                grid.Item(columnIndex, rowIndex).Style.Font = New Font("Arial", displayFontSize, FontStyle.Regular)
+                grid.Item(columnIndex, rowIndex).Style.Font = cellFont
             Next columnIndex
         Next rowIndex
+        If oldFont IsNot Nothing Then oldFont.Dispose()
         ' Setting Checked does not raise Click, so this only syncs the menu tick with the stored
         ' flag.
         menuInlcudeDigital.Checked = myDisplayIncludeDigital(myIndex)
@@ -1145,11 +1149,11 @@ Public Class frmDisplay
         Dim drawT As Single
         Dim rectf As SizeF
         ' The disabled state is drawn with this brush, which is yellow.
-        Dim redBrush As New SolidBrush(Color.Yellow)
-        Dim redError As New SolidBrush(Color.Red)
-        Dim greenBrush As New SolidBrush(Color.LimeGreen)
-        Dim blackPen As New Pen(Color.Black)
-        Dim grayBrush As New SolidBrush(Color.Gray)
+        Dim redBrush As Brush = Brushes.Yellow
+        Dim redError As Brush = Brushes.Red
+        Dim greenBrush As Brush = Brushes.LimeGreen
+        Dim blackPen As Pen = Pens.Black
+        Dim grayBrush As Brush = Brushes.Gray
         Dim penWidth As Integer
         Dim index As Integer
         Dim position As Integer
@@ -1409,15 +1413,18 @@ Public Class frmDisplay
                 Using reader As BinaryReader = New BinaryReader(fileInfo.OpenRead())
 
                     ' read things here
-                    myDisplaySize(myIndex) = reader.ReadByte()
-                    myDisplayFont(myIndex) = reader.ReadByte()
+                    Dim sizeCode As Byte = reader.ReadByte()
+                    If sizeCode <= UBound(displaySizeArray) Then myDisplaySize(myIndex) = sizeCode
+                    Dim fontCode As Byte = reader.ReadByte()
+                    If fontCode <= UBound(displayFontArray) Then myDisplayFont(myIndex) = fontCode
                     myDisplayIncludeDigital(myIndex) = reader.ReadBoolean()
                     For index As Integer = 0 To UBound(myDisplayNames)
                         ' ReadByte throws at end of stream. Swallowing that per entry means a file
                         ' with fewer positions only overwrites the first ones and leaves the rest
                         ' as they were.
                         Try
-                            myDisplayNames(index, myIndex) = reader.ReadByte()
+                            Dim code As Byte = reader.ReadByte()
+                            If code <= UBound(displayNameArray) Then myDisplayNames(index, myIndex) = code
                         Catch
                         End Try
                     Next index
