@@ -2193,6 +2193,7 @@ Partial Public Class frmEtc
         ' Nothing is drawn while setupFlag is set, so captions appear only once the first setup
         ' pass has ended and the tabs repaint.
         If setupFlag Then
+            sf.Dispose()
             Exit Sub
         End If
 
@@ -2218,6 +2219,8 @@ Partial Public Class frmEtc
             tabFont = New Font(tc.Font, FontStyle.Regular)
             e.Graphics.DrawString(strTitle, tabFont, Brushes.Black, New RectangleF(r.X, r.Y, r.Width, r.Height), sf)
         End If
+        tabFont.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub setupEnable()
@@ -2629,20 +2632,20 @@ Partial Public Class frmEtc
                     Try
                         volts = CSng(.Item(e.ColumnIndex, e.RowIndex).Value)
                     Catch
-                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcPpsSetpointArray(e.RowIndex))
+                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcPpsSetpointArray(e.ColumnIndex))
                     End Try
                 Case 0
 
                     Try
                         volts = CSng(.Item(e.ColumnIndex, e.RowIndex).Value)
                     Catch
-                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcTpsPrimarySetpointArray(e.RowIndex))
+                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcTpsPrimarySetpointArray(e.ColumnIndex))
                     End Try
                 Case 1
                     Try
                         volts = CSng(.Item(e.ColumnIndex, e.RowIndex).Value)
                     Catch
-                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcTpsSecondarySetpointArray(e.RowIndex))
+                        volts = frmGlobal.EcuUnitsToPwm(frmGlobal.engineData.etcTpsSecondarySetpointArray(e.ColumnIndex))
                     End Try
 
                 Case Else
