@@ -495,6 +495,7 @@ Partial Module frmEthernet
                 replyBuffer = SendUdpData(result)
                 DataAcqStartStop = CheckForOK(replyBuffer)
             End If
+        Else
             DataAcqStartStop = True
         End If
     End Function
