@@ -246,10 +246,13 @@ Partial Module frmEthernet
                 readDataExpanderData = False
             End Try
             '
+            If readDataExpanderData = True AndAlso receiveBytes.Length < 4 + 2 * (UBound(dataExpander) + 1) Then
+                readDataExpanderData = False
+            End If
             If readDataExpanderData = True Then
                 loc = 4
-                ' No length check: the reply must hold at least 4 + 2 * (UBound(dataExpander) + 1)
-                ' bytes, or the index goes out of range.
+                ' The reply must hold at least 4 + 2 * (UBound(dataExpander) + 1)
+                ' bytes; a shorter one is not decoded and returns False.
                 For ii = 0 To UBound(dataExpander)
                     ' Big-endian signed millivolts. Example: bytes 1 and 244 give 500, which is
                     ' 0.5 V; bytes 255 and 56 give -200, which is -0.2 V.
