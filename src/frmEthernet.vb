@@ -89,12 +89,13 @@ Partial Module frmEthernet
         incorrectVersionModeFlag = False
         Select Case decodeHelloResult
             Case 1
-                If displayFoundFlag Then
                     ReadVersion(True)
                     If checkForValidVersion() Then
                         Dim msg As String
                         msg = "ECU Found!" & vbCrLf & "IP Address " & destIpAddress & vbCrLf
-                        frmMain.myMsgBox(msg)
+                        If displayFoundFlag Then
+                            frmMain.myMsgBox(msg)
+                        End If
                         ecuOnline = True
                     Else
                         Dim expectedVersion As String
@@ -121,7 +122,6 @@ Partial Module frmEthernet
                         frmMain.UpdateStatusBar()
                         frmMain.myMsgBox(msg, myMsgBoxType.Critical)
                     End If
-                End If
             Case 2
                 frmMain.UpdateStatusBar()
                 bootLoadModeFlag = True
@@ -584,7 +584,7 @@ Partial Module frmEthernet
         ' Send
         Dim dataToReceive() As Byte
         Dim dummyArray(0) As Byte
-        Dim result As Boolean = True
+        Dim result As Boolean = ecuOnline
         ' The sequence byte wraps from 255 to 0 so it always fits the Byte slot in dataToSend(3).
         If realTimeDataCounter < 255 Then
             realTimeDataCounter += 1
