@@ -127,6 +127,13 @@ Public Class frmEthernetSetup
     Private Sub SetupFrame()
         Dim tempInteger As Integer
 
+        ' Controls left from an earlier setup of this hidden instance are removed before new ones are built.
+        If timeOutCombo IsNot Nothing Then
+            timeOutCombo.Dispose()
+            timeOutLabel.Dispose()
+            myLabel.Dispose()
+        End If
+
         ' Receive Timeout
         timeOutCombo = New MyComboBox
         Controls.Add(timeOutCombo)
