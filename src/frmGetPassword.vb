@@ -15,7 +15,9 @@ Public Class frmGetPassword
 
     Private Sub setupFrame()
         Dim textSize As SizeF
-        textSize = Me.CreateGraphics.MeasureString(getPasswordText, Label1.Font)
+        Using g As Graphics = Me.CreateGraphics
+            textSize = g.MeasureString(getPasswordText, Label1.Font)
+        End Using
         Me.TextBox1.Text = ""
         ' Until TextBox1 loses focus the stored guess is eight spaces, 16 bytes, matching an empty
         ' entry.
@@ -48,7 +50,7 @@ Public Class frmGetPassword
     Private Sub TextBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyDown
         If e.KeyValue = 13 Then
             ' Tab moves focus off TextBox1, raising LostFocus so the entry is stored.
-            System.Windows.Forms.SendKeys.Send("{TAB}")
+            System.Windows.Forms.SendKeys.SendWait("{TAB}")
             Me.Close()
         End If
     End Sub
