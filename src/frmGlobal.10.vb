@@ -180,7 +180,7 @@ Partial Module frmGlobal
         End With
 
 
-        myFeatures(MY_FEATURES_INDEX_SP).showInjectors = False
+        myFeatures(MY_FEATURES_INDEX_SP_COIL_ONLY).showInjectors = False
 
         ' Mode 4 is the only mode that shows the extra toolbar button and separator.
         If monitorModeFlag = 4 Then
