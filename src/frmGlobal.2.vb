@@ -674,7 +674,7 @@ Partial Module frmGlobal
         engineData.iacFiveWireUserOtherPortsFlag = 0
         engineData.iacAdaptiveEnable = 0
         engineData.iacAdaptiveMinTemp = TemperatureToEcuUnits(180)
-        engineData.iacAdaptiveMinTemp = TemperatureToEcuUnits(200)
+        engineData.iacAdaptiveMaxTemp = TemperatureToEcuUnits(200)
         engineData.iacAdaptivePosition = 20
         engineData.iacAdaptiveTime = TimeToEcuUnits(5)
         engineData.iacAdaptiveMaxTime = TimeToEcuUnits(60)
@@ -869,7 +869,7 @@ Partial Module frmGlobal
         Next i
 
         engineData.cylinderCompIgnitionEnable = 0
-        engineData.cylinderCompFuelType = CYLINDER_COMP_IGNITION_TYPE_RPM
+        engineData.cylinderCompIgnitionType = CYLINDER_COMP_IGNITION_TYPE_RPM
         ReDim engineData.cylinderCompIgnitionInputArray(3)
         ReDim engineData.cylinderCompIgnitionValueArray(3, 7)
         For i = 0 To UBound(engineData.cylinderCompIgnitionInputArray, 1)
