@@ -82,7 +82,7 @@ Partial Module frmGlobal
 
                 For i = 0 To arrayData.loadPoints
                     'sets up text labels being used for vertical values
-                    arrayData.loadLabels(arrayData.loadPoints - i) = (EcuUnitsToPressure(CShort(arrayData.loadArray(i)))).ToString("F1")
+                    arrayData.loadLabels(arrayData.loadPoints - i) = (EcuUnitsToPressure(CShort(arrayData.loadArray(i)))).ToString("F2")
                 Next
 
             Case LOAD_TYPE_MAF
