@@ -257,7 +257,7 @@ Partial Module frmGlobal
                     ' 2^7 = 128, still fits.
                     bitPosition = Math.Pow(2, ctr)
                     If (realTimeData.p2InjectorStatus And bitPosition) Then
-                        fuelStatusString = "Injector " & ctr + 1 & " Over Current" & vbCrLf
+                        fuelStatusString = fuelStatusString & "Injector " & ctr + 1 & " Over Current" & vbCrLf
                         fuelStatusBackColor = backColorDataError
                         fuelStatusForeColor = foreColorDataError
                     End If
