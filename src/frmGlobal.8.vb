@@ -305,7 +305,7 @@ forms_frmGlobal1_choice9_true:
             retval = False
         End If
 
-        Return False
+        Return retval
 
 
     End Function
