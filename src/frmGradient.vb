@@ -400,6 +400,7 @@ Public Class frmGradient
                 deltaY = (Me.ClientSize.Height - 20) / 4
                 width = 35
                 For i = 0 To 3
+                    myBrush.Dispose()
                     myBrush = New System.Drawing.Drawing2D.LinearGradientBrush(New Point(10, 10), _
                                                                           New Point(10, 10 + deltaY), _
                                                                           myGradientColor(i).rgb, _
@@ -414,6 +415,8 @@ Public Class frmGradient
                 myStringLen = e.Graphics.MeasureString(mystring, Me.Font)
                 e.Graphics.DrawString(mystring, Me.Font, System.Drawing.Brushes.Black, width + myStringLen.Width / 2, deltaY * 4 - 1)
             End If
+            myPen.Dispose()
+            myBrush.Dispose()
 
 
         End If
@@ -544,9 +547,9 @@ Public Class frmGradient
                     Try
                         ' A field that CSng cannot convert is stored as 0 and the row is still
                         ' kept.
-                        rawData.data(e, f) = CSng(tempB(varIndex(e)))
+                        rawData.data(e, rawData.points + 1) = CSng(tempB(varIndex(e)))
                     Catch ex As Exception
-                        rawData.data(e, f) = 0
+                        rawData.data(e, rawData.points + 1) = 0
                     End Try
                 Next
                 rawData.points = rawData.points + 1
@@ -558,7 +561,7 @@ Public Class frmGradient
 
         Me.Cursor = Cursors.Default
 
-        If Index = 0 Then
+        If ReadDataFromFile = False Then
             'No data was loaded
             MsgBox("File: " & FileName & " Contains no usable data!", MsgBoxStyle.Information, msgBoxTitle)
         End If
@@ -574,6 +577,7 @@ Public Class frmGradient
         Else
             tempColor = myGradient.tracerColor
         End If
+        ColorSelect.Dispose()
 
         ' Cancelling keeps the current colour. The button is repainted only when the colour
         ' changed.
@@ -586,7 +590,7 @@ Public Class frmGradient
 
     Private Sub readFileButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim rpmIndex As Integer = -1
-        Dim loadMapIndex As Integer
+        Dim loadMapIndex As Integer = -1
         Dim loadTPSIndex As Integer = -1
         Dim lambdaIndex As Integer = -1
         Dim mafIndex As Integer = -1
@@ -658,17 +662,17 @@ Public Class frmGradient
             bData = False
 
 
-            ' A column index of 0 is treated as not found, the same as the -1 default.
-            ' loadMapIndex starts at 0, so the same test covers it.
-            If rpmIndex > 0 And lambdaIndex > 0 And stfIndex > 0 And targetLamIndex > 0 Then
+            ' A column index of -1 means not found.
+            ' loadMapIndex also starts at -1, so the same test covers it.
+            If rpmIndex >= 0 And lambdaIndex >= 0 And stfIndex >= 0 And targetLamIndex >= 0 Then
                 Select Case engineData.loadType
                     Case LOAD_TYPE_TPS
-                        If loadTPSIndex > 0 Then bData = True
+                        If loadTPSIndex >= 0 Then bData = True
 
                     Case LOAD_TYPE_MAP
-                        If loadMapIndex > 0 Then bData = True
+                        If loadMapIndex >= 0 Then bData = True
                     Case LOAD_TYPE_MAF
-                        If mafIndex > 0 Then bData = True
+                        If mafIndex >= 0 Then bData = True
                 End Select
             End If
 
