@@ -834,7 +834,9 @@ Public Class frmGrid
         ' bottom edge and stays inside it.
         e.Graphics.TranslateTransform(0.0, stringSize.Width)
         e.Graphics.RotateTransform(-90)
-        e.Graphics.DrawString(drawText, Label1.Font, New System.Drawing.SolidBrush(Me.ForeColor), 0, 0)
+        Using textBrush As New System.Drawing.SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(drawText, Label1.Font, textBrush, 0, 0)
+        End Using
 
     End Sub
 
@@ -1186,13 +1188,13 @@ Public Class frmGrid
         Dim loop1 As Integer
         Dim selectedCellCount As Integer
 
-        ' smartAddFlag redirects one operation to the live block from the shared lookup indices.
+        ' smartAddFlag redirects one operation to the red block as currently painted.
         ' The flag is cleared only here, so it stays set until some operation calls this.
         If frmGlobal.smartAddFlag = True Then
-            selectedRowMin = frmGlobal.realTimeData.lookupLoad1
-            selectedRowMax = frmGlobal.realTimeData.lookupLoad2
-            selectedColMin = frmGlobal.realTimeData.lookupRpm1
-            selectedColMax = frmGlobal.realTimeData.lookupRpm2
+            selectedRowMin = cursorCurrent.loadIndexLow
+            selectedRowMax = cursorCurrent.loadIndexHigh
+            selectedColMin = cursorCurrent.rpmIndexLow
+            selectedColMax = cursorCurrent.rpmIndexHigh
             frmGlobal.smartAddFlag = False
             Return True
         End If
@@ -1674,18 +1676,18 @@ Public Class frmGrid
                 If dgv.ColumnCount - 1 >= selectedCol + loop2 Then
                     If dgv.RowCount > selectedRow + loop1 Then
                         ' Non-numeric text throws here and Paste shows the error. Cells already
-                        ' pasted stay changed in the grid and arrayData but are not written to the
-                        ' ECU, because ModifyGrid is not reached.
+                        ' pasted stay changed in the grid but are not stored in arrayData or
+                        ' written to the ECU, because ModifyGrid is not reached.
                         singleVal = CSng(columns(loop2))
-                        AdjustArray(singleVal, selectedCol + loop2, selectedRow + loop1)
+                        dgv(selectedCol + loop2, selectedRow + loop1).Value = singleVal
                         dgv.Rows(selectedRow + loop1).Cells(selectedCol + loop2).Selected = True
                     End If
                 End If
             Next loop2
         Next loop1
-        ' Each pasted cell was reselected, so ModifyGrid with add 0 and mult 1 leaves values
-        ' unchanged. It saves a snapshot, writes the pasted rectangle to the ECU and updates the
-        ' plots.
+        ' Each pasted cell was reselected, so ModifyGrid with add 0 and mult 1 saves a snapshot
+        ' of the table before the paste, stores the pasted values, writes the pasted rectangle to
+        ' the ECU and updates the plots.
         ModifyGrid(0, 1)
     End Sub
 
