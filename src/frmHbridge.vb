@@ -1110,6 +1110,8 @@ Public Class frmHbridge
                 f = New Font(ctlTab.Font, FontStyle.Regular)                   ' Create new Font style on the fly
                 g.DrawString(sTabName, f, q, myTabPage, sStringFormat)
             End If
+            f.Dispose()
         End If
+        sStringFormat.Dispose()
     End Sub
  End Class
