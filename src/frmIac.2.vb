@@ -213,7 +213,11 @@ Partial Public Class frmIac
                 Case IAC_TYPE_THREE_WIRE
                     frmMain.myMsgBox("Three wire pwm uses outputs 5 and 6. One or more of these outputs are already in use!", myMsgBoxType.Ok)
                 Case IAC_TYPE_STAR
-                    frmMain.myMsgBox("Five wire stepper uses outputs 5,6,7 and 8. One or more of these outputs are already in use!", myMsgBoxType.Ok)
+                    If engineData.iacFiveWireUserOtherPortsFlag <> 0 Then
+                        frmMain.myMsgBox("Five wire stepper uses outputs 3,4,5 and 6. One or more of these outputs are already in use!", myMsgBoxType.Ok)
+                    Else
+                        frmMain.myMsgBox("Five wire stepper uses outputs 5,6,7 and 8. One or more of these outputs are already in use!", myMsgBoxType.Ok)
+                    End If
                 Case Else
                     frmMain.myMsgBox("This output is already in use!", myMsgBoxType.Ok)
             End Select
@@ -275,6 +279,7 @@ Partial Public Class frmIac
         Dim temp As Byte
 
         If setupFlag = True Then Exit Sub
+        temp = CByte(CType(sender, System.Windows.Forms.ComboBox).SelectedIndex)
         If engineData.iacRpmFilterType = temp Then Exit Sub
 
         engineData.iacRpmFilterType = temp
