@@ -271,7 +271,7 @@ Partial Public Class frmIac
             Else
                 .Minimum = 0
                 .Maximum = 200
-                .Value = (frmGlobal.engineData.iacDesiredPositionManual / 2).ToString("F1")
+                .Value = Math.Min(frmGlobal.engineData.iacDesiredPositionManual, .Maximum)
             End If
         End With
         'If the IAC output type is a stepper, the max position is 255 
