@@ -39,6 +39,8 @@ Partial Class frmIac
             myFont = New Font(tb.Font, FontStyle.Regular)
             e.Graphics.DrawString(s, myFont, Brushes.Black, r, sf)
         End If
+        myFont.Dispose()
+        sf.Dispose()
 
     End Sub
 #End Region
