@@ -61,7 +61,7 @@ Partial Public Class frmIac
                         Try
                             newValue = CSng(.Item(e.ColumnIndex, e.RowIndex).Value)
                         Catch
-                            newValue = (engineData.iacParkArray(e.RowIndex, e.ColumnIndex))
+                            newValue = EcuUnitsToIacPosition(engineData.iacParkArray(e.RowIndex, e.ColumnIndex))
                         End Try
                     End With
 
@@ -81,7 +81,7 @@ Partial Public Class frmIac
                         Try
                             newValue = CSng(.Item(e.ColumnIndex, e.RowIndex).Value)
                         Catch
-                            newValue = engineData.iacStartPositionArray(e.ColumnIndex)
+                            newValue = EcuUnitsToIacPosition(engineData.iacStartPositionArray(e.ColumnIndex))
                         End Try
                     End With
 
