@@ -497,6 +497,8 @@ Public Class frmKnock
             font = New Font(tabC.Font, FontStyle.Regular)
             e.Graphics.DrawString(tabName, font, Brushes.Black, tBounds, sf)
         End If
+        font.Dispose()
+        sf.Dispose()
     End Sub
 
 End Class
