@@ -433,8 +433,10 @@ Public Class frmLambda
         ' set the temperature label
         If (engineData.systemTempType = 0) Then
             myLabel(13).Text = "Min Coolant Temperature (" & myDegChar & "F)"
+            myLabel(14).Text = "Min Coolant Temperature (" & myDegChar & "F)"
         Else
             myLabel(13).Text = "Min Coolant Temperature (" & myDegChar & "C)"
+            myLabel(14).Text = "Min Coolant Temperature (" & myDegChar & "C)"
         End If
 
         Select Case engineData.loadType
@@ -721,7 +723,7 @@ Public Class frmLambda
         ' lambdaMinRpm is a signed number with a one to one scaling factor
         With myText(21)
             .myMinValue = 0
-            .myMaxValue = 36000
+            .myMaxValue = 32767
             .myFormat = "F0"
             .myValue = engineData.lambdaMinRpm
             .Text = .myValue.ToString(.myFormat)
@@ -731,7 +733,7 @@ Public Class frmLambda
         ' lambdaMaxRpm is a signed number with a one to one scaling factor
         With myText(22)
             .myMinValue = 0
-            .myMaxValue = 36000
+            .myMaxValue = 32767
             .myFormat = "F0"
             .myValue = engineData.lambdaMaxRpm
             .Text = .myValue.ToString(.myFormat)
@@ -827,7 +829,7 @@ Public Class frmLambda
             ' and 2) ticks "Injector #1" and "Injector #3". 2 ^ J is a Double from 1 to 128, which
             ' fits a Byte for J from 0 to 7.
             bit = 2 ^ J
-            If ((bit And engineData.lambda2InjectorMapping) <> 0) Then injectorMappingCheckBox(J).Checked = True
+            injectorMappingCheckBox(J).Checked = ((bit And engineData.lambda2InjectorMapping) <> 0)
         Next J
         setupFlag = enableState
 
@@ -869,14 +871,14 @@ Public Class frmLambda
                 End If
 
             Case 0  ' Lambda at 0 volts
-                value = EcuUnitsToLambda(CShort(spValue), False)
+                value = LambdaToEcuUnits(spValue, False)
                 If (value <> engineData.lambda1Cal_0V) Then
                     engineData.lambda1Cal_0V = value
                     writeLambda()
                 End If
 
             Case 1  ' Lambda at 5 volts
-                value = EcuUnitsToLambda(CShort(spValue), False)
+                value = LambdaToEcuUnits(spValue, False)
                 If (value <> engineData.lambda1Cal_5V) Then
                     engineData.lambda1Cal_5V = value
                     writeLambda()
