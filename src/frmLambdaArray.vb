@@ -255,8 +255,10 @@ Public Class frmLambdaArray
         e.Graphics.RotateTransform(-90)
 
         ' Draw the text.
-        e.Graphics.DrawString(legend, Label1.Font, _
-            New SolidBrush(Me.ForeColor), 0, 0)
+        Using legendBrush As New SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(legend, Label1.Font, _
+                legendBrush, 0, 0)
+        End Using
 
     End Sub
 
