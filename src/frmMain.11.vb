@@ -555,6 +555,7 @@ Partial Public Class frmMain
         rGraphic.Y = Me.Left
 
         'Takes a graphic with the dimensions of the Me
+        If bmpScreen IsNot Nothing Then bmpScreen.Dispose()
         bmpScreen = New Bitmap(rGraphic.Width, rGraphic.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
         ' CopyFromScreen reads whatever is on screen in that rectangle, including any window that
@@ -562,6 +563,7 @@ Partial Public Class frmMain
         g = Graphics.FromImage(bmpScreen)
         'COPY THE DATA FROM THE FORM TO THE GRAPHIC OBJ
         g.CopyFromScreen(rGraphic.Top, rGraphic.Left, 0, 0, rGraphic.Size, CopyPixelOperation.SourceCopy)
+        g.Dispose()
 
         'And now , put the Graphic Obj in the Clipboard
         My.Computer.Clipboard.SetImage(bmpScreen)
