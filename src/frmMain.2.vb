@@ -579,7 +579,7 @@ Partial Public Class frmMain
         'menuFuelAngle
         '
         Me.menuFuelAngle.Name = "menuFuelAngle"
-        Me.menuFuelAngle.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.A), System.Windows.Forms.Keys)
+        Me.menuFuelAngle.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) Or System.Windows.Forms.Keys.F), System.Windows.Forms.Keys)
         Me.menuFuelAngle.Size = New System.Drawing.Size(320, 22)
         Me.menuFuelAngle.Text = "Fuel Angle"
         '
