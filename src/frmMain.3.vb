@@ -431,11 +431,12 @@ Partial Public Class frmMain
 
         ReadDataFromFile = True
         goodDataFlag = True
-        ' The file is opened before the Try, so an open failure goes straight to the caller. Read
-        ' errors inside the Try also reach the caller, after Finally disposes the reader.
-        fileReader = New BinaryReader(r.OpenRead())
+        ' The file is opened inside the Try, so an open or read error makes the read return False,
+        ' and Finally disposes the reader.
+        fileReader = Nothing
 
         Try
+            fileReader = New BinaryReader(r.OpenRead())
             If StartingPosition > 0 Then   'used for ped in download flash
                 Temp = fileReader.ReadBytes(StartingPosition)
             End If
@@ -505,6 +506,8 @@ Partial Public Class frmMain
             Else
                 ReadDataFromFile = False
             End If
+        Catch ex As IOException
+            ReadDataFromFile = False
         Finally
             If fileReader IsNot Nothing Then
                 DirectCast(fileReader, IDisposable).Dispose()
