@@ -173,6 +173,7 @@ Partial Public Class frmMain
                     ' Divide reuses the multiply path with the reciprocal, so an entry of 2
                     ' becomes a factor of 0.5.
                     factor = CSng(1.0 / factor)
+                    If Single.IsInfinity(factor) Then factor = 1.0
                 Catch ex As Exception
                     factor = 1.0
                 End Try
