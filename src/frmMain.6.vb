@@ -154,25 +154,24 @@ Partial Public Class frmMain
                         For rowIndex = 0 To rowCount
                             savedLoadArray(rowCount - rowIndex) = CType(PressureToEcuUnits(rpmArray(rowIndex)), UShort)
                         Next
-                    End If
-                    If someSensorText = "MAP Psi" Then
+                    ElseIf someSensorText = "MAP Psi" Then
                         enginedata.systemPressureType = 0
                         enginedata.loadType = LOAD_TYPE_MAP
                         For rowIndex = 0 To rowCount
                             savedLoadArray(rowCount - rowIndex) = CType(PressureToEcuUnits(rpmArray(rowIndex)), UShort)
                         Next
-                    End If
-                    If someSensorText = "TPS Percent" Then
+                    ElseIf someSensorText = "TPS Percent" Then
                         enginedata.loadType = LOAD_TYPE_TPS
                         For rowIndex = 0 To rowCount
                             savedLoadArray(rowCount - rowIndex) = CType(PercentToEcuUnits(rpmArray(rowIndex)), UShort)
                         Next
-                    End If
-                    If someSensorText = "MAF LOAD g/rev" Then
+                    ElseIf someSensorText = "MAF LOAD g/rev" Then
                         enginedata.loadType = LOAD_TYPE_MAF
                         For rowIndex = 0 To rowCount
                             savedLoadArray(rowCount - rowIndex) = CType(PercentToEcuUnits(rpmArray(rowIndex)), UShort)
                         Next
+                    Else
+                        tableDataValidFlag = False
                     End If
 
                     'handle teh 3D array data, depends on the table being worked on.
@@ -227,7 +226,9 @@ Partial Public Class frmMain
                         Case DESIRED_LAMBDA_TABLE_TYPE
 
                             If desiredLambdaDisplayType = "Units Lambda" Then enginedata.lambdaDisplayType = 0
-                            If desiredLambdaDisplayType = "Units AFR" Then
+                            If desiredLambdaDisplayType = "Units AFR" And Not IsNumeric(desiredAFR) Then
+                                tableDataValidFlag = False
+                            ElseIf desiredLambdaDisplayType = "Units AFR" Then
                                 enginedata.lambdaDisplayType = 1
                                 If usingSecondaryTablesFlag = True Then
                                     enginedata.lambdaSecondaryStochRatio = CType(CSng(desiredAFR) * 100.0!, UShort)
