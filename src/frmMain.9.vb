@@ -24,7 +24,7 @@ Partial Public Class frmMain
         Dim updateBS As Boolean = False
         Dim updateLambda As Boolean = False
         Dim updatePetrolComp As Boolean = False
-        ' Divisor for the decel time copy. Version 2 uses 100 and version 3 keeps 10; other
+        ' Divisor for the decel time copy. Versions 1 and 2 use 100 and version 3 keeps 10; other
         ' versions never reach that step. Example: accelTime 200, percent 50, divisor 100 gives
         ' 100.
         Dim BSRounds As Integer = 10
@@ -36,7 +36,9 @@ Partial Public Class frmMain
             updateSpeedControl = True
             updateAir = True
             updateLtf = True
+            updateBS = True
             updateLambda = True
+            BSRounds = 100
             frmGlobal.engineData.lambdaMinLtfTemp = frmGlobal.engineData.lambdaMinTemp
             updatePetrolComp = True
             updatePrimeTime = True
