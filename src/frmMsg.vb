@@ -73,6 +73,7 @@ Public Class frmMsg
         Label1.Font = myFont
         Label1.Text = myMessageString
         myTextSize = myGraphic.MeasureString(myMessageString, Label1.Font)
+        myGraphic.Dispose()
 
         myButtonMargin = 20
         myMargin = 10
