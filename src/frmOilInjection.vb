@@ -448,6 +448,10 @@ Public Class frmOilInjection
         Dim newValue As Single
         Dim tmpIndex As Object = CType(sender, simpleGrid).Tag
         Dim tmpGrid As simpleGrid = myGrid(tmpIndex)
+        If engineData.oilInjectionEnable = 0 Then
+            tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = DISABLE_COLOR
+            tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+        Else
         Select Case tmpIndex
             Case GRID_RPM
                 tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = axisBackColor
@@ -457,6 +461,7 @@ Public Class frmOilInjection
                 tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
 
         End Select
+        End If
         Select Case tmpIndex
             Case Is = GRID_RPM
                 Try
@@ -465,12 +470,16 @@ Public Class frmOilInjection
                     ' Text that cannot be converted falls back to the stored value for that
                     ' column, so the cell is rewritten unchanged.
                     newValue = engineData.oilInjectionRpmArray(e.ColumnIndex)
+                    selectedRowMin = e.RowIndex : selectedRowMax = e.RowIndex
+                    selectedColMin = e.ColumnIndex : selectedColMax = e.ColumnIndex
                 End Try
             Case Is = GRID_PULSE
                 Try
                     newValue = CType(tmpGrid(e.ColumnIndex, e.RowIndex).Value, Single)
                 Catch ex As Exception
                     newValue = engineData.oilInjectionPulseArray(e.ColumnIndex)
+                    selectedRowMin = e.RowIndex : selectedRowMax = e.RowIndex
+                    selectedColMin = e.ColumnIndex : selectedColMax = e.ColumnIndex
                 End Try
             Case Else
                 MsgBox("unknown")
@@ -498,6 +507,9 @@ Public Class frmOilInjection
         End If
         Select Case index
             Case Is = GRID_RPM
+                If newValue < 0 Then
+                    newValue = 0
+                End If
                 tmpUShort = CType(newValue, UShort)
                 If checkForIncreasingFlag = True Then
                     ' before this is sent, check to see if the x array is increasing
