@@ -165,6 +165,10 @@ Public Class frmOutputDiagnostics
 
         ' One write covers the changes above; nothing is sent here when nothing was set.
         If changeFlag = True Then
+            frmGlobal.diagnosticFireCoil = 0
+            frmGlobal.diagnosticFireInjector = 0
+            frmGlobal.diagnosticFireDigital1 = 0
+            frmGlobal.diagnosticFireDigital2 = 0
             frmEthernet.WriteDiagnosticOutputs()
         End If
 
@@ -1074,10 +1078,10 @@ Public Class frmOutputDiagnostics
 
         For i = 0 To UBound(digitalOutputbutton)
             With digitalOutputbutton(i)
-                .Enabled = myDOButton(i).isAvalible
+                .Enabled = myDOButton(i).flag1 And myDOButton(i).isAvalible
             End With
             With digitalOutputCheck(i)
-                .Enabled = myDOButton(i).isAvalible
+                .Enabled = myDOButton(i).flag2 And myDOButton(i).isAvalible
             End With
         Next
 
@@ -1100,8 +1104,13 @@ Public Class frmOutputDiagnostics
 
 
         If stopCoilXXWas5VOC_based_on_tableValue = True Then
+            frmGlobal.diagnosticFireCoil = 0
+            frmGlobal.diagnosticFireInjector = 0
+            frmGlobal.diagnosticFireDigital1 = 0
+            frmGlobal.diagnosticFireDigital2 = 0
             frmEthernet.WriteDiagnosticOutputs()
         End If
+        Me.ResumeLayout()
     End Sub
     Public Sub setEnableOld()
         Dim result As Byte
@@ -1215,7 +1224,9 @@ Public Class frmOutputDiagnostics
         ' toggle the correct injector bit
         frmGlobal.diagnosticDisableInjector = frmGlobal.diagnosticDisableInjector Xor result
 
-        ' Digital fire words are cleared so this write does not repeat the last digital pulse.
+        ' Fire words are cleared so this write does not repeat the last pulse.
+        frmGlobal.diagnosticFireCoil = 0
+        frmGlobal.diagnosticFireInjector = 0
         frmGlobal.diagnosticFireDigital1 = 0
         frmGlobal.diagnosticFireDigital2 = 0
 
@@ -1238,7 +1249,9 @@ Public Class frmOutputDiagnostics
             result = 2 ^ (index)
             frmGlobal.diagnosticDisableCoil = frmGlobal.diagnosticDisableCoil Xor result
         End If
-        ' Digital fire words are cleared so this write does not repeat the last digital pulse.
+        ' Fire words are cleared so this write does not repeat the last pulse.
+        frmGlobal.diagnosticFireCoil = 0
+        frmGlobal.diagnosticFireInjector = 0
         frmGlobal.diagnosticFireDigital1 = 0
         frmGlobal.diagnosticFireDigital2 = 0
 
