@@ -460,11 +460,14 @@ Public Class frmPeakAndHold
 
             'Returns true if we find the trigger
             success = getTheData()
+            If success = True Then
+                fixArray()
+                success = UBound(injectorCurrent) >= 0
+            End If
             ' The order matters. fixArray sizes the sample arrays, LoadGraphicsData resizes the
             ' graph arrays to match, and only then can indexMax be taken from xRaw.
             If success = True Then
                 badDataFlag = False
-                fixArray()
                 LoadGraphicsData()
                 graphData.indexMin = 0
                 graphData.indexMax = UBound(graphData.xRaw)
@@ -575,11 +578,13 @@ Public Class frmPeakAndHold
         Dim done As Boolean
 
         done = True
+        ReDim injectorCurrent(2000)
+        ReDim injectorTime(2000)
 
         ' Each record in triggerDiagnosticsTmpArray is 4 bytes: current high and low byte, then
         ' time high and low byte. For example, bytes 1, 128 give a current of 1*256+128 = 384. The
-        ' loop bound follows the current size of injectorCurrent, so after a shortened capture
-        ' later captures read no more records than that.
+        ' loop bound follows the size of injectorCurrent, which is set back to the full 2001
+        ' samples above before each capture is read.
         For i = 0 To UBound(injectorCurrent) * 4 Step 4
 
             If done = True Then
@@ -644,7 +649,7 @@ Public Class frmPeakAndHold
 
         graphData.yMax = graphData.yRaw(graphData.indexMin)
         graphData.yMin = graphData.yMax
-        For i = graphData.indexMin To graphData.indexMax - 1
+        For i = graphData.indexMin To graphData.indexMax
 
             If graphData.yRaw(i) > graphData.yMax Then
                 graphData.yMax = graphData.yRaw(i)
