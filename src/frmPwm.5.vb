@@ -71,7 +71,7 @@ Partial Public Class frmPwm
                 adValue = TemperatureToEcuUnits(value)
             Case PWM_TYPE_MAP
                 If value < -3000 Then
-                    value = 3000
+                    value = -3000
                 End If
                 If value > 3000 Then
                     value = 3000
@@ -79,7 +79,7 @@ Partial Public Class frmPwm
                 adValue = PressureToEcuUnits(value)
             Case PWM_TYPE_BAROMETER
                 If value < -3000 Then
-                    value = 3000
+                    value = -3000
                 End If
                 If value > 3000 Then
                     value = 3000
@@ -281,7 +281,7 @@ Partial Public Class frmPwm
             Case PWM_TYPE_ANALOG_7
                 Return VoltsToEcuUnits(realTimeData.userAnalog(6).cal, 5)
             Case PWM_TYPE_ANALOG_8
-                Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 5)
+                Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 22)
             Case PWM_TYPE_USER_1_TEMP
                 Return TemperatureToEcuUnits(realTimeData.user1Temp.cal)
             Case PWM_TYPE_USER_2_TEMP
