@@ -28,16 +28,17 @@ Partial Public Class frmPwm
                 Case PWM_CLOSED_LOOP_TYPE_ANALOG_1 To PWM_CLOSED_LOOP_TYPE_ANALOG_7
                     Return frmGlobal.VoltsToEcuUnits(pwm, 5)
                 Case PWM_CLOSED_LOOP_TYPE_ANALOG_8
-                    Return frmGlobal.VoltsToEcuUnits(pwm, 5)
+                    Return frmGlobal.VoltsToEcuUnits(pwm, 22)
                 Case PWM_CLOSED_LOOP_TYPE_WATER To PWM_CLOSED_LOOP_TYPE_AIR
                     If deadBandFlag = True Then
                         ' The dead band is scaled by 5 with no offset added, and in Fahrenheit
                         ' mode the result is also multiplied by 9/5. For example, 2 becomes 10, or
                         ' 18 in Fahrenheit.
-                        data = CShort(pwm * 5)
+                        Dim span As Single = CSng(Math.Round(pwm * 5))
                         If (frmGlobal.engineData.systemTempType = 1) Then
-                            data = CShort(data * 9 / 5)
+                            span = CSng(Math.Round(span * 9 / 5))
                         End If
+                        data = CShort(Math.Max(Short.MinValue, Math.Min(Short.MaxValue, span)))
                         Return data
                     Else
                         Return frmGlobal.TemperatureToEcuUnits(pwm)
@@ -363,6 +364,8 @@ Partial Public Class frmPwm
             myFont = New Font(myTabControl.Font, FontStyle.Regular)
             g.DrawString(tabName, myFont, Brushes.Black, displayRectangle, sf)
         End If
+        myFont.Dispose()
+        sf.Dispose()
 
     End Sub
 End Class
