@@ -148,7 +148,11 @@ Partial Public Class frmPwm
             Catch
                 ' Text that cannot convert falls back to the stored value for that cell, so the
                 ' write below resends the current data.
-                value = EcuUnitsToClosedLoopPwmByte(engineData.pwm(myIndex).array(e.ColumnIndex, e.RowIndex), False)
+                If index = 0 Then
+                    value = EcuUnitsToClosedLoopPwmByte(engineData.pwm(myIndex).feedForwardPwmArray(e.ColumnIndex), True)
+                Else
+                    value = EcuUnitsToClosedLoopPwmByte(engineData.pwm(myIndex).feedForwardRefArray(e.ColumnIndex), False)
+                End If
             End Try
 
             ' Every selected column gets the edited value. adjustFFArray always writes row 0, so
