@@ -179,6 +179,7 @@ Public Class frmRealTimePlot
         ' labels sit at 160 and 210.
         e.Graphics.DrawLine(myPen, 150, Me.ClientRectangle.Top, 150, graphData.windowTop(3) + graphData.windowHeight(3))
         e.Graphics.DrawLine(myPen, 200, Me.ClientRectangle.Top, 200, graphData.windowTop(3) + graphData.windowHeight(3))
+        myPen.Dispose()
     End Sub
 
     Private Sub frmRealTimePlot_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
@@ -843,10 +844,10 @@ Public Class frmRealTimePlot
             If deltaX > 0 Then
                 If deltaTime < 0 Then deltaTime += UInt16.MaxValue / 800
             End If
-            ' When B is left of A, a positive counter difference is replaced by 81.92 s minus that
-            ' difference. A negative one is shown as it is.
+            ' When B is left of A, a positive counter difference means the counter wrapped, so
+            ' 81.92 s is subtracted. A negative one is shown as it is.
             If deltaX < 0 Then
-                If deltaTime > 0 Then deltaTime = UInt16.MaxValue / 800 - deltaTime
+                If deltaTime > 0 Then deltaTime -= UInt16.MaxValue / 800
             End If
             timeLabel.Text = "Interval A->B: " & deltaTime.ToString("F2")
         Else
@@ -930,7 +931,7 @@ Public Class frmRealTimePlot
             If graphData.yMin(i) = graphData.yMax(i) Then
                 graphData.yMin(i) = graphData.yMax(i) - 1
                 minText(i).Text = graphData.yMin(i)
-                minText(i).Text = graphData.yMin(i).ToString(channelFormat(i))
+                minText(i).Text = graphData.yMin(i).ToString(channelFormat(channelCombo(i).SelectedIndex))
             End If
         Next i
 
