@@ -46,6 +46,7 @@ Public Class frmSecondaryTables
             ' Cleared only after SetupFrame, so the moveWindow and setupEnables calls inside it
             ' return without touching controls.
             setupFlag = False
+            setupEnables()
         End If
     End Sub
 
@@ -309,6 +310,8 @@ Public Class frmSecondaryTables
                         arrayData.desiredLambda.raw(i, j) = arrayData.desiredLambdaSwapped(i, j)
                     Next j
                 Next i
+                WritePrimarySecondaryArrays(True, 2)
+
                 If frmMain.frmDesiredLambdaGrid.Visible Then
                     frmMain.frmDesiredLambdaGrid.LoadData()
                 End If
