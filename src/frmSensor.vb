@@ -1777,7 +1777,7 @@ Public Class frmSensor
                 .myMinValue = 0
                 ' Both boxes are aligned to the right edge of unitLabel(1), the longer label, so
                 ' they line up in one column.
-                .Location = New Point(unitLabel(1).Right + 10, unitLabel(m).Top + LabelToTextBoxOffset)
+                .Location = New Point(unitLabel(1).Right + 10, unitLabel(m).Top - LabelToTextBoxOffset)
                 .myFormat = "F2"
                 .Tag = m
                 AddHandler unitText(m).LostFocus, AddressOf unitTextLostFocus
