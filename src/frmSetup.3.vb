@@ -24,6 +24,8 @@ Partial Public Class frmSetup
 			myFont = New Font(tabControl.Font, FontStyle.Regular)
 			e.Graphics.DrawString(myTabName, myFont, Brushes.Black, myRectangle, mySf)
 		End If
+		myFont.Dispose()
+		mySf.Dispose()
 		
 	End Sub
 	
