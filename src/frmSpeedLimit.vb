@@ -201,7 +201,7 @@ Public Class frmSpeedLimit
         myEnable = New CheckBox
         Me.Controls.Add(myEnable)
         With myEnable
-            .Text = "Enable Fixed Ignition Angle"
+            .Text = "Enable Speed Limiter"
             AddHandler .CheckedChanged, AddressOf myEnableCheckChanged
 
         End With
