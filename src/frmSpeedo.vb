@@ -428,6 +428,11 @@ Public Class frmSpeedo
             Next
         Else
             If ((engineData.speedoEnable > 0) And (engineData.speedoOutputChannel <> SPEEDO_OUTPUT_NONE)) Then
+                For i = 0 To UBound(engineData.digitalOutputType)
+                    If (i <> engineData.speedoOutputChannel) And (engineData.digitalOutputType(i) = DIGITAL_OUTPUT_TYPE_SPEEDO) Then
+                        engineData.digitalOutputType(i) = DIGITAL_OUTPUT_TYPE_OFF
+                    End If
+                Next
                 ' speedoOutputChannel is used directly as an index into digitalOutputType, so the
                 ' output combo items must be in the same order as the digital outputs. Flag is
                 ' always set here, so the digital arrays are rewritten even when the entry was
