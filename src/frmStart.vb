@@ -983,10 +983,14 @@ Public Class frmStart
         Dim colNumber As Integer
 
 
-        ' Restores the normal colours that replaced the white editing background. The time and
-        ' temperature grids use the axis colours.
+        ' Restores the colours that the white editing background replaced. With fuel compensation
+        ' disabled this is the disable colour; otherwise the time and temperature grids use the
+        ' axis colours.
         With Me.myGrid(CInt(gridNumber))
-            If gridNumber = 0 Or gridNumber = 2 Then
+            If frmGlobal.engineData.fuelCompStartingEnable = 0 Then
+                .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = frmGlobal.DISABLE_COLOR
+                .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+            ElseIf gridNumber = 0 Or gridNumber = 2 Then
                 .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = Me.axisBackColor
                 .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Me.axisForeColor
             Else
@@ -1001,18 +1005,24 @@ Public Class frmStart
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToTime(CUShort(frmGlobal.engineData.startingFuelDelayArray(e.ColumnIndex)))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
                 Case GRID_DECAY
                     Try
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToTime(CUShort(frmGlobal.engineData.startingFuelDecayArray(e.ColumnIndex)))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
                 Case GRID_AFTER
                     Try
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToPercent(frmGlobal.engineData.startingFuelAfterArray(e.ColumnIndex))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
 
                 Case GRID_BEFORE
@@ -1020,12 +1030,16 @@ Public Class frmStart
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToPercent(frmGlobal.engineData.startingFuelBeforeArray(e.ColumnIndex, e.RowIndex))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
                 Case GRID_TEMP
                     Try
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToTemperature(frmGlobal.engineData.startingFuelTempArray(e.ColumnIndex))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
 
                 Case GRID_TIME
@@ -1034,6 +1048,8 @@ Public Class frmStart
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToTime(frmGlobal.engineData.startingFuelTimeArray(e.RowIndex))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
 
                 Case GRID_PRIME
@@ -1041,6 +1057,8 @@ Public Class frmStart
                         newValue = .Item(e.ColumnIndex, e.RowIndex).Value
                     Catch
                         newValue = frmGlobal.EcuUnitsToTime(frmGlobal.engineData.startingFuelPrimingPulseArray(e.ColumnIndex))
+                        Me.selectedRowMin = e.RowIndex : Me.selectedRowMax = e.RowIndex
+                        Me.selectedColMin = e.ColumnIndex : Me.selectedColMax = e.ColumnIndex
                     End Try
 
                 Case Else
