@@ -112,6 +112,7 @@ Public Class frmSystem
     Private Sub info()
         Dim g As Graphics
         g = Me.CreateGraphics
+        g.Dispose()
         disp("System Infomation")
         disp("OS Name           " & My.Computer.Info.OSFullName.ToString)
         disp("OS Version        " & My.Computer.Info.OSVersion.ToString)
@@ -152,8 +153,8 @@ Public Class frmSystem
             sw = New IO.StreamWriter(fileName, False)
             sw.WriteLine(TextBox1.Text)
             sw.Close()
+            frmMain.myMsgBox("Done", myMsgBoxType.Ok)
         End If
-        frmMain.myMsgBox("Done", myMsgBoxType.Ok)
     End Sub
 
     Private Sub ping()
@@ -182,6 +183,8 @@ Public Class frmSystem
             ftpProc.WaitForExit()
         Catch ex As ApplicationException
             TextBox1.Text &= ex.Message & " Error Detected"
+        Finally
+            ftpProc.Dispose()
         End Try
         disp("")
         disp("")
@@ -204,6 +207,8 @@ Public Class frmSystem
             ftpProc.WaitForExit()
         Catch ex As ApplicationException
             TextBox1.Text &= ex.Message & " Error Detected"
+        Finally
+            ftpProc.Dispose()
         End Try
         disp("")
         disp("")
@@ -227,6 +232,8 @@ Public Class frmSystem
             ftpProc.WaitForExit()
         Catch ex As ApplicationException
             TextBox1.Text &= ex.Message & " Error Detected"
+        Finally
+            ftpProc.Dispose()
         End Try
         disp("")
         disp("")
