@@ -190,6 +190,7 @@ Public Class frmSystemColors
         Else
             nullColor = thisColor
         End If
+        MyDialog.Dispose()
 
         ' Cancelling the dialog sets nullColor to the current colour, so this test fails and
         ' nothing is stored or redrawn. Picking the same colour again does the same.
