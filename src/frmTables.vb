@@ -566,7 +566,14 @@ Public Class frmTables
 
             Select Case j
                 Case 0
-                    myValue = PercentToEcuUnits(loadArrayNew(e.ColumnIndex))
+                    Select Case engineData.loadType
+                        Case LOAD_TYPE_TPS
+                            myValue = EcuUnitsToPercent(CInt(loadArrayNew(e.ColumnIndex)))
+                        Case LOAD_TYPE_MAP
+                            myValue = EcuUnitsToPressure(CInt(loadArrayNew(e.ColumnIndex)))
+                        Case LOAD_TYPE_MAF
+                            myValue = EcuUnitsToGramsPerRev(CInt(loadArrayNew(e.ColumnIndex)))
+                    End Select
                 Case 1
                     myValue = rpmArrayNew(e.ColumnIndex)
             End Select
