@@ -236,6 +236,9 @@ Public Class frmTelnovo
             .Text = "Test Position"
         End With
 
+        ' loadData sets iacPositonIsStepsFlag, which picks the track bar range below.
+        loadData()
+
         ' manual idle position track bar
         manualTrackBar = New TrackBar
         iacFrame.Controls.Add(manualTrackBar)
@@ -250,7 +253,7 @@ Public Class frmTelnovo
             Else
                 .Minimum = 0 ' zero steps
                 .Maximum = 200 ' max number of 1/2 degree steps.. (unknown)
-                .Value = (frmGlobal.engineData.iacDesiredPositionManual / 2).ToString("F1")
+                .Value = Math.Min(frmGlobal.engineData.iacDesiredPositionManual, .Maximum)
             End If
             .SmallChange = 1 '.5 degrees each click
             .LargeChange = 10
@@ -372,6 +375,7 @@ Public Class frmTelnovo
             tempString = "--"
         End If
         iacOffsetLabel.Text = "Current Offset: " & tempString
+        iacStateLabel.Text = "IAC State: " & iacStateString()
 
         'display strings for speed on the labels
         If frmGlobal.engineData.systemDistanceType = 0 Then
@@ -518,7 +522,7 @@ Public Class frmTelnovo
 
         Dim tempString As String = ""
 
-        ' This is called only from setupFrame, so the state label shows the state at first setup.
+        ' This is called from setupFrame and updateForm, so the state label follows the current state.
         ' Codes outside 0 to 10 show "Unknown".
         Select Case frmGlobal.realTimeData.iacState
             Case 0
