@@ -1092,10 +1092,13 @@ Public Class frmTractionControl
         If e.State = DrawItemState.Selected Then
             Dim myfocused_font2 = New Font(ts.Font, FontStyle.Bold)
             e.Graphics.DrawString(str, myfocused_font2, Brushes.Black, rs_f, sf)
+            myfocused_font2.Dispose()
         Else
             Dim myfont2 = New Font(ts.Font, FontStyle.Regular)
             e.Graphics.DrawString(str, myfont2, Brushes.Black, rs_f, sf)
+            myfont2.Dispose()
         End If
+        sf.Dispose()
     End Sub
 
 #End Region
@@ -1614,6 +1617,7 @@ Public Class frmTractionControl
                     ' least one row lies between the edges.
                     SmoothRow(selectedRowMin, selectedColMin, selectedColMax)
                     SmoothRow(selectedRowMax, selectedColMin, selectedColMax)
+                    updateValues()
                     If (selectedRowMin + 1) < selectedRowMax Then
                         For col = selectedColMin To selectedColMax
                             SmoothCol(col, selectedRowMin, selectedRowMax)
@@ -2082,7 +2086,7 @@ Public Class frmTractionControl
         ElseIf channelType = TC_DESIRED_TYPE_ANALOG_7 Then
             Return VoltsToEcuUnits(realTimeData.userAnalog(6).cal, 5)
         ElseIf channelType = TC_DESIRED_TYPE_ANALOG_8 Then
-            Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 5)
+            Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 22)
         ElseIf channelType = TC_DESIRED_TYPE_DRIVEN_WHEEL Then
             Return realTimeData.tcDrivenWheelSpeed(2) * 10
         ElseIf channelType = TC_DESIRED_TYPE_NON_DRIVEN_WHEEL Then
@@ -2166,7 +2170,7 @@ Public Class frmTractionControl
             Try
                 value = xGrid(0, e.RowIndex).Value
             Catch
-                value = engineData.tcDesiredArray.xArray(e.RowIndex)
+                Single.TryParse(decodeEcuData(engineData.tcDesiredArray.xArray(e.RowIndex), engineData.tcDesiredArray.xType), value)
             End Try
             ' Each selected row gets the same typed value, checked against its neighbours one at a
             ' time. The cell is then redrawn from engineData, so a rejected entry shows the stored
@@ -2207,7 +2211,7 @@ Public Class frmTractionControl
             Try
                 value = yGrid(e.ColumnIndex, 0).Value
             Catch
-                value = engineData.tcDesiredArray.yArray(e.ColumnIndex)
+                Single.TryParse(decodeEcuData(engineData.tcDesiredArray.yArray(e.ColumnIndex), engineData.tcDesiredArray.yType), value)
             End Try
 
             ' Each selected column gets the same typed value, checked against its neighbours. The
