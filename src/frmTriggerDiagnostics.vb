@@ -841,6 +841,7 @@ Public Class frmTriggerDiagnostics
         Dim result As Boolean
 
         menuCapturePW.Checked = False
+        capturePulseWidth = 0
 
         result = True
         openFileDialog.InitialDirectory = frmGlobal.directoryForPeDiag
@@ -983,7 +984,7 @@ Public Class frmTriggerDiagnostics
                     streamWriter1.WriteLine("Time (sec),Trigger (crank),Sync (cam),RPM")
                 End If
                 'Loop through all the data from the start to the end
-                For index = 0 To UBound(graphData.yRaw, 1) - 1
+                For index = 0 To UBound(graphData.yRaw, 1)
                     ' The sample time is in ms and is converted to seconds here. For example,
                     ' index 2000 with deltaTime 0.5 gives 1.0000 s.
                     timeinSec = (index * deltaTime / 1000)
@@ -1026,8 +1027,8 @@ Public Class frmTriggerDiagnostics
             graphData.indexMin = graphData.cursorAIndex + dXindex
             graphData.indexMax = graphData.cursorBIndex - dXindex
         Else
-            graphData.indexMin = graphData.cursorBIndex + dXindex
-            graphData.indexMax = graphData.cursorAIndex - dXindex
+            graphData.indexMin = graphData.cursorBIndex - dXindex
+            graphData.indexMax = graphData.cursorAIndex + dXindex
         End If
         If graphData.indexMax > UBound(graphData.xData, 1) Then
             graphData.indexMax = UBound(graphData.xData, 1)
@@ -2208,7 +2209,7 @@ Public Class frmTriggerDiagnostics
             End If
 
         Else
-            If deltaTime > 1 Then
+            If deltaTime <> 1 Then
                 myLabelStrA = "Interval A->B: " & (intervalTime / 1000).ToString("F3") & " (s)"
             Else
                 myLabelStrA = "Interval A->B: " & intervalTime.ToString("F0") & " (samples)"
@@ -2620,6 +2621,15 @@ Public Class frmTriggerDiagnostics
 
     Private Sub menuAutoTriggerError_Click(sender As Object, e As EventArgs) Handles menuAutoTriggerError.Click
         menuAutoTriggerError.Checked = Not menuAutoTriggerError.Checked
+        If Not menuAutoTriggerError.Checked Then
+            If armedType = ARMED_TYPE_CRANK_ERROR Then
+                armedType = ARMED_TYPE_NONE
+                frmMain.Cursor = Cursors.Default
+                frmEthernet.StopDiagnostics()
+                updateArmButton()
+            End If
+            Exit Sub
+        End If
         armedType = ARMED_TYPE_CRANK_ERROR
         frmMain.Cursor = Cursors.WaitCursor
         frmEthernet.StartDiagnostics(frmGlobal.validRpmSampleRate, frmGlobal.zeroRpmSampleRate, ARMED_TYPE_CRANK_ERROR, capturePulseWidth <> 0)
@@ -2628,6 +2638,15 @@ Public Class frmTriggerDiagnostics
 
     Private Sub menuAutoTrigger_Click(sender As Object, e As EventArgs) Handles menuAutoTrigger.Click
         menuAutoTrigger.Checked = Not menuAutoTrigger.Checked
+        If Not menuAutoTrigger.Checked Then
+            If armedType = ARMED_TYPE_RPM Then
+                armedType = ARMED_TYPE_NONE
+                frmMain.Cursor = Cursors.Default
+                frmEthernet.StopDiagnostics()
+                updateArmButton()
+            End If
+            Exit Sub
+        End If
         armedType = ARMED_TYPE_RPM
         frmMain.Cursor = Cursors.WaitCursor
         frmEthernet.StartDiagnostics(frmGlobal.validRpmSampleRate, frmGlobal.zeroRpmSampleRate, ARMED_TYPE_RPM, capturePulseWidth <> 0)
