@@ -385,7 +385,7 @@ Public Class frmUav
         End If
 
         ' A stored port outside the range of uavFuelResetArray falls back to the first entry.
-        If engineData.uavFuelResetPort < UBound(uavFuelResetArray) Then
+        If engineData.uavFuelResetPort <= UBound(uavFuelResetArray) Then
             fuelCombo.SelectedIndex = engineData.uavFuelResetPort
         Else
             fuelCombo.SelectedIndex = 0
