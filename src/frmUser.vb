@@ -96,10 +96,15 @@ Public Class frmUser
         End Select
 
         ' With ignitionOnlyFlag set, the type is forced to ignition in engineData and the type
-        ' combo is hidden. Nothing is sent to the unit from here.
+        ' combo is hidden. A change of type resets the values to ignition defaults and sends them.
         If ignitionOnlyFlag = True Then
             Me.Text = "U" & CStr(myIndex + 1) & " - Modify Ignition"
-            engineData.user(myIndex).type = CByte(USER_TYPE_MODIFY_IGNITION)
+            If engineData.user(myIndex).type <> USER_TYPE_MODIFY_IGNITION Then
+                engineData.user(myIndex).type = CByte(USER_TYPE_MODIFY_IGNITION)
+                setupTypeDefaults()
+                setupEnables()
+                frmEthernet.WriteUserArrays(myIndex)
+            End If
             typeCombo.Visible = False
         Else
             Me.Text = "U" & CStr(myIndex + 1) & " - Modify Fuel/Ignition"
@@ -802,10 +807,12 @@ Public Class frmUser
                     channelValue = index
                     ' Choosing no channel also turns the table off.
                     engineData.user(myIndex).enable = 0
-                Case USER_CHANNEL_ANALOG_1 To USER_CHANNEL_ANALOG_8
+                Case USER_CHANNEL_ANALOG_1 To USER_CHANNEL_ANALOG_7
                     ' Spreads 0–5 V over 17 columns. Column 3 gives 3/16*5 = 0.9375 V, and column
                     ' 16 gives 5 V.
                     channelValue = VoltsToEcuUnits(index / 16 * 5, 5)
+                Case USER_CHANNEL_ANALOG_8
+                    channelValue = VoltsToEcuUnits(index / 16 * 22, 22)
                 Case USER_CHANNEL_IAC_POSITION
                     ' The remaining defaults step by a fixed amount per column. IAC 0–240,
                     ' frequency 0–1600 Hz, TPS and PWM 0–96 %, temperature 0–160 degrees, pressure
