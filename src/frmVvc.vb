@@ -623,11 +623,14 @@ Public Class frmVvc
             If (e.State = DrawItemState.Selected) Then
                 boldFont = New Font(thisTabControl.Font, FontStyle.Bold)
                 e.Graphics.DrawString(tabHeader, boldFont, Brushes.Black, myBounds, myStringFormat)
+                boldFont.Dispose()
             Else
                 normalFont = New Font(thisTabControl.Font, FontStyle.Regular)
                 e.Graphics.DrawString(tabHeader, normalFont, Brushes.Black, myBounds, myStringFormat)
+                normalFont.Dispose()
             End If
         End If
+        myStringFormat.Dispose()
     End Sub
 
     ''' <summary>
@@ -659,6 +662,7 @@ Public Class frmVvc
             rpmGrid.Item(column, 0).Value = engineData.vvcRpmArray(column).ToString("F0")
         Next column
         For index = 0 To 3
+            myEnable(index).Checked = (engineData.vvcStruct(index).enable > 0)
             myGainText(index).Text = engineData.vvcStruct(index).gainP
             myGainText(index + 4).Text = engineData.vvcStruct(index).gainI
             ' Max PWM is stored in ECU units and shown converted to the display scale.
@@ -906,6 +910,7 @@ Public Class frmVvc
             ' Cells are otherwise compared against neighbours not yet rewritten.
             adjustData(newValue, col, row, gridWithFocus, True)
         Next row
+        loadData()
 
     End Sub
     ''' <summary>
@@ -1101,7 +1106,11 @@ Public Class frmVvc
             Try
                 newValue = loadGrid.Item(e.ColumnIndex, e.RowIndex).Value
             Catch
-                newValue = engineData.vvcLoadArray(e.RowIndex)
+                If engineData.vvcLoadType = 1 Then
+                    newValue = EcuUnitsToPressure(engineData.vvcLoadArray(e.RowIndex))
+                Else
+                    newValue = EcuUnitsToPercent(engineData.vvcLoadArray(e.RowIndex))
+                End If
             End Try
             ' The load grid has one column, so a single selected row means a single cell.
             If selectedRowMin = selectedRowMax Then
@@ -1138,7 +1147,7 @@ Public Class frmVvc
         Dim loopBackColor As Color
 
         tableIndex = sender.Tag
-        If isVvcEnabled() = True Then
+        If engineData.vvcStruct(tableIndex).enable > 0 Then
             loopBackColor = gridColor
         Else
             loopBackColor = DISABLE_COLOR
