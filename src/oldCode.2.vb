@@ -21,7 +21,7 @@ Partial Module oldCode
         Next
 
         ' standard temp array
-        If frmGlobal.engineData.systemTempType = TempType.C Then
+        If frmGlobal.engineData.systemTempType <> TempType.C Then
             For set_values As Integer = 0 To 7
                 ' Gives -400 to 2400 in steps of 400.
                 frmGlobal.engineData.comp(type).tempArray(set_values) = -400 + (400 * set_values)
