@@ -3,8 +3,8 @@ Partial Module oldCode
     ''' <summary>
     ''' Reads one tuning file from the reader's current position. index selects what is kept: 0
     ''' loads all three tables and the whole engine setup, 1 only the fuel table, 2 only ignition, 3
-    ''' only desired lambda. Returns False when an exception is caught or, for index 0, when the
-    ''' closing marker is wrong.
+    ''' only desired lambda. Returns False when an exception is caught, when the marker after the
+    ''' padding block is wrong or, for index 0, when the closing marker is wrong.
     ''' </summary>
     Public Function ReadData_V_2(ByVal bReader As System.IO.BinaryReader, ByVal index As Integer, ByVal versionFlag As Byte) As Boolean
         Dim i, j As Integer, myByte, myByte2 As Byte
@@ -69,10 +69,12 @@ Partial Module oldCode
             Next
             'check for 170 gap now
             myByte = bReader.ReadByte
-            ' A wrong marker here only shows a message. Reading carries on from the same position
-            ' and goodFile is not changed, so the return value does not reflect this check.
+            ' A wrong marker here shows a message and stops reading before any table is loaded,
+            ' returning False.
             If Not (myByte = 170) Then
                 MsgBox("File Error")
+                goodFile = False
+                Return goodFile
             End If
             'now read the tables, its possible that some could be missing, but we will assume not for now:
             'fuel table
@@ -540,7 +542,7 @@ Partial Module oldCode
             goodFile = False
         End Try
         ' For index 1 to 3, reading stops after the desired lambda table and the rest of the file
-        ' is left unread. True is returned unless an exception was caught.
+        ' is left unread. True is returned unless an exception was caught or the marker was wrong.
         Return goodFile
     End Function
 
