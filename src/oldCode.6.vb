@@ -1018,8 +1018,8 @@ Partial Module oldCode
                 frmGlobal.engineData.uavFuelCorrectionMaxFactor = bReader.ReadUInt16()
                 ' One byte and then two words are consumed here, 5 bytes in all.
                 I8data = bReader.ReadByte()
-                I8data = bReader.ReadInt16() 'spare
-                I8data = bReader.ReadInt16() 'spare, actually goes to 8 bytes total
+                I16SData = bReader.ReadInt16() 'spare
+                I16SData = bReader.ReadInt16() 'spare, actually goes to 8 bytes total
 
                 'Spares for now, add stuff above, make sure to readjust index acordingly
                 For i = 0 To 241
