@@ -234,7 +234,7 @@ Partial Module oldCode
                     tempUInt16 = bReader.ReadUInt16
                 Next
                 For x = 0 To 8
-                    tempUInt16 = bReader.ReadInt16
+                    tempInt16 = bReader.ReadInt16
                 Next
                 For x = 0 To 7
                     tempByte = bReader.ReadByte
