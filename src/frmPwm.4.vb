@@ -557,7 +557,7 @@ Partial Public Class frmPwm
             Try
                 v = CType(xGrid(0, e.RowIndex).Value, Single)
             Catch
-                v = engineData.pwm(myIndex).xArray(e.RowIndex)
+                Single.TryParse(decodeEcuData(engineData.pwm(myIndex).xArray(e.RowIndex), engineData.pwm(myIndex).xType), v)
             End Try
 
             ' xType selects how the axis value is decoded for display.
@@ -599,7 +599,7 @@ Partial Public Class frmPwm
             Try
                 v = CType(yGrid(e.ColumnIndex, 0).Value, Single)
             Catch
-                v = engineData.pwm(myIndex).yArray(e.ColumnIndex)
+                Single.TryParse(decodeEcuData(engineData.pwm(myIndex).yArray(e.ColumnIndex), engineData.pwm(myIndex).yType), v)
             End Try
 
             temp = engineData.pwm(myIndex).yType
