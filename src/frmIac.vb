@@ -498,7 +498,11 @@ Partial Public Class frmIac
                 frequency = pwmFrequencyArray(engineData.pwmFrequencyIndexB).ToString("F1")
                 message = "PWM Frequency = " & frequency & " Hz" & vbCrLf & "Configure In: " & vbCrLf & "  - Tuning" & vbCrLf & "  - Digital Outputs" & vbCrLf & "  - On/Off Control"
             ElseIf ([type] = IAC_TYPE_STAR) Then
-                message = "Five wire stepper uses Digital Outputs 5,6,7 and 8"
+                If engineData.iacFiveWireUserOtherPortsFlag <> 0 Then
+                    message = "Five wire stepper uses Digital Outputs 3,4,5 and 6"
+                Else
+                    message = "Five wire stepper uses Digital Outputs 5,6,7 and 8"
+                End If
             ElseIf ([type] = IAC_TYPE_STEPPER) Then
                 ' do nothing
             ElseIf ([type] = IAC_TYPE_THREE_WIRE) Then
