@@ -49,6 +49,7 @@ Public Class frmPassword
             myTextBox(index) = New TextBox
             Me.Controls.Add(myTextBox(index))
             myTextBox(index).Location = New Point(100, topOfBoxes + index * 30)
+            myTextBox(index).UseSystemPasswordChar = True
 
         Next index
 
