@@ -947,6 +947,10 @@ Public Class frmAntiLagControl
                 .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
                 .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
             End If
+            If frmGlobal.engineData.alEnable = 0 Then
+                .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = frmGlobal.DISABLE_COLOR
+                .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+            End If
 
             Try
                 newValue = .Item(e.ColumnIndex, e.RowIndex).Value

@@ -764,6 +764,10 @@ Public Class frmLaunchControl
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
         End If
+        If engineData.lcEnable = 0 Then
+            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = DISABLE_COLOR
+            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+        End If
 
         Select Case (index)
             Case 2
