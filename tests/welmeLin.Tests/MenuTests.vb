@@ -25,8 +25,8 @@ Public Class MenuTests
 
     ''' <summary>
     ''' The csv export, then the csv import of File › Import › Fuel Table from csv (sent to the ECU
-    ''' and read back), gives the same table and axes; a csv with a cell that is no number leaves
-    ''' them as they were.
+    ''' and read back), gives the same table and axes; a csv with a cell that is no number, or with a
+    ''' load label that the export does not write, leaves them as they were.
     ''' </summary>
     <Fact>
     Public Sub FuelTableExportedToCsvComesBackOnImport()
@@ -65,6 +65,16 @@ Public Class MenuTests
             App.Messages.Clear()
             import()
             Assert.StartsWith("File Error!", App.Messages.First())
+            Assert.Equal(expected, current())
+
+            ' A load axis label the export never writes is refused too, not read as an empty axis.
+            Ui(Sub() Main.ExportDataToCsvFile(file, 1))
+            lines = IO.File.ReadAllLines(file)
+            lines(1) = lines(1).ToLower()
+            IO.File.WriteAllLines(file, lines)
+            App.Messages.Clear()
+            import()
+            Assert.Equal("File format Error!", App.Messages.First())
             Assert.Equal(expected, current())
         Finally
             IO.File.Delete(file)

@@ -17,7 +17,7 @@ Public Class OpeningTests
 
     ''' <summary>
     ''' Diagnostics › Trigger/Sync opens, and its Get draws the stand-in's capture: the grid reads
-    ''' the wheel's tooth and the rpm at the two cursors.
+    ''' the wheel's tooth and the rpm at the two cursors. An auto trigger clicked twice is off again.
     ''' </summary>
     <Fact>
     Public Sub TriggerSyncOpensAndShowsACapture()
@@ -30,6 +30,14 @@ Public Class OpeningTests
         ' Cursor A and B sit on samples 359 and 790, both on the stand-in's tooth 35.
         Assert.Equal({"35", "35"}, Ui(Function() {window.Grid(1, 23).Value, window.Grid(2, 23).Value}))
         Assert.InRange(Ui(Function() CInt(window.Grid(1, 24).Value)), 500, 3500)
+        ' An auto trigger clicked again is cancelled: nothing is left armed.
+        For Each item In {window.menuAutoTrigger, window.menuAutoTriggerError}
+            Assert.Equal(0, Ui(Function()
+                                   item.PerformClick()
+                                   item.PerformClick()
+                                   Return CInt(window.armedType)
+                               End Function))
+        Next
         Assert.Empty(App.Errors)
     End Sub
 

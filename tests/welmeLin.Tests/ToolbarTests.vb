@@ -31,6 +31,8 @@ Public Class ToolbarTests
                                  Toolbar("0.5", Main.ToolStripAddButton)
                                  Toolbar("2", Main.ToolStripMultButton)
                                  Main.ToolStripSmoothButton.PerformClick()
+                                 ' Dividing by 0 leaves the cells as they are.
+                                 Toolbar("0", Main.ToolStripDivideButton)
                                  Assert.Equal(1000US, .baroFuelCompArray(2))
                                  grids(0).ClearSelection()
                                  Toolbar("0.5", Main.ToolStripAddButton)
@@ -39,7 +41,7 @@ Public Class ToolbarTests
                          End Function)
         ' Add: 1.50, 1.50, 1.50, 4.50; multiply: 3, 3, 3, 9; smooth: a line from 3 to 9.
         Assert.Equal(New UShort() {100, 300, 500, 700, 900, 100}, battery)
-        Assert.Equal(writes + 3, Ecu.Sent(&H1F).Count)
+        Assert.Equal(writes + 4, Ecu.Sent(&H1F).Count)
         Assert.Empty(App.Errors)
     End Sub
 

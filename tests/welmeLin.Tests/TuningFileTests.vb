@@ -30,7 +30,8 @@ Public Class TuningFileTests
 
     ''' <summary>
     ''' Two files saved on different days, one fuel cell apart: the compare's grid marks the primary
-    ''' fuel table alone; the dates lie in the text trailer, which it skips.
+    ''' fuel table alone; the dates lie in the text trailer, which it skips. A file compared with
+    ''' itself then marks nothing.
     ''' </summary>
     <Fact>
     Public Sub CompareMarksTheSectionsThatDiffer()
@@ -56,6 +57,24 @@ Public Class TuningFileTests
         Dim marked = Ui(Function() compare.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)()).Where(Function(c) c.Style.BackColor = Color.Yellow).Select(Function(c) c.Value).ToArray())
         Assert.Equal(New Object() {"Fuel Table - Primary"}, marked)
         Assert.Equal("Files are different! ", Ui(Function() compare.Label1.Text))
+        ' A file compared with itself next leaves no section marked.
+        Ui(Sub()
+               GetType(welmeLin.frmCompare).GetField("file2Name", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(compare, files(0))
+               compare.Button1.PerformClick()
+           End Sub)
+        Assert.Equal("Files are the same!", Ui(Function() compare.Label1.Text))
+        Assert.False(Ui(Function() compare.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)()).Any(Function(c) c.Style.BackColor = Color.Yellow)))
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>File › Open Tuning File from PC reads a saved file; one cut short after its header is refused.</summary>
+    <Fact>
+    Public Sub OpenReadsASavedFileAndRefusesOneCutShort()
+        App.Start()
+        Ui(Sub() Main.SaveDataToFile(files(0)))
+        IO.File.WriteAllBytes(files(1), IO.File.ReadAllBytes(files(0)).Take(51).ToArray())
+        Assert.True(Ui(Function() Main.ReadDataFromFile(files(0), 0)))
+        Assert.False(Ui(Function() Main.ReadDataFromFile(files(1), 0)))
         Assert.Empty(App.Errors)
     End Sub
 End Class
