@@ -31,42 +31,41 @@ Partial Module frmEthernet
         Dim pwmChannel As Integer
         Dim analogChannel As Integer
         Dim scaleFactor As Single
-        Dim zzz1 As Byte
-        Dim zzz2 As Byte
-        Dim XXXAnalogChannel As Boolean
-        Dim XXXuserAnalog As Boolean
+        Dim closedLoopType As Byte
+        Dim isAnalogType As Boolean
+        Dim isUserType As Boolean
         '
         For pwmChannel = 0 To 7
             ' Each closed-loop type has its own fixed-point scale. Analog types use 1000, TPS, air
             ' and water use 10, MAP uses 100, user types take it from that channel's calibration
             ' range, and anything else uses 1.
             scaleFactor = 1.0
-            zzz1 = engineData.pwm(pwmChannel).closedLoopType
-            If zzz1 < PWM_CLOSED_LOOP_TYPE_ANALOG_1 OrElse zzz1 > PWM_CLOSED_LOOP_TYPE_ANALOG_8 Then
-                XXXAnalogChannel = False
+            closedLoopType = engineData.pwm(pwmChannel).closedLoopType
+            If closedLoopType < PWM_CLOSED_LOOP_TYPE_ANALOG_1 OrElse closedLoopType > PWM_CLOSED_LOOP_TYPE_ANALOG_8 Then
+                isAnalogType = False
             Else
-                XXXAnalogChannel = True
+                isAnalogType = True
             End If
-            If XXXAnalogChannel Then
+            If isAnalogType Then
                 scaleFactor = 1000.0
-            ElseIf zzz1 = PWM_CLOSED_LOOP_TYPE_TPS Then
+            ElseIf closedLoopType = PWM_CLOSED_LOOP_TYPE_TPS Then
                 scaleFactor = 10
             Else
-                If zzz1 = PWM_CLOSED_LOOP_TYPE_MAP Then
+                If closedLoopType = PWM_CLOSED_LOOP_TYPE_MAP Then
                     scaleFactor = 100
                 Else
-                    If zzz1 = PWM_CLOSED_LOOP_TYPE_AIR Then
+                    If closedLoopType = PWM_CLOSED_LOOP_TYPE_AIR Then
                         scaleFactor = 10
                     Else
-                        If zzz1 = PWM_CLOSED_LOOP_TYPE_WATER Then
+                        If closedLoopType = PWM_CLOSED_LOOP_TYPE_WATER Then
                             scaleFactor = 10
                         Else
-                            If zzz1 < PWM_CLOSED_LOOP_TYPE_USER_1 OrElse zzz1 > PWM_CLOSED_LOOP_TYPE_USER_8 Then
-                                XXXuserAnalog = False
+                            If closedLoopType < PWM_CLOSED_LOOP_TYPE_USER_1 OrElse closedLoopType > PWM_CLOSED_LOOP_TYPE_USER_8 Then
+                                isUserType = False
                             Else
-                                XXXuserAnalog = True
+                                isUserType = True
                             End If
-                            If XXXuserAnalog Then
+                            If isUserType Then
                                 ' The range check above keeps this offset between 0 and the USER_8
                                 ' distance, which indexes analogChannelCalRange.
                                 analogChannel = engineData.pwm(pwmChannel).closedLoopType - PWM_CLOSED_LOOP_TYPE_USER_1
@@ -86,10 +85,9 @@ Partial Module frmEthernet
             '
             ' Now check for temp or pressure
             '
-            zzz2 = engineData.pwm(pwmChannel).closedLoopType
             ' Unit conversion must follow the scaling above, since the offsets and factors apply
             ' to engineering values.
-            If zzz2 = PWM_CLOSED_LOOP_TYPE_AIR Or zzz2 = PWM_CLOSED_LOOP_TYPE_WATER Then
+            If closedLoopType = PWM_CLOSED_LOOP_TYPE_AIR Or closedLoopType = PWM_CLOSED_LOOP_TYPE_WATER Then
                 '
                 '   *** But we are sending the actual system temp type - not necessarily the "desired" systemTempType ***
                 '   My assumption is that this shouldn't matter
@@ -102,7 +100,7 @@ Partial Module frmEthernet
                     ' Fahrenheit.
                     realTimeData.pwmCtrlError(pwmChannel) = (realTimeData.pwmCtrlError(pwmChannel)) * 5 / 9
                 End If
-            ElseIf zzz2 = PWM_CLOSED_LOOP_TYPE_MAP Then
+            ElseIf closedLoopType = PWM_CLOSED_LOOP_TYPE_MAP Then
                 '
                 '   ** See Note above ***
                 '
@@ -118,7 +116,7 @@ Partial Module frmEthernet
     Function ReadTracerData() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
 
         ReDim sendBytes(4)
         ReadTracerData = True
@@ -157,12 +155,12 @@ Partial Module frmEthernet
                 Catch ex As Exception
                     ' One-byte placeholder, so the length checks below fail instead of touching
                     ' Nothing.
-                    receiveBytes = stupidTemp
+                    receiveBytes = emptyReply
                     Debug.Print("Tracer: No Data  TimeOut " & ethernetTimeOutValue)
                     ReadTracerData = False
                 End Try
             Else
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
             End If
 
             If ReadTracerData Then
@@ -223,7 +221,7 @@ Partial Module frmEthernet
     Function readDataExpanderData() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim ii, loc As Integer
         '
         ReDim sendBytes(4)
@@ -242,7 +240,7 @@ Partial Module frmEthernet
                 receiveBytes = receivingUdpClient.Receive(myIpEndPoint)
                 readDataExpanderData = True
             Catch ex As Exception
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
                 readDataExpanderData = False
             End Try
             '
@@ -268,7 +266,7 @@ Partial Module frmEthernet
     Public Sub DecodeUserOutputs()
         Dim ii As Byte
         Dim matchByte As Byte
-        Dim zzz3 As Boolean
+        Dim output2Bit0Set As Boolean
         '
         ' get user output status - should use output status - first byte of output status of interest
         '
@@ -283,8 +281,8 @@ Partial Module frmEthernet
             End If
         Next ii
         '
-        zzz3 = ((realTimeData.output2Status And 1) = 1)
-        If zzz3 Then
+        output2Bit0Set = ((realTimeData.output2Status And 1) = 1)
+        If output2Bit0Set Then
             realTimeData.userOutput(8) = True
         Else
             realTimeData.userOutput(8) = False
@@ -322,7 +320,7 @@ Partial Module frmEthernet
     Public Function ReadDesiredLambdaArray() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim ii, jj, loc As Integer
         '
         ReDim sendBytes(4)
@@ -339,7 +337,7 @@ Partial Module frmEthernet
             Try
                 receiveBytes = receivingUdpClient.Receive(myIpEndPoint)
             Catch ex As Exception
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
             End Try
             '
             If receiveBytes.Length = 654 Then
@@ -365,7 +363,7 @@ Partial Module frmEthernet
         '
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim ii, jj, loc As Integer
         '
         '
@@ -384,7 +382,7 @@ Partial Module frmEthernet
             Try
                 receiveBytes = receivingUdpClient.Receive(myIpEndPoint)
             Catch ex As Exception
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
             End Try
             '
             If receiveBytes.Length = 654 Then
@@ -407,7 +405,7 @@ Partial Module frmEthernet
 
     Public Function ResetLambdaCorrectionArray(ByVal i1 As Byte, ByVal i2 As Byte, ByVal j1 As Byte, ByVal j2 As Byte) As Boolean
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim receiveBytes() As Byte
         '
         ReDim sendBytes(10)
@@ -438,7 +436,7 @@ Partial Module frmEthernet
     Function ReadAfrCorrectionArray() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim ii, jj, location As Integer
         '
         ReDim sendBytes(4)
@@ -455,7 +453,7 @@ Partial Module frmEthernet
             Try
                 receiveBytes = receivingUdpClient.Receive(myIpEndPoint)
             Catch ex As Exception
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
             End Try
 
             If receiveBytes.Length = 654 Then
@@ -608,7 +606,7 @@ Partial Module frmEthernet
     Function ReadSwappedArrays() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim whichArray As Integer
         Dim loc As Integer
         Dim rpm, load As Integer
@@ -644,7 +642,7 @@ Partial Module frmEthernet
                 Try
                     receiveBytes = receivingUdpClient.Receive(myIpEndPoint)
                 Catch ex As Exception
-                    receiveBytes = stupidTemp
+                    receiveBytes = emptyReply
                 End Try
                 '
                 If receiveBytes.Length = 654 Then                   ' read all - set overall flag to true
@@ -696,7 +694,7 @@ Partial Module frmEthernet
     Public Function ReadExtraArray() As Boolean
         Dim receiveBytes() As Byte
         Dim sendBytes() As Byte
-        Dim stupidTemp(0) As Byte
+        Dim emptyReply(0) As Byte
         Dim ii As Integer
 
         '
@@ -721,7 +719,7 @@ Partial Module frmEthernet
                     frmDebug.displayReceiveBlock("Extra", receiveBytes)
                 End If
             Catch ex As Exception
-                receiveBytes = stupidTemp
+                receiveBytes = emptyReply
             End Try
 
 
