@@ -186,10 +186,3 @@ Public Class MyToolStripCheckBox
         RaiseEvent CheckedChanged(Me, e)
     End Sub
 End Class
-
-''' <summary>
-''' Colour dialog with Color and ShowDialog.
-''' </summary>
-Public Class ColorChooser1
-    Inherits ColorDialog
-End Class

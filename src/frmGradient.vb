@@ -569,7 +569,7 @@ Public Class frmGradient
 
 
     Private Sub colorButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim ColorSelect As New ColorChooser1
+        Dim ColorSelect As New ColorDialog
         Dim tempColor As System.Drawing.Color
         ColorSelect.Color = myGradient.tracerColor
         If ColorSelect.ShowDialog() = Windows.Forms.DialogResult.OK Then

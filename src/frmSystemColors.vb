@@ -181,7 +181,7 @@ Public Class frmSystemColors
                 MsgBox("Invalid button")
         End Select
 
-        Dim MyDialog As New ColorChooser1
+        Dim MyDialog As New ColorDialog
         MyDialog.Color = thisColor
 
         Dim nullColor As System.Drawing.Color
