@@ -244,9 +244,9 @@ Partial Module frmEthernet
             End If
 
 
-            Dim dRand As Double
+            Dim readStartTime As Double
             Dim bDataRandom As Byte
-            dRand = DateAndTime.Timer
+            readStartTime = DateAndTime.Timer
             bDataRandom = &HE6
             ' Each read runs only if every earlier one succeeded, so the chain stops at the first
             ' failure and the order fixes the reported count.
@@ -391,7 +391,7 @@ Partial Module frmEthernet
                 End If
             Next
             Dim dReadTime As Double
-            dReadTime = DateAndTime.Timer - dRand
+            dReadTime = DateAndTime.Timer - readStartTime
             If passwordValidFlag = False Then
                 frmMain.UpdateStatusBar()
                 frmMain.myMsgBox("Incorrect Password! " & vbCrLf & "You have reduced access to the ECU", myMsgBoxType.Critical)

@@ -906,7 +906,7 @@ Public Class frmOutputDiagnostics
         Dim result As Byte
         Dim i As Integer, upperBound As Integer, EngineRunningFlag As Boolean
         Dim j As Integer
-        Dim stopCoilXXWas5VOC_based_on_tableValue As Boolean
+        Dim disableMaskCleared As Boolean
         Me.SuspendLayout()
 
         ' Above 10 rpm the engine counts as running: test firing and repeat mode are locked out
@@ -1090,20 +1090,20 @@ Public Class frmOutputDiagnostics
         ' was set.
         If EngineRunningFlag = False Then
             ' engine not running let set disable nearby
-            stopCoilXXWas5VOC_based_on_tableValue = False
+            disableMaskCleared = False
             If frmGlobal.diagnosticDisableCoil <> 0 Then
                 frmGlobal.diagnosticDisableCoil = 0
-                stopCoilXXWas5VOC_based_on_tableValue = True
+                disableMaskCleared = True
             End If
             If frmGlobal.diagnosticDisableInjector <> 0 Then
                 frmGlobal.diagnosticDisableInjector = 0
-                stopCoilXXWas5VOC_based_on_tableValue = True
+                disableMaskCleared = True
             End If
 
         End If
 
 
-        If stopCoilXXWas5VOC_based_on_tableValue = True Then
+        If disableMaskCleared = True Then
             frmGlobal.diagnosticFireCoil = 0
             frmGlobal.diagnosticFireInjector = 0
             frmGlobal.diagnosticFireDigital1 = 0
@@ -1116,7 +1116,7 @@ Public Class frmOutputDiagnostics
         Dim result As Byte
         Dim i As Integer, upperBound As Integer, EngineRunningFlag As Boolean
         Dim j As Integer
-        Dim stopCoilXXWas5VOC_based_on_tableValue As Boolean
+        Dim disableMaskCleared As Boolean
         Me.SuspendLayout()
 
         If realTimeData.rpm.cal > 10 Then
@@ -1189,14 +1189,14 @@ Public Class frmOutputDiagnostics
         Next
         If EngineRunningFlag = False Then
             ' engine not running let set disable nearby
-            stopCoilXXWas5VOC_based_on_tableValue = False
+            disableMaskCleared = False
             If frmGlobal.diagnosticDisableCoil <> 0 Then
                 frmGlobal.diagnosticDisableCoil = 0
-                stopCoilXXWas5VOC_based_on_tableValue = True
+                disableMaskCleared = True
             End If
             If frmGlobal.diagnosticDisableInjector <> 0 Then
                 frmGlobal.diagnosticDisableInjector = 0
-                stopCoilXXWas5VOC_based_on_tableValue = True
+                disableMaskCleared = True
             End If
 
         End If
@@ -1211,7 +1211,7 @@ Public Class frmOutputDiagnostics
             End If
         Next
 
-        If stopCoilXXWas5VOC_based_on_tableValue = True Then
+        If disableMaskCleared = True Then
             frmEthernet.WriteDiagnosticOutputs()
         End If
     End Sub

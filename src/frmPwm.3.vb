@@ -485,7 +485,7 @@ Partial Public Class frmPwm
     End Sub
     Private Sub typeComboMouseClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        doNotChangeDefaultFlag = True
+        writeDefaultsFlag = True
 
     End Sub
     Private Sub typeComboSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)

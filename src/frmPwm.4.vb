@@ -10,9 +10,9 @@ Partial Public Class frmPwm
         Dim myCount As Byte = 2 ^ 3 - 1
         Dim myData(8) As Short
 
-        ' Defaults are written only while doNotChangeDefaultFlag is True. The flag is cleared at
+        ' Defaults are written only while writeDefaultsFlag is True. The flag is cleared at
         ' the end of every call, so setting it affects just the next call.
-        If doNotChangeDefaultFlag = True Then
+        If writeDefaultsFlag = True Then
             For i = 0 To myCount
                 Select Case myType
                     Case PWM_TYPE_RPM
@@ -78,7 +78,7 @@ Partial Public Class frmPwm
         End If
 
         ' Cleared whether or not defaults were written.
-        doNotChangeDefaultFlag = False
+        writeDefaultsFlag = False
 
     End Sub
     ''' <summary>

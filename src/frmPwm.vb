@@ -91,13 +91,13 @@ Partial Public Class frmPwm
     Private afButton1(2) As System.Windows.Forms.Button
     Private afLabel1(2) As System.Windows.Forms.Label
     Private afText1(2) As MyTextBox
-    Private doNotChangeDefaultFlag As Boolean       '   this is used to control the default grid comboBox
+    Private writeDefaultsFlag As Boolean       '   this is used to control the default grid comboBox
 
     Public Sub New(ByVal typeFlag As Byte)
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        doNotChangeDefaultFlag = False
+        writeDefaultsFlag = False
 
         myIndex = typeFlag
 

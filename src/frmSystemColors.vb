@@ -184,41 +184,41 @@ Public Class frmSystemColors
         Dim MyDialog As New ColorDialog
         MyDialog.Color = thisColor
 
-        Dim nullColor As System.Drawing.Color
+        Dim pickedColor As System.Drawing.Color
         If MyDialog.ShowDialog() = DialogResult.OK Then
-            nullColor = MyDialog.Color
+            pickedColor = MyDialog.Color
         Else
-            nullColor = thisColor
+            pickedColor = thisColor
         End If
         MyDialog.Dispose()
 
-        ' Cancelling the dialog sets nullColor to the current colour, so this test fails and
+        ' Cancelling the dialog sets pickedColor to the current colour, so this test fails and
         ' nothing is stored or redrawn. Picking the same colour again does the same.
-        If nullColor <> thisColor Then
+        If pickedColor <> thisColor Then
             Select Case myIndex
                 Case 0 To 3
-                    FuelArrayMarkerColor(myIndex) = nullColor
+                    FuelArrayMarkerColor(myIndex) = pickedColor
                     ResetFuelGridColors()
                 Case 4 To 7
-                    IgnitionArrayMarkerColor(myIndex - 4) = nullColor
+                    IgnitionArrayMarkerColor(myIndex - 4) = pickedColor
                     ResetIgnitionGridColors()
                 Case 8 To 11
-                    DesiredLambdaArrayMarkerColor(myIndex - 8) = nullColor
+                    DesiredLambdaArrayMarkerColor(myIndex - 8) = pickedColor
                     ResetLambdaGridColors()
                 Case 12
-                    FuelFormsBackGroundColor = nullColor
+                    FuelFormsBackGroundColor = pickedColor
                     resetFuelFormColors()
                 Case 13
-                    IgnitionFormsBackGroundColor = nullColor
+                    IgnitionFormsBackGroundColor = pickedColor
                     resetIgnitionFormColors()
                 Case 14
-                    FuelTracerColor = nullColor
+                    FuelTracerColor = pickedColor
                     resetTracerColors()
                 Case 15
-                    IgnitionTracerColor = nullColor
+                    IgnitionTracerColor = pickedColor
                     resetTracerColors()
                 Case 16
-                    DesiredLambdaTracerColor = nullColor
+                    DesiredLambdaTracerColor = pickedColor
                     resetTracerColors()
                 Case Else
                     MsgBox("Invalid button")
