@@ -1227,7 +1227,7 @@ Public Class frm3dPlot
             Case WT_TARGET_LAMBDA_TABLE
                 Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                 Label1.Text = "Target Lambda Table"
-                WindowNumber = wFrmDesiredLambdaGrid
+                WindowNumber = wDesiredLambdaArrayThree
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
                 Label4.Text = "Arrow keys to rotate view." & vbCrLf & "Right click for options."

@@ -1145,8 +1145,8 @@ Public Class frmDisplay
     End Sub
     Private Sub drawInputs(ByVal e As Graphics)
         Dim pin As Byte
-        Dim drawA As Single
-        Dim drawT As Single
+        Dim dotTop As Single
+        Dim dotSize As Single
         Dim rectf As SizeF
         ' The disabled state is drawn with this brush, which is yellow.
         Dim redBrush As Brush = Brushes.Yellow
@@ -1166,32 +1166,32 @@ Public Class frmDisplay
         rectf = e.MeasureString(myLabel(0).Text, myLabel(0).Font)
         ' The indicator diameter is the label text height divided by 1.4, centred on the label.
         ' For example, a height of 16 gives a 11.4 diameter with a 2.3 top offset.
-        drawT = rectf.Height / 1.4
-        drawA = myLabel(0).Top + (rectf.Height - drawT) / 2
+        dotSize = rectf.Height / 1.4
+        dotTop = myLabel(0).Top + (rectf.Height - dotSize) / 2
         position = 0
         For index = 0 To UBound(engineData.digitalInputType)
             ' pin is a Byte, so 2 ^ index fits only while index is 7 or less.
             pin = 2 ^ index
             ' Indicators start 10 pixels after the label text and are spaced one diameter plus 6
             ' apart.
-            x = myLabel(0).Left + rectf.Width + 10 + (drawT + 6) * position
+            x = myLabel(0).Left + rectf.Width + 10 + (dotSize + 6) * position
             If engineData.digitalInputType(index) = DIGITAL_INPUT_TYPE_FREQUENCY Then
                 ' Frequency inputs light up from a measured frequency above zero, not from their
                 ' bit in inputStatus.
                 If realTimeData.digitalInputFrequency(index).cal > 0 Then
-                    e.FillEllipse(greenBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(greenBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 Else
-                    e.FillEllipse(grayBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(grayBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 End If
             Else
                 If (pin And realTimeData.inputStatus) Then
-                    e.FillEllipse(greenBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(greenBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 Else
-                    e.FillEllipse(grayBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(grayBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 End If
             End If
             position += 1
@@ -1211,11 +1211,11 @@ Public Class frmDisplay
         ' instead which is odd so TL works.
 
         rectf = e.MeasureString(myLabel(1).Text, myLabel(1).Font)
-        drawT = rectf.Height / 1.4
-        drawA = myLabel(1).Top + (rectf.Height - drawT) / 2
+        dotSize = rectf.Height / 1.4
+        dotTop = myLabel(1).Top + (rectf.Height - dotSize) / 2
         position = 0
         For index = 0 To UBound(engineData.digitalOutputType)
-            x = myLabel(1).Left + rectf.Width + 10 + (drawT + 6) * position
+            x = myLabel(1).Left + rectf.Width + 10 + (dotSize + 6) * position
             ' Outputs 0 to 7 take their bit from the first enable and status bytes. Outputs 8 and
             ' 9 use the second bytes with the fixed masks 32 and 16.
             If index < 8 Then
@@ -1260,14 +1260,14 @@ Public Class frmDisplay
             If ecuOnline = False Then outFlag = OUTPUT_OFF
             Select Case outFlag
                 Case OUTPUT_ON
-                    e.FillEllipse(greenBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(greenBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 Case OUTPUT_OFF
-                    e.FillEllipse(grayBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(grayBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 Case OUTPUT_DISABLED ' actually error in this case
-                    e.FillEllipse(redBrush, x, drawA, drawT, drawT)
-                    e.DrawEllipse(blackPen, x, drawA, drawT, drawT)
+                    e.FillEllipse(redBrush, x, dotTop, dotSize, dotSize)
+                    e.DrawEllipse(blackPen, x, dotTop, dotSize, dotSize)
                 Case Else
                     Debug.Print("Unknown Case drawInputs")
             End Select

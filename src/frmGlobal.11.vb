@@ -10,9 +10,9 @@ Partial Module frmGlobal
     Public Const wIgnitionArrayThree As Integer = frm3dIgnitionPlotWindowNumber
     Public Const wLambdaCorrection As Integer = frm3dLambdaCorrectionWindowNumber
     ''' <summary>
-    ''' The 3D desired lambda plot (slot 28), not the 2D desired lambda grid (slot 19).
+    ''' The 3D desired lambda plot (slot 28).
     ''' </summary>
-    Public Const wFrmDesiredLambdaGrid As Integer = frm3dLambdaDesiredWindowNumber
+    Public Const wDesiredLambdaArrayThree As Integer = frm3dLambdaDesiredWindowNumber
     Public Const wGraph As Integer = frm3dGraphWindowNumber
     ''' <summary>
     ''' windowWithFocus - wPWM1 is the PWM index 0 to 7, so wPWM1 to wPWM8 must stay consecutive.

@@ -46,13 +46,13 @@ Partial Module frmGlobal
                     inj = engineData.injectionType
                     If inj = FUEL_SYSTEM_TYPE_NONE Then
                     ElseIf inj = FUEL_SYSTEM_TYPE_SEMI_SEQUENTIAL Then
-                        GoTo forms_frmGlobal1_choice3_true
+                        GoTo fuelTypeChecked
                     ElseIf inj = FUEL_SYSTEM_TYPE_SEQUENTIAL Then
                         errorString = errorString & "This injection type needs a cycle based reference frame! " & vbCrLf
                     ElseIf inj = FUEL_SYSTEM_TYPE_THROTTLE_BODY Then
-                        GoTo forms_frmGlobal1_choice3_true
+                        GoTo fuelTypeChecked
                     ElseIf inj = FUEL_SYSTEM_TYPE_RANDOM_SEQUENTIAL Then
-                        GoTo forms_frmGlobal1_choice3_true
+                        GoTo fuelTypeChecked
                     Else
                         ' An injection type outside the known values is reported with its raw
                         ' number.
@@ -61,16 +61,16 @@ Partial Module frmGlobal
                 End If
 ' The GoTo jumps above land here, just after the End If, exactly where falling through would land.
 ' They only end the If chain early.
-forms_frmGlobal1_choice3_true:
+fuelTypeChecked:
 
                 ' The ignition outputs are enabled.
                 If engineData.ignitionEnable > 0 Then
                     ign = engineData.ignitionType
                     If ign = IGNITION_SYSTEM_TYPE_NONE Then
                     ElseIf ign = IGNITION_SYSTEM_TYPE_WASTED_SPARK Then
-                        GoTo forms_frmGlobal1_choice9_true
+                        GoTo ignitionTypeChecked
                     ElseIf ign = IGNITION_SYSTEM_TYPE_DISTRIBUTOR Then
-                        GoTo forms_frmGlobal1_choice9_true
+                        GoTo ignitionTypeChecked
                     ElseIf ign = IGNITION_SYSTEM_TYPE_SEQUENTIAL Then
 
                         errorString = errorString & "This ignition type needs a cycle based reference frame!" & vbCrLf
@@ -80,7 +80,7 @@ forms_frmGlobal1_choice3_true:
                     End If
                 End If
 ' Same as above: the GoTo jumps only skip the remaining branches of the ignition If chain.
-forms_frmGlobal1_choice9_true:
+ignitionTypeChecked:
             End If
         End If
 

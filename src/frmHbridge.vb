@@ -526,9 +526,9 @@ Public Class frmHbridge
         setupEnables()
     End Sub
     Private Sub fixFormat()
-        Dim myt As Byte = myIndex
-        Dim format1 As String = pickFormat(engineData.hbridge(myt).xType)
-        Dim format2 As String = pickFormat(engineData.hbridge(myt).yType)
+        Dim hbridgeIndex As Byte = myIndex
+        Dim format1 As String = pickFormat(engineData.hbridge(hbridgeIndex).xType)
+        Dim format2 As String = pickFormat(engineData.hbridge(hbridgeIndex).yType)
 
         ' Each deadband uses the same number format as the value on its axis, taken from that axis
         ' type.
@@ -543,7 +543,7 @@ Public Class frmHbridge
     ''' are shown with one decimal and times with two.
     ''' </summary>
     Private Sub loadData()
-        Dim myt As Integer
+        Dim hbridgeIndex As Integer
 
 #Region "load-datagrid"
         ' Setting the combos below raises SelectedIndexChanged. With the flag set, those events
@@ -569,40 +569,40 @@ Public Class frmHbridge
         mytext(3).Text = frmGlobal.EcuUnitsToTime(engineData.hbridge(myIndex).forwardPeakTIme).ToString("F2")
         mytext(7).Text = frmGlobal.EcuUnitsToTime(engineData.hbridge(myIndex).backwardPeakTime).ToString("F2")
 
-        myt = myIndex
+        hbridgeIndex = myIndex
         ' Combo indices are used directly as the stored type and logic codes. A code past the end
         ' of the list is displayed as entry 0.
-        If engineData.hbridge(myt).xType <= UBound(hbridgeTypeArray) Then
-            xCombo(X_TYPE).SelectedIndex = engineData.hbridge(myt).xType
+        If engineData.hbridge(hbridgeIndex).xType <= UBound(hbridgeTypeArray) Then
+            xCombo(X_TYPE).SelectedIndex = engineData.hbridge(hbridgeIndex).xType
         Else
             xCombo(X_TYPE).SelectedIndex = 0
         End If
 
-        If engineData.hbridge(myt).yType <= UBound(hbridgeTypeArray) Then
-            xCombo(Y_TYPE).SelectedIndex = engineData.hbridge(myt).yType
+        If engineData.hbridge(hbridgeIndex).yType <= UBound(hbridgeTypeArray) Then
+            xCombo(Y_TYPE).SelectedIndex = engineData.hbridge(hbridgeIndex).yType
         Else
             xCombo(Y_TYPE).SelectedIndex = 0
         End If
 
-        If engineData.hbridge(myt).xlogic <= UBound(hbridgeLogicArray) Then
-            xCombo(X_LOGIC).SelectedIndex = engineData.hbridge(myt).xlogic
+        If engineData.hbridge(hbridgeIndex).xlogic <= UBound(hbridgeLogicArray) Then
+            xCombo(X_LOGIC).SelectedIndex = engineData.hbridge(hbridgeIndex).xlogic
         Else
             xCombo(X_LOGIC).SelectedIndex = 0
         End If
-        If engineData.hbridge(myt).ylogic <= UBound(hbridgeLogicArray) Then
-            xCombo(Y_LOGIC).SelectedIndex = engineData.hbridge(myt).ylogic
+        If engineData.hbridge(hbridgeIndex).ylogic <= UBound(hbridgeLogicArray) Then
+            xCombo(Y_LOGIC).SelectedIndex = engineData.hbridge(hbridgeIndex).ylogic
         Else
             xCombo(Y_LOGIC).SelectedIndex = 0
         End If
 
-        Dim format1 As String = pickFormat(engineData.hbridge(myt).xType)
-        Dim format2 As String = pickFormat(engineData.hbridge(myt).yType)
+        Dim format1 As String = pickFormat(engineData.hbridge(hbridgeIndex).xType)
+        Dim format2 As String = pickFormat(engineData.hbridge(hbridgeIndex).yType)
 
-        xText(X_VALUE).Text = ecuUnitsToHbridge(engineData.hbridge(myt).xType, engineData.hbridge(myt).xValue).ToString(format1)
-        xText(Y_VALUE).Text = ecuUnitsToHbridge(engineData.hbridge(myt).yType, engineData.hbridge(myt).yValue).ToString(format2)
+        xText(X_VALUE).Text = ecuUnitsToHbridge(engineData.hbridge(hbridgeIndex).xType, engineData.hbridge(hbridgeIndex).xValue).ToString(format1)
+        xText(Y_VALUE).Text = ecuUnitsToHbridge(engineData.hbridge(hbridgeIndex).yType, engineData.hbridge(hbridgeIndex).yValue).ToString(format2)
 
-        xText(X_DEADBAND).Text = ecuUnitsToHbridge(engineData.hbridge(myt).xType, engineData.hbridge(myt).xDeadBand).ToString(format1)
-        xText(Y_DEADBAND).Text = ecuUnitsToHbridge(engineData.hbridge(myt).yType, engineData.hbridge(myt).yDeadBand).ToString(format2)
+        xText(X_DEADBAND).Text = ecuUnitsToHbridge(engineData.hbridge(hbridgeIndex).xType, engineData.hbridge(hbridgeIndex).xDeadBand).ToString(format1)
+        xText(Y_DEADBAND).Text = ecuUnitsToHbridge(engineData.hbridge(hbridgeIndex).yType, engineData.hbridge(hbridgeIndex).yDeadBand).ToString(format2)
 
         If engineData.hbridge(myIndex).enable > 0 Then
             myEnable.Checked = True
@@ -991,39 +991,39 @@ Public Class frmHbridge
         Dim flag As Boolean = False
         Dim temp As Short
         Dim value As Single
-        Dim myt As Integer
+        Dim hbridgeIndex As Integer
 
         If Not setupFlag Then
             index = CType(CType(sender, MyTextBox).Tag, Byte)
             value = xText(index).myValue
 
-            myt = myIndex
+            hbridgeIndex = myIndex
             Select Case index
                 Case X_VALUE
                     ' Entries are converted with the axis type currently stored in engineData, not
                     ' a type chosen later.
-                    temp = hbridgeToEcuUnits(engineData.hbridge(myt).xType, value)
-                    If temp <> engineData.hbridge(myt).xValue Then
-                        engineData.hbridge(myt).xValue = temp
+                    temp = hbridgeToEcuUnits(engineData.hbridge(hbridgeIndex).xType, value)
+                    If temp <> engineData.hbridge(hbridgeIndex).xValue Then
+                        engineData.hbridge(hbridgeIndex).xValue = temp
                         flag = True
                     End If
                 Case X_DEADBAND
-                    temp = hbridgeToEcuUnits(engineData.hbridge(myt).xType, value)
-                    If temp <> engineData.hbridge(myt).xDeadBand Then
-                        engineData.hbridge(myt).xDeadBand = temp
+                    temp = hbridgeToEcuUnits(engineData.hbridge(hbridgeIndex).xType, value)
+                    If temp <> engineData.hbridge(hbridgeIndex).xDeadBand Then
+                        engineData.hbridge(hbridgeIndex).xDeadBand = temp
                         flag = True
                     End If
 
                 Case Y_VALUE
-                    temp = hbridgeToEcuUnits(engineData.hbridge(myt).yType, value)
-                    If temp <> engineData.hbridge(myt).yValue Then
-                        engineData.hbridge(myt).yValue = temp
+                    temp = hbridgeToEcuUnits(engineData.hbridge(hbridgeIndex).yType, value)
+                    If temp <> engineData.hbridge(hbridgeIndex).yValue Then
+                        engineData.hbridge(hbridgeIndex).yValue = temp
                         flag = True
                     End If
                 Case Y_DEADBAND
-                    temp = hbridgeToEcuUnits(engineData.hbridge(myt).yType, value)
-                    If temp <> engineData.hbridge(myt).yDeadBand Then
-                        engineData.hbridge(myt).yDeadBand = temp
+                    temp = hbridgeToEcuUnits(engineData.hbridge(hbridgeIndex).yType, value)
+                    If temp <> engineData.hbridge(hbridgeIndex).yDeadBand Then
+                        engineData.hbridge(hbridgeIndex).yDeadBand = temp
                         flag = True
                     End If
                 Case Else

@@ -424,10 +424,10 @@ Partial Public Class frmIac
 
         For i = 0 To UBound(cursorDotX)
 
-            ' Any index matching no case keeps dxl True and is skipped. grid then still holds the
+            ' Any index matching no case keeps noGridForIndex True and is skipped. grid then still holds the
             ' previous grid.
             Dim pointFlag As Boolean = False
-            Dim dxl As Boolean = True
+            Dim noGridForIndex As Boolean = True
 
             Select Case i
                 Case GridTagEnum.Iac_IacParkPosition
@@ -435,37 +435,37 @@ Partial Public Class frmIac
                     realValue = realTimeData.iacTemp
                     realLoad = realTimeData.iacLoad
                     pointFlag = True
-                    dxl = False
+                    noGridForIndex = False
                 Case GridTagEnum.Iac_TargetRpm
                     grid = targetRpmgrid
                     realValue = realTimeData.iacTemp
-                    dxl = False
+                    noGridForIndex = False
                 Case GridTagEnum.Iac_PreCrankPosition
                     grid = startPositionGrid
                     realValue = realTimeData.iacTemp
-                    dxl = False
+                    noGridForIndex = False
                 Case GridTagEnum.Iac_IgnCompensation
                     grid = ignCompGrid
                     realValue = realTimeData.iacRpm - realTimeData.iacTargetRpm
-                    dxl = False
+                    noGridForIndex = False
 
                 Case GridTagEnum.Iac_FuelPosition
                     grid = fuelCompGrid
                     realValue = realTimeData.iacPosition - realTimeData.iacAdaptiveOffset
-                    dxl = False
+                    noGridForIndex = False
 
                 Case GridTagEnum.Iac_MinPosition
                     grid = minPositionGrid
                     realValue = realTimeData.iacTemp
-                    dxl = False
+                    noGridForIndex = False
 
                 Case GridTagEnum.Iac_MaxPosition
                     grid = maxPositionGrid
                     realValue = realTimeData.iacTemp
-                    dxl = False
+                    noGridForIndex = False
             End Select
 
-            If Not dxl Then
+            If Not noGridForIndex Then
 
                 ' Relies on Iac_FuelPosition being Iac_IgnCompensation + 2. Renumbering
                 ' GridTagEnum would send the wrong breakpoints here.

@@ -152,48 +152,48 @@ Public Class frmPassword2
     End Sub
 
     ''' <summary>
-    ''' Box 0 of a column is the lowest bit, e.g. boxes 0 and 2 checked give tempQ1 = 1 + 4 = 5.
+    ''' Box 0 of a column is the lowest bit, e.g. boxes 0 and 2 checked give bitsByte0 = 1 + 4 = 5.
     ''' </summary>
     Private Sub updateBits()
 
         ' adds up the power of 2 for each byte
         ' depending on which check boxes are checked
 
-        Dim tempQ1 As Byte = 0
-        Dim tempQ2 As Byte
-        Dim tempQ3 As Byte
-        Dim tempQ4 As Byte
+        Dim bitsByte0 As Byte = 0
+        Dim bitsByte1 As Byte
+        Dim bitsByte2 As Byte
+        Dim bitsByte3 As Byte
 
         For index As Integer = 0 To 7
             If myCheckBox(index).Checked Then
                 ' 2 ^ index is a Double; eight bits add up to at most 255, so CByte cannot
                 ' overflow.
-                tempQ1 = CByte(tempQ1 + 2 ^ index)
+                bitsByte0 = CByte(bitsByte0 + 2 ^ index)
             End If
         Next index
 
-        tempQ2 = 0
+        bitsByte1 = 0
         For index As Integer = 0 To 7
             If myCheckBox(index + 8).Checked Then
-                tempQ2 = CByte(tempQ2 + 2 ^ index)
+                bitsByte1 = CByte(bitsByte1 + 2 ^ index)
             End If
         Next index
 
-        tempQ3 = 0
+        bitsByte2 = 0
         For index As Integer = 0 To 7
             If myCheckBox(index + 16).Checked Then
-                tempQ3 = CByte(tempQ3 + 2 ^ index)
+                bitsByte2 = CByte(bitsByte2 + 2 ^ index)
             End If
         Next index
 
-        tempQ4 = 0
+        bitsByte3 = 0
         For index As Integer = 0 To 7
             If myCheckBox(index + 24).Checked Then
-                tempQ4 = CByte(tempQ4 + 2 ^ index)
+                bitsByte3 = CByte(bitsByte3 + 2 ^ index)
             End If
         Next index
 
-        Debug.Print("Bit = " & hex1(tempQ1) & " " & hex1(tempQ2) & " " & hex1(tempQ3) & " " & hex1(tempQ4))
+        Debug.Print("Bit = " & hex1(bitsByte0) & " " & hex1(bitsByte1) & " " & hex1(bitsByte2) & " " & hex1(bitsByte3))
 
     End Sub
 
