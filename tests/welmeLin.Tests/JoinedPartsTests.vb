@@ -1,6 +1,6 @@
 ''' <summary>
-''' Parts of frmMain's toolbar and menus that issue 16 joined, run as frmMain joins them: the
-''' marker buttons, Anti-Lag Control, System Diagnostics, Channel Selection, the help items and the viewer.
+''' Parts of frmMain's toolbar and menus, run as frmMain joins them: the marker buttons, Anti-Lag
+''' Control, System Diagnostics, Channel Selection, the help items and the viewer.
 ''' </summary>
 Public Class JoinedPartsTests
     ''' <summary>

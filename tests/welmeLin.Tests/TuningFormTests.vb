@@ -1,5 +1,5 @@
 ''' <summary>
-''' The tuning forms of issue 6, opened as the program opens them: an edit changes engineData and
+''' The tuning forms, opened as the program opens them: an edit changes engineData and
 ''' its write reaches the stand-in, whose answer to the program's own read gives the value back.
 ''' </summary>
 Public Class TuningFormTests
@@ -90,7 +90,7 @@ Public Class TuningFormTests
         Dim writes = Ecu.Sent(&H25).Count
         Ui(Sub()
                ' As frmLambda's Configure button does: frmLambda itself cannot open yet, since
-               ' LAMBDA_TEMP_TYPE_USER_1 has no value (issue 4) and its updateValues overruns.
+               ' LAMBDA_TEMP_TYPE_USER_1 has no value and its updateValues overruns.
                Forms.frmLambda2.Show()
                ' Box 6: the transport value of point 3.
                TypeInto(Find(Of welmeLin.MyTextBox)(Forms.frmLambda2)(6), "7")

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The display, diagnostics and setup windows of issue 7, opened as the program opens them,
+''' The display, diagnostics and setup windows, opened as the program opens them,
 ''' online against the stand-in: what they show comes from its real-time packet, what they edit
 ''' reaches it.
 ''' </summary>
