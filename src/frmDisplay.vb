@@ -549,7 +549,7 @@ Public Class frmDisplay
                                 value(index).backColor = backColorDataWarning
                                 value(index).toolTip = "Ignition: Charge Angle Clipped"
                             End If
-                            If (realTimeData.p2SystemStatus And 32) = 32 Then
+                            If (realTimeData.p2SystemStatus And SYSTEM_STATUS_P2_CHARGE_TIME_CLIP_BIT) = SYSTEM_STATUS_P2_CHARGE_TIME_CLIP_BIT Then
                                 value(index).foreColor = foreColorDataWarning
                                 value(index).backColor = backColorDataWarning
                                 value(index).toolTip = "Ignition: Charge Time Clipped"
@@ -606,7 +606,7 @@ Public Class frmDisplay
                         ' Duty shows only above 9 rpm. Below that, and when fuel is disabled, the
                         ' position keeps "--".
                         If realTimeData.rpm.cal > 9 Then
-                            If (realTimeData.systemStatus1 And 16) = 16 Then
+                            If (realTimeData.systemStatus1 And SYSTEM_STATUS_FUEL_CLIP_BIT) = SYSTEM_STATUS_FUEL_CLIP_BIT Then
                                 value(index).foreColor = foreColorDataWarning
                                 value(index).backColor = backColorDataWarning
                                 value(index).toolTip = "Duty Cycle: Clipped"

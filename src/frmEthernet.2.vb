@@ -265,7 +265,7 @@ Partial Module frmEthernet
         realTimeData.iacRpm = SignedIntConversion(receiveBytes(178), receiveBytes(179))
 
         'Using Secondary Tables
-        If (realTimeData.systemStatus1 And 8) = 8 Then
+        If (realTimeData.systemStatus1 And SYSTEM_STATUS_SECONDARY_ARRAY_BIT) = SYSTEM_STATUS_SECONDARY_ARRAY_BIT Then
             ' Bit value 8 of systemStatus1 selects the secondary tables. The flag is set on every
             ' packet, and the lambda rescale near the end uses it to pick which stoich ratio
             ' applies.

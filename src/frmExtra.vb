@@ -196,7 +196,7 @@ Public Class frmExtra
             ' count is 0 or 1: it is 1 only when the controller is online and bit 0 of
             ' p2SystemStatus is clear.
             If frmGlobal.ecuOnline = True Then
-                If (frmGlobal.realTimeData.p2SystemStatus And &H1S) = 0 Then count = count + 1
+                If (frmGlobal.realTimeData.p2SystemStatus And frmGlobal.P2_SYSTEM_STATUS_VALID_CONFIG_BIT) = 0 Then count = count + 1
             End If
 
             ' X is the total of all five fault counter arrays.

@@ -266,7 +266,7 @@ Partial Module frmGlobal
         Else
             ' Bit &H20 of systemStatus1 takes priority over the OK, staged and sync messages. It
             ' is still followed by any cut reasons.
-            If &H20 = (realTimeData.systemStatus1 And &H20) Then
+            If SYSTEM_STATUS_MIN_OPEN_TIME = (realTimeData.systemStatus1 And SYSTEM_STATUS_MIN_OPEN_TIME) Then
                 fuelStatusString = "Fuel: Min Open Time"
                 fuelStatusBackColor = backColorDataWarning
                 fuelStatusForeColor = foreColorDataWarning
@@ -438,7 +438,7 @@ Partial Module frmGlobal
                     outstr = outstr & "Injector " & ctr + 1 & " Over Current" & vbCrLf
             Next ctr
         Else
-            If &H20 = (realTimeData.systemStatus1 And &H20) Then
+            If SYSTEM_STATUS_MIN_OPEN_TIME = (realTimeData.systemStatus1 And SYSTEM_STATUS_MIN_OPEN_TIME) Then
                 outstr = outstr & "Fuel: Min Open Time"
             Else
                 If realTimeData.fuelDisable = 0 Then
@@ -529,7 +529,7 @@ Partial Module frmGlobal
                     outstr = "Ignition Status: OK"
                     ' Each of these checks overwrites the one before it. A less-than-min angle
                     ' clip beats a greater-than-max clip, which beats clipped charge time.
-                    If (realTimeData.p2SystemStatus And &H20) = &H20 Then
+                    If (realTimeData.p2SystemStatus And SYSTEM_STATUS_P2_CHARGE_TIME_CLIP_BIT) = SYSTEM_STATUS_P2_CHARGE_TIME_CLIP_BIT Then
                         outstr = "Ignition Charge Time: Clipped"
                     End If
                     If (realTimeData.systemStatus1 And &H40) Then

@@ -22,7 +22,7 @@ Partial Module frmGlobal
         If ecuOnline Then
             ' Bit 0 of p2SystemStatus is only checked while ecuOnline. When it is clear, the
             ' configuration is reported invalid.
-            If (realTimeData.p2SystemStatus And 1) = 0 Then
+            If (realTimeData.p2SystemStatus And P2_SYSTEM_STATUS_VALID_CONFIG_BIT) = 0 Then
                 errorString = errorString & "Invalid Configuration" & vbCrLf
             End If
         End If
@@ -222,7 +222,7 @@ ignitionTypeChecked:
 
 
         ' Now check for error conditions that are not the users fault.
-        If (realTimeData.p2SystemStatus And &H80) = &H80 Then
+        If (realTimeData.p2SystemStatus And SYSTEM_STATUS_P2_OVERCURRENT) = SYSTEM_STATUS_P2_OVERCURRENT Then
             errorString = errorString & "System Overcurrent! All outputs disabled." & vbCrLf
         End If
 

@@ -125,7 +125,7 @@ Public Class frmLambdaArray
         Dim cor As Single
         With Grid
             ' Bit value 8 of systemStatus1 selects the Secondary title.
-            If (realTimeData.systemStatus1 And 8) = 8 Then
+            If (realTimeData.systemStatus1 And SYSTEM_STATUS_SECONDARY_ARRAY_BIT) = SYSTEM_STATUS_SECONDARY_ARRAY_BIT Then
                 Me.Text = "Secondary - Closed Loop Lambda Control - Long Term Factor (%)"
             Else
                 Me.Text = "Primary - Closed Loop Lambda Control - Long Term Factor (%)"

@@ -282,7 +282,7 @@ Public Class frmStatus1
             grid.Item(0, 6).Value = "System Information"
 
             ' A cleared bit means the fault is present.
-            If (realTimeData.p2SystemStatus And &H1) = 0 Then
+            If (realTimeData.p2SystemStatus And P2_SYSTEM_STATUS_VALID_CONFIG_BIT) = 0 Then
                 grid.Item(1, dataRow).Value = "Invalid Configuration"
                 grid.Item(1, dataRow).Style.BackColor = errorBackColor
                 grid.Item(1, dataRow).Style.ForeColor = errorForeColor
@@ -291,14 +291,14 @@ Public Class frmStatus1
                 checkForNewRow(dataRow)
             End If
 
-            If (realTimeData.systemStatus1 And &H2) = 0 Then
+            If (realTimeData.systemStatus1 And SYSTEM_STATUS_P2_FOUND_BIT) = 0 Then
                 grid.Item(1, dataRow).Value = "Co-Processor Error"
                 dataRow = dataRow + 1
                 errorFlag = 1
                 checkForNewRow(dataRow)
             End If
 
-            If (realTimeData.p2SystemStatus And &H4) = 0 Then
+            If (realTimeData.p2SystemStatus And P2_SYSTEM_STATUS_VALID_STATE_BIT) = 0 Then
                 grid.Item(1, dataRow).Value = "Invalid State"
                 dataRow = dataRow + 1
                 errorFlag = 1
