@@ -135,7 +135,7 @@ Public Class frmCylinderIgnition
             ElseIf (i < frmGlobal.numberOfCoilsAndInjectors) Then
                 cellColor = Color.Aquamarine
                 ' A distributor setup with syncSensorType 0 leaves only cylinder 1 editable.
-                If frmGlobal.engineData.ignitionType = frmGlobal.IGNITION_SYSTEM_TYPE_DISTRIBUTOR And frmGlobal.engineData.syncSensorType = 0 Then
+                If frmGlobal.engineData.ignitionType = frmGlobal.IGNITION_SYSTEM_TYPE_DISTRIBUTOR And frmGlobal.engineData.syncSensorType = frmGlobal.SYNC_SENSOR_NOT_USED Then
                     If i = 0 Then
                         compGrid(i).Enabled = True
                     Else

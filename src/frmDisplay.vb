@@ -554,7 +554,7 @@ Public Class frmDisplay
                                 value(index).backColor = backColorDataWarning
                                 value(index).toolTip = "Ignition: Charge Time Clipped"
                             End If
-                            If engineData.syncSensorType = 4 Then
+                            If engineData.syncSensorType = SYNC_SENSOR_PULSE_2_SYNC Then
                                 If realTimeData.pulse2SyncFlag = 0 Then
                                     value(index).toolTip = "Ignition: No Pulse-2-Sync"
                                     value(index).backColor = Color.Magenta

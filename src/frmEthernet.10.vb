@@ -252,7 +252,7 @@ Partial Module frmEthernet
             triggerDiagnosticsArrayCrank(i) = triggerDiagnosticsTmpArray(j)
             ' With sync sensor type 4 on a two-processor unit, the cam channel comes from the
             ' second capture fetched by GetDiagnosticsP1 instead of the main one.
-            If (engineData.syncSensorType = 4) And Not singleProcessorFlag Then
+            If (engineData.syncSensorType = SYNC_SENSOR_PULSE_2_SYNC) And Not singleProcessorFlag Then
                 triggerDiagnosticsArrayCam(i) = triggerDiagnosticsTmpArrayP1(j + 1)
             Else
                 triggerDiagnosticsArrayCam(i) = triggerDiagnosticsTmpArray(j + 1)

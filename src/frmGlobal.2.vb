@@ -422,7 +422,7 @@ Partial Module frmGlobal
         engineData.triggerPolarityType = 0
 
         engineData.syncTooth = 1
-        engineData.syncSensorType = 1
+        engineData.syncSensorType = SYNC_SENSOR_TWO_WIRE
         engineData.syncPulsesType = 0
         engineData.syncPeakType = 0
         engineData.syncPolarityType = 0

@@ -35,7 +35,7 @@ Partial Module frmGlobal
         ' sequential injection, throttle body injection or distributor ignition is set. Any of
         ' those forces 2 (per cycle).
         systemType = 0
-        If engineData.syncSensorType = 0 Then
+        If engineData.syncSensorType = SYNC_SENSOR_NOT_USED Then
             systemType = 1
         Else
             systemType = 2
@@ -286,7 +286,7 @@ Partial Module frmGlobal
                         fuelStatusBackColor = backColorDataInfo
                         fuelStatusForeColor = foreColorDataInfo
                     End If
-                    If (engineData.syncSensorType = 4) Then
+                    If (engineData.syncSensorType = SYNC_SENSOR_PULSE_2_SYNC) Then
                         If realTimeData.pulse2SyncFlag = 0 Then
                             fuelStatusString = "Fuel: No Pulse-2-Sync"
                             fuelStatusBackColor = Color.Magenta

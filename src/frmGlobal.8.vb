@@ -109,7 +109,7 @@ ignitionTypeChecked:
            wheel = CRANK_WHEEL_TYPE_9_0 Or _
            wheel = CRANK_WHEEL_TYPE_3_0 Or _
            wheel = CRANK_WHEEL_TYPE_1_0 Then
-            If engineData.syncSensorType = 0 Then
+            If engineData.syncSensorType = SYNC_SENSOR_NOT_USED Then
                 If engineData.fuelEnable > 0 Then
                     ' THROTTLE_BODY_DP is accepted here, although the revolution-frame check above
                     ' reports it as an unknown type.
@@ -160,7 +160,7 @@ ignitionTypeChecked:
         End If
 
         If engineData.ignitionEnable > 0 Then
-            If engineData.syncSensorType <> 0 Then
+            If engineData.syncSensorType <> SYNC_SENSOR_NOT_USED Then
                 If engineData.ignitionType = IGNITION_SYSTEM_TYPE_SEQUENTIAL Then
                     ' This compares cylinder types numerically, so it relies on the numeric order
                     ' of the CYLINDER_TYPE_* values. Above CYLINDER_TYPE_4, sequential ignition
@@ -228,7 +228,7 @@ ignitionTypeChecked:
 
         ' Check for non supported configurations.
 
-        If engineData.syncSensorType = 4 Then
+        If engineData.syncSensorType = SYNC_SENSOR_PULSE_2_SYNC Then
             If checkForPulse2Sync() = False Then
                 errorString = errorString & "Pulse-2-Sync NOT supported with this configuration." & vbCrLf
             End If
@@ -300,7 +300,7 @@ ignitionTypeChecked:
             End If
         End If
 
-        If engineData.syncSensorType = 1 Or engineData.syncSensorType = 2 Then
+        If engineData.syncSensorType = SYNC_SENSOR_TWO_WIRE Or engineData.syncSensorType = SYNC_SENSOR_HALL Then
         Else
             retval = False
         End If
@@ -318,7 +318,7 @@ ignitionTypeChecked:
 
         retval = doesCrankWheelHaveMissingTooth()
 
-        If engineData.syncSensorType = 4 Or engineData.syncSensorType = 0 Then
+        If engineData.syncSensorType = SYNC_SENSOR_PULSE_2_SYNC Or engineData.syncSensorType = SYNC_SENSOR_NOT_USED Then
             retval = False
         End If
 
@@ -333,7 +333,7 @@ ignitionTypeChecked:
 
         retval = doesCrankWheelHaveMissingTooth()
 
-        If engineData.syncSensorType <> 4 Then
+        If engineData.syncSensorType <> SYNC_SENSOR_PULSE_2_SYNC Then
             retval = False
         End If
 

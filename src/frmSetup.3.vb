@@ -543,7 +543,7 @@ Partial Public Class frmSetup
 			
 			' Sensor type 0 hides the sync pulse and sync tooth controls; any other type shows
 			' them.
-			If frmGlobal.engineData.syncSensorType = 0 Then
+			If frmGlobal.engineData.syncSensorType = frmGlobal.SYNC_SENSOR_NOT_USED Then
 				SyncPulseCombo.Visible = False
 				syncToothText.Visible = False
 				syncToothLabel.Visible = False
