@@ -274,7 +274,7 @@ Partial Public Class frmIac
         If ecuOnline Then
             ' State 0 puts "--" in every row, the adaptive row included, then labels the state
             ' row.
-            If realTimeData.iacState = 0 Then
+            If realTimeData.iacState = IAC_STATE_DISABLED Then
                 For i = 0 To dataGrid.RowCount - 1
                     dataGrid(1, i).Value = "--"
                 Next
@@ -315,27 +315,27 @@ Partial Public Class frmIac
 
                 ' State codes are not listed in numeric order. Any code above 10 shows "Unknown".
                 Select Case realTimeData.iacState
-                    Case 0
+                    Case IAC_STATE_DISABLED
                         dataGrid(1, DATA_ROW_STATE).Value = "Disabled"
-                    Case 4
+                    Case IAC_STATE_RPM_CONTROL
                         dataGrid(1, DATA_ROW_STATE).Value = "RPM Control"
-                    Case 1
+                    Case IAC_STATE_MANUAL
                         dataGrid(1, DATA_ROW_STATE).Value = "Manual"
-                    Case 3
+                    Case IAC_STATE_PARK
                         dataGrid(1, DATA_ROW_STATE).Value = "Park"
-                    Case 2
+                    Case IAC_STATE_START
                         dataGrid(1, DATA_ROW_STATE).Value = "Start"
-                    Case 5
+                    Case IAC_STATE_HOME
                         dataGrid(1, DATA_ROW_STATE).Value = "Home"
-                    Case 6
+                    Case IAC_STATE_RPM_IN_RANGE
                         dataGrid(1, DATA_ROW_STATE).Value = "RPM in Range"
-                    Case 7
+                    Case IAC_STATE_START_DELAY
                         dataGrid(1, DATA_ROW_STATE).Value = "Start Delay"
-                    Case 8
+                    Case IAC_STATE_PARK_TO_CONTROL
                         dataGrid(1, DATA_ROW_STATE).Value = "Park to Control"
-                    Case 9
+                    Case IAC_STATE_START_TO_CONTROL
                         dataGrid(1, DATA_ROW_STATE).Value = "Start to Control"
-                    Case 10
+                    Case IAC_STATE_BUMP
                         dataGrid(1, DATA_ROW_STATE).Value = "Bump"
                     Case Else
                         dataGrid(1, DATA_ROW_STATE).Value = "Unknown"

@@ -525,27 +525,27 @@ Public Class frmTelnovo
         ' This is called from setupFrame and updateForm, so the state label follows the current state.
         ' Codes outside 0 to 10 show "Unknown".
         Select Case frmGlobal.realTimeData.iacState
-            Case 0
+            Case frmGlobal.IAC_STATE_DISABLED
                 tempString = "Disabled"
-            Case 4
+            Case frmGlobal.IAC_STATE_RPM_CONTROL
                 tempString = "RPM Control"
-            Case 1
+            Case frmGlobal.IAC_STATE_MANUAL
                 tempString = "Manual"
-            Case 3
+            Case frmGlobal.IAC_STATE_PARK
                 tempString = "Park"
-            Case 2
+            Case frmGlobal.IAC_STATE_START
                 tempString = "Start"
-            Case 5
+            Case frmGlobal.IAC_STATE_HOME
                 tempString = "Home"
-            Case 6
+            Case frmGlobal.IAC_STATE_RPM_IN_RANGE
                 tempString = "RPM in Range"
-            Case 7
+            Case frmGlobal.IAC_STATE_START_DELAY
                 tempString = "Start Delay"
-            Case 8
+            Case frmGlobal.IAC_STATE_PARK_TO_CONTROL
                 tempString = "Park to Control"
-            Case 9
+            Case frmGlobal.IAC_STATE_START_TO_CONTROL
                 tempString = "Start to Control"
-            Case 10
+            Case frmGlobal.IAC_STATE_BUMP
                 tempString = "Bump"
             Case Else
                 tempString = "Unknown"
