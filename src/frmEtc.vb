@@ -1490,7 +1490,7 @@ Partial Public Class frmEtc
         '------------------------------------------------------
         ' mode radio button
         '------------------------------------------------------
-        If frmGlobal.engineData.etcMode = 0 Then
+        If frmGlobal.engineData.etcMode = frmGlobal.ETC_MODE_MANUAL Then
             ' Mode 0 selects the Manual button; any other value selects TPS Control.
             modeRadioButton(0).Checked = True
         Else

@@ -561,7 +561,7 @@ Partial Module frmGlobal
         ReDim engineData.iacRpmBump(6)
         For i = 0 To UBound(engineData.digitalOutputType, 1)
             'note that each element of the type array has to match the global variables
-            engineData.digitalOutputType(i) = 0
+            engineData.digitalOutputType(i) = DIGITAL_OUTPUT_TYPE_OFF
             engineData.digitalOutputTestLightFlag(i) = 0
         Next i
         ' This is set after the clearing loop, which would otherwise overwrite it. Using UBound
@@ -572,7 +572,7 @@ Partial Module frmGlobal
             engineData.digitalOutputValues(i) = 0
         Next i
         For i = 0 To UBound(engineData.digitalInputType, 1)
-            engineData.digitalInputType(i) = 0
+            engineData.digitalInputType(i) = DIGITAL_INPUT_TYPE_OFF
         Next i
         For i = 0 To UBound(engineData.digitalInputFixedAdvance, 1)
             engineData.digitalInputFixedAdvance(i) = AngleToEcuUnits(0)
@@ -668,7 +668,7 @@ Partial Module frmGlobal
         engineData.iacDesiredPositionStart = 50
         engineData.iacDesiredPositionPark = 10
         engineData.iacEnable = 0
-        engineData.iacDisableChannel = 0
+        engineData.iacDisableChannel = IAC_DISABLE_CHANNEL_NONE
         engineData.iacDisableCondition = 0
         engineData.iacDisableValue = 0
         engineData.iacFiveWireUserOtherPortsFlag = 0
@@ -891,7 +891,7 @@ Partial Module frmGlobal
         Next i
 
         engineData.dataAcqUpdateCountMax = 0
-        engineData.dataAcqStartCondition = 0
+        engineData.dataAcqStartCondition = DATA_ACQ_START_CONDITION_NOTHING
         engineData.dataAcqStartAndOr = 0
 
         tempBytes = System.Text.Encoding.Unicode.GetBytes(" ")
@@ -1527,7 +1527,7 @@ Partial Module frmGlobal
         engineData.dataAcqStartValue = 0
         engineData.dataAcqStartChannel = 0
         engineData.dataAcqStartAndOr = 0
-        engineData.dataAcqStartCondition = 0
+        engineData.dataAcqStartCondition = DATA_ACQ_START_CONDITION_NOTHING
         engineData.dataAcqUpdateCountMax = 0
         engineData.dataAcqStartGreaterLess = 0
 
