@@ -7,7 +7,6 @@ Partial Public Class frmPwm
         Dim channel As Byte
         Dim closedLoopFlag As Byte
         Dim closedLoopType As Byte
-        Dim data As Short
 
         closedLoopFlag = frmGlobal.engineData.pwm(myIndex).closedLoopFlag
         closedLoopType = frmGlobal.engineData.pwm(myIndex).closedLoopType
@@ -38,8 +37,7 @@ Partial Public Class frmPwm
                         If (frmGlobal.engineData.systemTempType = 1) Then
                             span = CSng(Math.Round(span * 9 / 5))
                         End If
-                        data = CShort(Math.Max(Short.MinValue, Math.Min(Short.MaxValue, span)))
-                        Return data
+                        Return CShort(Math.Max(Short.MinValue, Math.Min(Short.MaxValue, span)))
                     Else
                         Return frmGlobal.TemperatureToEcuUnits(pwm)
                     End If

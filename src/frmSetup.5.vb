@@ -423,7 +423,7 @@ Partial Public Class frmSetup
             loadText(SrevLimitDeadbandText, .secondaryRevLimitDeadband, "F0", 0, 5000)
             loadText(bRevLimitMapText, EcuUnitsToPressure(.boostRevLimitMap), "F1", 0, 1000)
             loadText(bRevLimitDeadBandText, EcuUnitsToPressure(.boostRevLimitDeadband), "F1", 0, 1000)
-            SecondaryRevLimitFrame.Enabled = (Array.IndexOf(.digitalInputType, CByte(DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE)) >= 0)
+            SecondaryRevLimitFrame.Enabled = (Array.IndexOf(.digitalInputType, DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE) >= 0)
         End With
         bRevLimitLabel.Text = "MAP" & unit
         bRevLimitDeadBandLabel.Text = "Deadband" & unit

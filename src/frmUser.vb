@@ -100,7 +100,7 @@ Public Class frmUser
         If ignitionOnlyFlag = True Then
             Me.Text = "U" & CStr(myIndex + 1) & " - Modify Ignition"
             If engineData.user(myIndex).type <> USER_TYPE_MODIFY_IGNITION Then
-                engineData.user(myIndex).type = CByte(USER_TYPE_MODIFY_IGNITION)
+                engineData.user(myIndex).type = USER_TYPE_MODIFY_IGNITION
                 setupTypeDefaults()
                 setupEnables()
                 frmEthernet.WriteUserArrays(myIndex)

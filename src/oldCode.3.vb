@@ -73,8 +73,7 @@ Partial Module oldCode
             ' returning False.
             If Not (myByte = 170) Then
                 MsgBox("File Error")
-                goodFile = False
-                Return goodFile
+                Return False
             End If
             'now read the tables, its possible that some could be missing, but we will assume not for now:
             'fuel table
