@@ -686,12 +686,7 @@ Public Class frmCylinderFuel
     End Sub
 
     Private Function decodeEcuDataComp(ByVal data As Short) As String
-        Dim temp As Single
-        Dim tempString As String
-
-        temp = EcuUnitsToPercent(data)
-        tempString = temp.ToString("F1")
-        Return tempString
+        Return EcuUnitsToPercent(data).ToString("F1")
     End Function
 
     Private Sub compGridEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)

@@ -209,7 +209,7 @@ Public Class frmDigitalInput
             Frame(index).Controls.Add(fixedAdvanceText(index))
             With fixedAdvanceText(index)
                 .myValue = EcuUnitsToAngle(engineData.digitalInputFixedAdvance(index))
-                .Text = CStr(.myValue.ToString(.myFormat))
+                .Text = .myValue.ToString(.myFormat)
                 ' The limits are the unit's ignition range converted from ECU units to degrees.
                 .myMinValue = EcuUnitsToAngle(engineData.ignitionAngleMin)
                 .myMaxValue = EcuUnitsToAngle(engineData.ignitionAngleMax)
@@ -248,7 +248,7 @@ Public Class frmDigitalInput
             Frame(index).Controls.Add(iacBumpText(index))
             With iacBumpText(index)
                 .myValue = EcuUnitsToAngle(engineData.digitalInputFixedAdvance(index))
-                .Text = CStr(.myValue.ToString(.myFormat))
+                .Text = .myValue.ToString(.myFormat)
                 ' The rpm change is limited to plus or minus 1000 and is stored as a Short.
                 .myMinValue = -1000
                 .myMaxValue = 1000
@@ -357,14 +357,14 @@ Public Class frmDigitalInput
 
                 With fixedAdvanceText(index)
                     .myValue = EcuUnitsToAngle(engineData.digitalInputFixedAdvance(index))
-                    .Text = CStr(.myValue.ToString(.myFormat))
+                    .Text = .myValue.ToString(.myFormat)
                 End With
 
             End If
             ' The rpm change is reloaded for every input, including fixed-function ones.
             With iacBumpText(index)
                 .myValue = CSng(engineData.iacRpmBump(index))
-                .Text = CStr(.myValue.ToString(.myFormat))
+                .Text = .myValue.ToString(.myFormat)
             End With
 
 

@@ -35,7 +35,6 @@ Partial Module frmEthernet
     ''' load that FindTheEcu does.
     ''' </summary>
     Public Function FindTheEcuTestMode() As Byte
-        Dim result As Byte
         receivingUdpClient.Client.ReceiveTimeout = ethernetTimeOutValue
         Select Case myIpPort
             Case 1
@@ -46,8 +45,7 @@ Partial Module frmEthernet
                 MsgBox("Unknown Port")
         End Select
         SendHello()
-        result = DecodeHello()
-        Return result
+        Return DecodeHello()
     End Function
 
     Public Function FindTheEcu(Optional ByVal displayFoundFlag As Boolean = True) As Boolean

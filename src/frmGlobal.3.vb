@@ -773,14 +773,11 @@ Partial Module frmGlobal
   'convert ECU internal units (4000) to user value (9.765)
   Public Function EcuUnitsToUserAnalog(ByVal x As Short, ByVal range As Byte) As Single
     Dim Factor As Single
-    Dim y As Single
 
     Factor = userAnalogFactor(range)
     ' This inverts UserAnalogToEcuUnits with the same factor. For example, 320 with range 5
     ' (factor 128) reads back as 2.5.
-    y = x / Factor
-
-    Return y
+    Return x / Factor
 
   End Function
 

@@ -263,13 +263,11 @@ Partial Module frmGlobal
     ''' Based on 101.325 kPa = 14.696 psi: 200 kPa gives about 29.01 psi.
     ''' </summary>
     Public Function kpa2psi(ByVal kpa As Single) As Single
-        kpa2psi = CSng(kpa * 14.696 / 101.325)
-        Return kpa2psi
+        Return CSng(kpa * 14.696 / 101.325)
     End Function
 
     Public Function psi2kpa(ByVal psi As Single) As Single
-        psi2kpa = CSng(psi * 101.325 / 14.696)
-        Return psi2kpa
+        Return CSng(psi * 101.325 / 14.696)
     End Function
 
     ''' <summary>

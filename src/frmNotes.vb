@@ -77,7 +77,7 @@ Public Class frmNotes
     End Sub
 
     Private Sub frmNotes_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
-        notesText.Width = CInt(Me.ClientSize.Width) - 20
+        notesText.Width = Me.ClientSize.Width - 20
     End Sub
 
     Private Sub frm_ResizeEnd(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
@@ -95,7 +95,7 @@ Public Class frmNotes
 
         notesText.Font = New System.Drawing.Font("Arial", CSng(fontSize8), Drawing.FontStyle.Regular)
         notesText.Location = New System.Drawing.Point(10, 30)
-        notesText.Width = CInt(Me.ClientSize.Width) - 20
+        notesText.Width = Me.ClientSize.Width - 20
     End Sub
 
     Public Sub processEcuNotes()

@@ -1615,7 +1615,7 @@ Public Class frmSensor
         ' an OverflowException if the conversion returns a negative Short.
         value = VoltsToEcuUnits(tpsText.SingleValue, 5)
 
-        Select Case CInt(i)
+        Select Case i
             Case 0   'Analog Throttle Position Sensor Min Volts
                 If value <> engineData.tpsSensorMinVolts Then
                     engineData.tpsSensorMinVolts = CUShort(value)
@@ -2100,7 +2100,7 @@ Public Class frmSensor
             End If
         End If
 
-        Select Case CInt(i)
+        Select Case i
             Case 0 'Low limit
                 If value <> engineData.mapSensorLowerBounds Then
                     engineData.mapSensorLowerBounds = value
@@ -2362,7 +2362,7 @@ Public Class frmSensor
             End If
         End If
 
-        Select Case CInt(i)
+        Select Case i
             Case 0 'Low limit
                 If value <> engineData.barometerLowerBounds Then
                     engineData.barometerLowerBounds = value

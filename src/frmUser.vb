@@ -919,10 +919,10 @@ Public Class frmUser
             Case USER_TYPE_CUT_IGNITION_PERCENT
                 ' Cut values are shown as whole percent with no conversion, matching how
                 ' adjustTypeArray stores them.
-                s = CStr(data.ToString("F0"))
+                s = data.ToString("F0")
             Case Else
                 Debug.Print("Invalid Type")
-                s = CStr(data.ToString("F0"))
+                s = data.ToString("F0")
         End Select
 
         Return s
