@@ -3043,7 +3043,7 @@ Public Class frmSensor
             i = CInt(lambdaText.Tag)
             ' The local lambdaText shadows the field array of the same name, so Me. is needed to
             ' reach the array.
-            Dim db As Single = CSng(Me.lambdaText(i).SingleValue)
+            Dim db As Single = Me.lambdaText(i).SingleValue
             value = CShort(db)
 
             Select Case i
@@ -3068,21 +3068,21 @@ Public Class frmSensor
                     End If
 
                 Case 2 'voltage at 1 lambda
-                    value = VoltsToEcuUnits(CSng(db), 5)
+                    value = VoltsToEcuUnits(db, 5)
                     If value <> engineData.lambda1Cal_1_Lambda_Volt Then
                         engineData.lambda1Cal_1_Lambda_Volt = CUShort(value)
                         WriteLambda()
                     End If
 
                 Case 3 'Low Limit 
-                    value = VoltsToEcuUnits(CSng(db), 5)
+                    value = VoltsToEcuUnits(db, 5)
                     If value <> engineData.lambda1LowerBounds Then
                         engineData.lambda1LowerBounds = value
                         WriteLambda()
                     End If
 
                 Case 4 'High limit
-                    value = VoltsToEcuUnits(CSng(db), 5)
+                    value = VoltsToEcuUnits(db, 5)
                     If value <> engineData.lambda1UpperBounds Then
                         engineData.lambda1UpperBounds = value
                         WriteLambda()
@@ -3171,7 +3171,7 @@ Public Class frmSensor
             i = CInt(otherlambdaText.Tag)
             ' The local otherlambdaText shadows the field array, so Me. is needed to reach the
             ' array.
-            V = CSng(Me.otherlambdaText(i).SingleValue)
+            V = Me.otherlambdaText(i).SingleValue
             value = CShort(V)
 
             Select Case i
@@ -3190,21 +3190,21 @@ Public Class frmSensor
                     End If
 
                 Case 2 'voltage
-                    value = VoltsToEcuUnits(CSng(V), 5)
+                    value = VoltsToEcuUnits(V, 5)
                     If value <> engineData.lambda2Cal_1_Lambda_Volt Then
                         engineData.lambda2Cal_1_Lambda_Volt = CUShort(value)
                         WriteLambda()
                     End If
 
                 Case 3 'voltage
-                    value = VoltsToEcuUnits(CSng(V), 5)
+                    value = VoltsToEcuUnits(V, 5)
                     If value <> engineData.lambda2LowerBounds Then
                         engineData.lambda2LowerBounds = value
                         WriteLambda()
                     End If
 
                 Case 4 'voltage
-                    value = VoltsToEcuUnits(CSng(V), 5)
+                    value = VoltsToEcuUnits(V, 5)
                     If value <> engineData.lambda2UpperBounds Then
                         engineData.lambda2UpperBounds = value
                         WriteLambda()
@@ -3365,14 +3365,14 @@ Public Class frmSensor
             Dim mafText As MyTextBox = sender
             i = CInt(mafText.Tag)
             ' The local mafText shadows the field array, so Me. is needed to reach the array.
-            V = CSng(Me.mafText(i).SingleValue)
+            V = Me.mafText(i).SingleValue
             ' Digital channels store twice the entered hertz value, so 1500.0 Hz becomes 3000.
             ' Analog channels store volts in ECU units. The branch must match the one in
             ' updateMaf, or the shown and stored values will disagree.
             If engineData.mafSensorChannel >= MAF_CHANNEL_DIGITAL_1 Then
                 value = CShort(V * 2)
             Else
-                value = VoltsToEcuUnits(CSng(V), 5)
+                value = VoltsToEcuUnits(V, 5)
             End If
 
             Select Case i
