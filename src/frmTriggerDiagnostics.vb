@@ -2620,26 +2620,21 @@ Public Class frmTriggerDiagnostics
     End Sub
 
     Private Sub menuAutoTriggerError_Click(sender As Object, e As EventArgs) Handles menuAutoTriggerError.Click
-        menuAutoTriggerError.Checked = Not menuAutoTriggerError.Checked
-        If Not menuAutoTriggerError.Checked Then
-            If armedType = ARMED_TYPE_CRANK_ERROR Then
-                armedType = ARMED_TYPE_NONE
-                frmMain.Cursor = Cursors.Default
-                frmEthernet.StopDiagnostics()
-                updateArmButton()
-            End If
-            Exit Sub
-        End If
-        armedType = ARMED_TYPE_CRANK_ERROR
-        frmMain.Cursor = Cursors.WaitCursor
-        frmEthernet.StartDiagnostics(frmGlobal.validRpmSampleRate, frmGlobal.zeroRpmSampleRate, ARMED_TYPE_CRANK_ERROR, capturePulseWidth <> 0)
-        updateArmButton()
+        toggleAutoTrigger(menuAutoTriggerError, ARMED_TYPE_CRANK_ERROR)
     End Sub
 
     Private Sub menuAutoTrigger_Click(sender As Object, e As EventArgs) Handles menuAutoTrigger.Click
-        menuAutoTrigger.Checked = Not menuAutoTrigger.Checked
-        If Not menuAutoTrigger.Checked Then
-            If armedType = ARMED_TYPE_RPM Then
+        toggleAutoTrigger(menuAutoTrigger, ARMED_TYPE_RPM)
+    End Sub
+
+    ''' <summary>
+    ''' An auto-trigger item ticked arms its trigger and starts diagnostics; unticked, it stops them
+    ''' and disarms, if that trigger is the one armed.
+    ''' </summary>
+    Private Sub toggleAutoTrigger(ByVal item As ToolStripMenuItem, ByVal type As Byte)
+        item.Checked = Not item.Checked
+        If Not item.Checked Then
+            If armedType = type Then
                 armedType = ARMED_TYPE_NONE
                 frmMain.Cursor = Cursors.Default
                 frmEthernet.StopDiagnostics()
@@ -2647,9 +2642,9 @@ Public Class frmTriggerDiagnostics
             End If
             Exit Sub
         End If
-        armedType = ARMED_TYPE_RPM
+        armedType = type
         frmMain.Cursor = Cursors.WaitCursor
-        frmEthernet.StartDiagnostics(frmGlobal.validRpmSampleRate, frmGlobal.zeroRpmSampleRate, ARMED_TYPE_RPM, capturePulseWidth <> 0)
+        frmEthernet.StartDiagnostics(frmGlobal.validRpmSampleRate, frmGlobal.zeroRpmSampleRate, type, capturePulseWidth <> 0)
         updateArmButton()
     End Sub
 
