@@ -939,17 +939,16 @@ Public Class frmAntiLagControl
         Dim tmpTag As Object = CType(sender, simpleGrid).Tag
 
         With myGrid(tmpTag)
-            If tmpTag = GRID_LOAD_AL Then
-                ' Same colour scheme as setupEnable uses for an enabled table.
+            ' Same colour scheme as setupEnable uses.
+            If frmGlobal.engineData.alEnable = 0 Then
+                .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = frmGlobal.DISABLE_COLOR
+                .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+            ElseIf tmpTag = GRID_LOAD_AL Then
                 .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = axisBackColor
                 .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = axisForeColor
             Else
                 .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
                 .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
-            End If
-            If frmGlobal.engineData.alEnable = 0 Then
-                .Item(e.ColumnIndex, e.RowIndex).Style.BackColor = frmGlobal.DISABLE_COLOR
-                .Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
             End If
 
             Try

@@ -757,16 +757,15 @@ Public Class frmLaunchControl
 
         tmpGrid = myGrid(index)
 
-        If index = 2 Then
+        If engineData.lcEnable = 0 Then
+            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = DISABLE_COLOR
+            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
+        ElseIf index = 2 Then
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = axisBackColor
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = axisForeColor
         Else
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
             tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
-        End If
-        If engineData.lcEnable = 0 Then
-            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = DISABLE_COLOR
-            tmpGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
         End If
 
         Select Case (index)
