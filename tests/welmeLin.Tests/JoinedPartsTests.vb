@@ -14,7 +14,7 @@ Public Class JoinedPartsTests
         Dim colors = Ui(Function()
                             Main.MenuFuel.PerformClick()
                             Dim grid As DataGridView = Main.frmFuelGrid.Grid
-                            Main.frmFuelGrid.Activate()
+                            Activate(Main.frmFuelGrid)
                             grid.ClearSelection()
                             grid(3, 2).Selected = True
                             Main.MarkerButton3.PerformClick()

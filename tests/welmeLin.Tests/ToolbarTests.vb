@@ -83,7 +83,7 @@ Public Class ToolbarTests
 
     ''' <summary>Gives the form with the grid focus, as a click into the grid would.</summary>
     Private Shared Sub Focus(ByVal grid As DataGridView)
-        grid.FindForm().Activate()
+        Activate(grid.FindForm())
         Assert.True(grid.Focus())
         grid.ClearSelection()
     End Sub

@@ -212,6 +212,16 @@ Friend Module FormHelp
         Assert.True(box.Parent.SelectNextControl(box, True, True, True, True))
     End Sub
 
+    ''' <summary>
+    ''' Makes a window the active one, as a click into it would. Under Xvfb no window manager
+    ''' activates a window, and Mono raises an MDI child's Activated only when another child was
+    ''' the active one, so the click's Activated is raised here too.
+    ''' </summary>
+    Public Sub Activate(ByVal form As Form)
+        form.Activate()
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {EventArgs.Empty})
+    End Sub
+
     ''' <summary>A private control of a form, by its field name.</summary>
     Public Function Field(Of T)(ByVal form As Form, ByVal name As String) As T
         Return CType(form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), T)
