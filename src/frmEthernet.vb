@@ -87,39 +87,39 @@ Partial Module frmEthernet
         incorrectVersionModeFlag = False
         Select Case decodeHelloResult
             Case 1
-                    ReadVersion(True)
-                    If checkForValidVersion() Then
-                        Dim msg As String
-                        msg = "ECU Found!" & vbCrLf & "IP Address " & destIpAddress & vbCrLf
-                        If displayFoundFlag Then
-                            frmMain.myMsgBox(msg)
-                        End If
-                        ecuOnline = True
-                    Else
-                        Dim expectedVersion As String
-                        expectedVersion = versionString
-                        If False Then
-                            expectedVersion = expectedVersion & "." & padZeros(0, 2)
-                        End If
-
-                        incorrectVersionModeFlag = True
-                        Dim msg As String
-                        msg = "ECU Found!" & vbCrLf & "IP Address " & destIpAddress & vbCrLf
-                        msg = msg & "Incorrect Version!" & vbCrLf & vbCrLf
-                        msg = msg & "Expecting: " & expectedVersion & vbCrLf
-                        ' An all-255 second processor version means a single-processor unit,
-                        ' matching the test in checkForValidVersion.
-                        If (p2VersionString = "255.255.255.255") Then ' single processor
-                            msg = msg & "Found: " & p1VersionString & vbCrLf
-                        Else
-                            msg = msg & "Found: (P1) " & p1VersionString & vbCrLf
-                            msg = msg & "Found: (P2) " & p2VersionString & vbCrLf
-                        End If
-
-                        ecuOnline = False
-                        frmMain.UpdateStatusBar()
-                        frmMain.myMsgBox(msg, myMsgBoxType.Critical)
+                ReadVersion(True)
+                If checkForValidVersion() Then
+                    Dim msg As String
+                    msg = "ECU Found!" & vbCrLf & "IP Address " & destIpAddress & vbCrLf
+                    If displayFoundFlag Then
+                        frmMain.myMsgBox(msg)
                     End If
+                    ecuOnline = True
+                Else
+                    Dim expectedVersion As String
+                    expectedVersion = versionString
+                    If False Then
+                        expectedVersion = expectedVersion & "." & padZeros(0, 2)
+                    End If
+
+                    incorrectVersionModeFlag = True
+                    Dim msg As String
+                    msg = "ECU Found!" & vbCrLf & "IP Address " & destIpAddress & vbCrLf
+                    msg = msg & "Incorrect Version!" & vbCrLf & vbCrLf
+                    msg = msg & "Expecting: " & expectedVersion & vbCrLf
+                    ' An all-255 second processor version means a single-processor unit,
+                    ' matching the test in checkForValidVersion.
+                    If (p2VersionString = "255.255.255.255") Then ' single processor
+                        msg = msg & "Found: " & p1VersionString & vbCrLf
+                    Else
+                        msg = msg & "Found: (P1) " & p1VersionString & vbCrLf
+                        msg = msg & "Found: (P2) " & p2VersionString & vbCrLf
+                    End If
+
+                    ecuOnline = False
+                    frmMain.UpdateStatusBar()
+                    frmMain.myMsgBox(msg, myMsgBoxType.Critical)
+                End If
             Case 2
                 frmMain.UpdateStatusBar()
                 bootLoadModeFlag = True

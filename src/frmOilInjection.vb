@@ -452,15 +452,15 @@ Public Class frmOilInjection
             tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = DISABLE_COLOR
             tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Black
         Else
-        Select Case tmpIndex
-            Case GRID_RPM
-                tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = axisBackColor
-                tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = axisForeColor
-            Case Else
-                tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
-                tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
+            Select Case tmpIndex
+                Case GRID_RPM
+                    tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = axisBackColor
+                    tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = axisForeColor
+                Case Else
+                    tmpGrid(e.ColumnIndex, e.RowIndex).Style.BackColor = gridBackColor
+                    tmpGrid(e.ColumnIndex, e.RowIndex).Style.ForeColor = gridForeColor
 
-        End Select
+            End Select
         End If
         Select Case tmpIndex
             Case Is = GRID_RPM
