@@ -110,9 +110,6 @@ Public Class frmSystem
     End Sub
 
     Private Sub info()
-        Dim g As Graphics
-        g = Me.CreateGraphics
-        g.Dispose()
         disp("System Infomation")
         disp("OS Name           " & My.Computer.Info.OSFullName.ToString)
         disp("OS Version        " & My.Computer.Info.OSVersion.ToString)
