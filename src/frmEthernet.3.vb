@@ -68,7 +68,7 @@ Partial Module frmEthernet
                             If isUserType Then
                                 ' The range check above keeps this offset between 0 and the USER_8
                                 ' distance, which indexes analogChannelCalRange.
-                                analogChannel = engineData.pwm(pwmChannel).closedLoopType - PWM_CLOSED_LOOP_TYPE_USER_1
+                                analogChannel = closedLoopType - PWM_CLOSED_LOOP_TYPE_USER_1
                                 scaleFactor = userAnalogFactor(engineData.analogChannelCalRange(analogChannel))
                             Else
                                 scaleFactor = 1
