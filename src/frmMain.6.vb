@@ -429,15 +429,8 @@ Partial Public Class frmMain
         For i = 0 To 15
             password(i) = 0
         Next
-        'master password bytes go here
-        password(0) = &H3F
-        password(2) = &H3F
-        password(4) = &H3F
-        password(6) = &H3F
-        password(8) = &H3F
-        password(10) = &H3F
-        password(12) = &H3F
-        password(14) = &H3F
+        ' No master password is built in: these zero bytes match no typed entry, which is padded
+        ' with spaces.
 
         answer = True
         For i = 0 To UBound(arrayData.passwordArray)
