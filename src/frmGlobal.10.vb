@@ -268,7 +268,7 @@ Partial Module frmGlobal
                 myUnit = "(" & Trim(realTimeData.map.unit) & ")"
 
             Case LC_CHANNEL_MAF
-                ecuUnitsToLc = GramsPerRevToEcuUnits(channelValue)
+                ecuUnitsToLc = EcuUnitsToGramsPerRev(channelValue)
                 myFormat = "F1"
                 myUnit = "(g/rev)"
 

@@ -266,7 +266,11 @@ Partial Public Class frmIac
         disableChannel.SelectedIndex = engineData.iacDisableChannel
         disableCondition.SelectedIndex = engineData.iacDisableCondition
 
-        j = EcuUnitsToVolts(engineData.iacDisableValue)
+        If engineData.iacDisableChannel >= IAC_DISABLE_CHANNEL_FREQ_1 Then
+            j = EcuUnitsToFrequency(engineData.iacDisableValue)
+        Else
+            j = EcuUnitsToVolts(engineData.iacDisableValue)
+        End If
         disableTextBox.Text = j.ToString(disableTextBox.myFormat)
     End Sub
     Private Sub disableConditionSelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)

@@ -44,7 +44,7 @@ Partial Public Class frmPwm
                 Return
 
             Case frmGlobal.PWM_ARM_START_TYPE_FREQ_1 To frmGlobal.PWM_ARM_START_TYPE_FREQ_4
-                value = frmGlobal.frequencyToEcuUnits(cntlValue)
+                value = frmGlobal.EcuUnitsToFrequency(cntlValue)
                 displayStr = value.ToString("F1")
 
             Case frmGlobal.PWM_ARM_START_TYPE_MAP
