@@ -116,7 +116,7 @@ Public Class frmLoadOther
                         updateInfoText("VVC Found: BootloadMode")
                     Else
                         fixEtcVersionString()
-                        updateInfoText("VVC Found: Version " & etcVersionString)
+                        updateInfoText("VVC Found: Version " & vvcVersionString)
                     End If
                 Else
                     updateInfoText("VVC NOT Found")
@@ -268,14 +268,13 @@ Public Class frmLoadOther
 
                         If tmpResult = True Then
                             updateInfoText("Sending File")
-                            etcFirmwareUpdateFileName = "C:\pe\etc\000\bin\etc.peb"
-                            ReadBinaryFile()
+                            tmpResult = ReadBinaryFile()
                         End If
                     End If
 
                     updateInfoText("" & vbCrLf & vbCrLf)
 
-                    ' tmpResult holds only the erase and flash-setup acknowledgements.
+                    ' tmpResult holds the erase, flash-setup and transfer results.
                     If tmpResult = True Then
                         updateInfoText("  Success!!")
                     Else
@@ -368,13 +367,13 @@ Public Class frmLoadOther
 
                         If tmpResult = True Then
                             updateInfoText("Sending File")
-                            ReadBinaryFile()
+                            tmpResult = ReadBinaryFile()
                         End If
                     End If
 
                     updateInfoText("" & vbCrLf & vbCrLf)
 
-                    ' tmpResult holds only the erase and flash-setup acknowledgements.
+                    ' tmpResult holds the erase, flash-setup and transfer results.
                     If tmpResult = True Then
                         updateInfoText("  Success!!")
                     Else
@@ -448,9 +447,9 @@ Public Class frmLoadOther
         waitCounter = 0
         maxCounter = 0
 
-        ' The ETC file name is read for both module types. checkBinaryFile below still checks the
-        ' device tag against FileLoadType.
-        fileName = etcFirmwareUpdateFileName
+        ' The file chosen for the module type is read. checkBinaryFile below also checks the device
+        ' tag against FileLoadType.
+        fileName = If(FileLoadType = FileLoadTypes.vvc, vvcFirmwareUpdateFileName, etcFirmwareUpdateFileName)
         fileLoaded = New System.IO.FileInfo(fileName)
         Dim bytes() As Byte
 
@@ -536,10 +535,9 @@ Public Class frmLoadOther
                 ' bytes, so the next record starts 38 bytes later.
                 memLocationOffset = (quantity * 2) + 6
 
-                ' sendbuffer has indices 0 to 100, so 12 + quantity * 2 must fit in 101 bytes,
-                ' which allows a quantity of at most 44. The file must also hold quantity * 2 + 12
-                ' bytes from the record start, or this read runs past the end of bytes.
-                For location = 0 To memLocationOffset - 1
+                ' The quantity * 2 data bytes follow the 6 header bytes. sendbuffer has indices 0 to
+                ' 100, which allows a quantity of at most 47.
+                For location = 0 To (quantity * 2) - 1
                     sendbuffer(6 + location) = bytes(location + offset + 6)
                 Next
 

@@ -87,20 +87,33 @@ Public Class MaintenanceTests
 
     ''' <summary>
     ''' Help › Update ETC Firmware: the loader switches the ETC to its boot loader, erases and sets up
-    ''' the flash, and sends each of the file's records whole, in its own length.
+    ''' the flash, and sends each of the file's records whole, in its own length. A record for a
+    ''' memory location it does not know stops the transfer, which then fails.
     ''' </summary>
     <Fact>
     Public Sub EtcFirmwareUpdateSendsTheFileToTheEtc()
         ' "PE " and "ETC" headers; from byte 100 one record (address &H9000, 8 words, location
-        ' &HFD, sent as &H7F with address - &H4000), then an all-zero end record.
-        Dim bytes(139) As Byte
+        ' &HFD, sent as &H7F with address - &H4000), then the all-zero end record, last in the file.
+        Dim bytes(127) As Byte
         Text.Encoding.ASCII.GetBytes("PE ").CopyTo(bytes, 0)
         Text.Encoding.ASCII.GetBytes("ETC").CopyTo(bytes, 12)
         Array.Copy(New Byte() {0, &H90, 8, 0, &HFD, 0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16}, 0, bytes, 100, 22)
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "welmeLin-etc.peb")
-        IO.File.WriteAllBytes(file, bytes)
         Ecu.Start()
         Assert.True(Ecu.Connect())
+        Dim info As String = UpdateEtc(bytes)
+        Assert.Contains("ETC Found: BootloadMode", info)
+        Assert.Contains("Success!!", info)
+        ' Length 22, the record, then the packet's spare zero byte.
+        Assert.Equal(New Byte() {0, 22, 0, &H50, 8, 0, &H7F, 0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16, 0}, Ecu.Sent(&HCA)(0).Skip(4))
+        bytes(104) = &H10
+        Assert.Contains("Fail!", UpdateEtc(bytes))
+        Assert.Contains("unknown memory location: 16", App.Messages)
+    End Sub
+
+    ''' <summary>Runs Help › Update ETC Firmware's Update on a file of these bytes; returns what it shows.</summary>
+    Private Function UpdateEtc(ByVal bytes As Byte()) As String
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "welmeLin-etc.peb")
+        IO.File.WriteAllBytes(file, bytes)
         Dim info As String = Nothing
         App.OnDialog = Answer(Of welmeLin.frmLoadOther)(
             Sub(f)
@@ -116,9 +129,6 @@ Public Class MaintenanceTests
         Finally
             App.OnDialog = Nothing
         End Try
-        Assert.Contains("ETC Found: BootloadMode", info)
-        Assert.Contains("Success!!", info)
-        ' Length 22, the record, then the packet's spare zero byte.
-        Assert.Equal(New Byte() {0, 22, 0, &H50, 8, 0, &H7F, 0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16, 0}, Ecu.Sent(&HCA)(0).Skip(4))
-    End Sub
+        Return info
+    End Function
 End Class
