@@ -145,14 +145,15 @@ Partial Public Class frmMain
                             fs.Write(arrayData.desiredLambda.raw(i, j))
                         Next
                     Next
-                End If
 
-                ' Written after the first table block regardless of usingSecondaryTablesFlag.
-                For i = 0 To UBound(arrayData.lambdaCorrectionFlagArray, 1)
-                    For j = 0 To UBound(arrayData.lambdaCorrectionFlagArray, 2)
-                        fs.Write(arrayData.lambdaCorrectionFlagArray(i, j))
+                    ' Only written here when usingSecondaryTablesFlag is clear. In the other case
+                    ' the swapped block above ends with lambdaCorrectionFlagSwapped instead.
+                    For i = 0 To UBound(arrayData.lambdaCorrectionFlagArray, 1)
+                        For j = 0 To UBound(arrayData.lambdaCorrectionFlagArray, 2)
+                            fs.Write(arrayData.lambdaCorrectionFlagArray(i, j))
+                        Next
                     Next
-                Next
+                End If
 
                 fs.Write(engineData.systemTempType)
                 fs.Write(engineData.systemPressureType)

@@ -15,7 +15,10 @@ Public Class TuningFileTests
         If App.MainForm IsNot Nothing Then Ui(Sub() welmeLin.My.MyProject.Forms.frmCompare.Close())
     End Sub
 
-    ''' <summary>A file saved over a longer one holds the new record alone, as a file saved anew.</summary>
+    ''' <summary>
+    ''' A file saved over a longer one holds the new record alone, as a file saved anew. One saved
+    ''' while the secondary tables are in use holds as many tables.
+    ''' </summary>
     <Fact>
     Public Sub SavingOverALongerFileLeavesOnlyTheNewData()
         App.Start()
@@ -23,8 +26,12 @@ Public Class TuningFileTests
         Ui(Sub()
                Main.SaveDataToFile(files(0))
                Main.SaveDataToFile(files(1))
+               welmeLin.frmGlobal.usingSecondaryTablesFlag = True
+               Main.SaveDataToFile(files(2))
+               welmeLin.frmGlobal.usingSecondaryTablesFlag = False
            End Sub)
         Assert.Equal(IO.File.ReadAllBytes(files(1)), IO.File.ReadAllBytes(files(0)))
+        Assert.Equal(New IO.FileInfo(files(1)).Length, New IO.FileInfo(files(2)).Length)
         Assert.Empty(App.Errors)
     End Sub
 
