@@ -403,7 +403,8 @@ Public Class frmAntiLagControl
             tempFrame.Height = afButton(0).Bottom + 10
             afFrame.Height = afButton(0).Bottom + 10
 
-            myFrame.Width = 320
+            ' Room for the cut notice, 110 wide, right of the channel controls.
+            myFrame.Width = channelCombo(1).Right + 160
             myFrame.Height = afFrame.Height
 
             ' The bottom row is placed from right to left, starting at alFrame's right edge, with

@@ -108,9 +108,8 @@ Public Class frmCylinderPairing
         Next row
         '-----------------------------------------------------------------------------
         Call setupCylinderPairing()
-        ' Reused as the pairing count. CInt rounds half to even, so 5 cylinders give 2 pairings
-        ' and 7 give 4.
-        labelTopOffset = CInt(numberOfCoilsAndInjectors / 2)
+        ' Reused as the pairing count, rounded up, so 5 cylinders give 3 pairings and 7 give 4.
+        labelTopOffset = CInt(Math.Ceiling(numberOfCoilsAndInjectors / 2))
 
         'There are only up to 4 pairings - even though there are up to 8 checkboxes in a row
 

@@ -440,12 +440,12 @@ Partial Module frmEthernet
             ' 02 gives 258.
             If dataToReceive.Length = 6 Then
                 statusCode = dataToReceive(4) * &H100 + dataToReceive(5)
+                dataChangedFlag = False
             Else
                 ' 100000 is outside the 16-bit range a reply can encode, so it marks a missing or
                 ' wrong-length reply and cannot match a real status.
                 statusCode = CLng(100000)
             End If
-            dataChangedFlag = False
             Return statusCode
         End If
         ' Zero is returned when offline, because nothing was sent.

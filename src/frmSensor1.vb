@@ -98,7 +98,9 @@ Public Class frmSensor1
             engineData.tempSensorResistance(thermistorCalIndex, i) = TempResistanceToEcuUnits(myText(i).SingleValue)
         Next
 
-        val2 = ComputeTemperatureArray(engineData.airTempSensorType, thermistorCalIndex)
+        ' The type of the channel calibrated: air, coolant, then the two analog-input thermistors.
+        Dim sensorTypes() As Byte = {engineData.airTempSensorType, engineData.waterTempSensorType, engineData.user1TempSensorType, engineData.user2TempSensorType}
+        val2 = ComputeTemperatureArray(sensorTypes(thermistorCalIndex), thermistorCalIndex)
 
         If val2 = True Then
             frmEthernet.WriteSetupBlock()
@@ -114,16 +116,21 @@ Public Class frmSensor1
         ' The dialog closes only after a successful computation and write; on failure it stays
         ' open.
         If val2 = True Then
-            Me.Dispose()
+            Me.Close()
         End If
     End Sub
 
     Private Sub myCancelButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Me.Dispose()
+        Me.Close()
     End Sub
 
-    Private Sub frmSensor1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Call setupFrame()
+    ''' <summary>
+    ''' Close only hides a dialog (Dispose inside ShowDialog leaves the owner disabled under Mono), so
+    ''' the controls are built on the first show and every show reloads them.
+    ''' </summary>
+    Private Sub frmSensor1_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
+        If Me.Visible = False Then Exit Sub
+        If myText(0) Is Nothing Then setupFrame() Else loadData()
 
         ' Only indexes 0 to 3 get a specific title; any other index keeps the designer title
         ' "Calibrate Thermistor".

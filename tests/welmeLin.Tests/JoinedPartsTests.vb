@@ -45,6 +45,9 @@ Public Class JoinedPartsTests
         Ui(Sub()
                Main.menuAntiLagControl.PerformClick()
                Dim form = Forms.frmAntiLagControl
+               ' The cut notice lies inside its frame.
+               Dim notice = Field(Of TextBox)(form, "infoText")
+               Assert.InRange(notice.Right, notice.Left + 1, Field(Of welmeLin.MyFrameBox)(form, "myFrame").Width)
                Field(Of CheckBox)(form, "myEnable").Checked = True
                TypeInto(Field(Of welmeLin.MyTextBox)(form, "alDeadBandText"), "150")
                TypeInto(Field(Of welmeLin.MyTextBox)(form, "alRpmText"), "6500")

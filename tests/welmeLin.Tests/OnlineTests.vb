@@ -40,6 +40,34 @@ Public Class OnlineTests
     End Sub
 
     ''' <summary>
+    ''' Setup Engine's Cylinder Pairing offers one pairing for each two cylinders, and one for the
+    ''' odd cylinder of five.
+    ''' </summary>
+    <Fact>
+    Public Sub CylinderPairingOffersAPairingForTheOddCylinder()
+        Ecu.Start()
+        Assert.True(Ecu.Connect())
+        Dim pairings As Integer
+        App.OnDialog = Answer(Of welmeLin.frmCylinderPairing)(
+            Sub(f)
+                pairings = Field(Of Label())(f, "myLabel").Skip(1).Take(4).Count(Function(l) CInt(l.Tag) = 1)
+                f.Close()
+            End Sub)
+        Try
+            Ui(Sub()
+                   Main.MenuSetup.PerformClick()
+                   welmeLin.frmGlobal.numberOfCoilsAndInjectors = 5
+                   CType(Forms.frmSetup.tdcTab.Parent, TabControl).SelectedTab = Forms.frmSetup.tdcTab
+                   Field(Of Button)(Forms.frmSetup, "cylinderOrderButton").PerformClick()
+                   Forms.frmSetup.Close()
+               End Sub)
+        Finally
+            App.OnDialog = Nothing
+        End Try
+        Assert.Equal(3, pairings)
+    End Sub
+
+    ''' <summary>
     ''' Timer1 polls the real-time packet and updateWindows refreshes the open Engine Data window:
     ''' its RPM shows the rpm of the latest packet, which moves as the engine runs.
     ''' </summary>

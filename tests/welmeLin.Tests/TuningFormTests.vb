@@ -105,8 +105,9 @@ Public Class TuningFormTests
     End Sub
 
     ''' <summary>
-    ''' frmSensor's MAF Calibrate (user-defined MAF) and barometer Advanced (channel 1) dialogs, one
-    ''' after the other: each one's OK sends its changed settings.
+    ''' frmSensor's MAF Calibrate (user-defined MAF), barometer Advanced (channel 1) and coolant
+    ''' Calibrate (user thermistor, with no air sensor) dialogs, one after the other: each one's OK
+    ''' sends its changed settings, the coolant's a table worked out from its three points.
     ''' </summary>
     <Fact>
     Public Sub SensorDialogsSendTheirSettings()
@@ -119,23 +120,40 @@ Public Class TuningFormTests
                    .mafSensorType = welmeLin.frmGlobal.MAF_SENSOR_TYPE_USER_DEFINED
                    .barometerChannel = 1
                    .barometerType = 1
+                   .airTempSensorType = 0
+                   .waterTempSensorType = 1
+                   .waterTempSensorChannel = 1
                End With
                Main.MenuSetupSensors.PerformClick()
            End Sub)
         App.OnDialog = Function(f)
-                           ' frmSensor2: air flow of point 1; frmSensor3: max rpm. Then OK.
-                           Find(Of welmeLin.MyTextBox)(f)(If(TypeOf f Is welmeLin.frmSensor2, 16, 1)).Text = "40"
+                           ' frmSensor2: air flow of point 1; frmSensor3: max rpm; frmSensor1: ohms at
+                           ' 0, 20 and 80 °C. Then OK.
+                           If TypeOf f Is welmeLin.frmSensor1 Then
+                               Dim ohms = Find(Of welmeLin.MyTextBox)(f)
+                               ohms(0).Text = "9400"
+                               ohms(1).Text = "3500"
+                               ohms(2).Text = "330"
+                           Else
+                               Find(Of welmeLin.MyTextBox)(f)(If(TypeOf f Is welmeLin.frmSensor2, 16, 1)).Text = "40"
+                           End If
                            Find(Of Button)(f)(0).PerformClick()
                            Return True
                        End Function
         Try
             Ui(Sub() Find(Of Button)(Find(Of welmeLin.MyFrameBox)(Forms.frmSensor).First(Function(b) b.Text = "MAF")).First(Function(b) b.Text = "Calibrate").PerformClick())
             Ui(Sub() Find(Of Button)(Forms.frmSensor).First(Function(b) b.Text = "Advanced").PerformClick())
+            Ui(Sub() Field(Of Button)(Forms.frmSensor, "waterButton").PerformClick())
         Finally
             App.OnDialog = Nothing
         End Try
+        Assert.True(Ui(Function() Main.Enabled), "a dialog left the program disabled")
         Assert.Equal(mafWrites + 1, Ecu.Sent(&H58).Count)
-        Assert.Equal(setupWrites + 1, Ecu.Sent(&H1E).Count)
+        Assert.Equal(setupWrites + 2, Ecu.Sent(&H1E).Count)
+        ' Table 1, the coolant's: the entries at counts 1 and 254 differ.
+        Dim table = Ecu.Sent(&H34).Last()
+        Assert.Equal(1, CInt(table(6)))
+        Assert.NotEqual(table.Skip(9).Take(2), table.Skip(515).Take(2))
         Assert.Equal({2000, 40}, Ui(Function()
                                         With welmeLin.frmGlobal.engineData
                                             .mafSensorGramsPerSecCal(0) = 0
@@ -144,6 +162,42 @@ Public Class TuningFormTests
                                             Return {CInt(.mafSensorGramsPerSecCal(0)), CInt(.barometerRpmMax)}
                                         End With
                                     End Function))
+        Assert.Empty(App.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' A threshold stored for a MAF or frequency channel is shown in the channel's units: Launch
+    ''' Control's arm value, Idle Air Control's disable value and PWM 1's advanced arm value.
+    ''' </summary>
+    <Fact>
+    Public Sub ChannelThresholdsShowInTheirChannelsUnits()
+        App.Start()
+        Dim shown = Ui(Function()
+                           With welmeLin.frmGlobal.engineData
+                               .lcArmChannel = welmeLin.frmGlobal.LC_CHANNEL_MAF
+                               .lcArmValue = 1234
+                               .iacDisableChannel = welmeLin.frmGlobal.IAC_DISABLE_CHANNEL_FREQ_1
+                               .iacDisableValue = 1000
+                               .pwm(0).armChannel = welmeLin.frmGlobal.PWM_ARM_START_TYPE_FREQ_1
+                               .pwm(0).armValue = 1000
+                           End With
+                           Main.menuLaunchControl.PerformClick()
+                           Main.MenuIac.PerformClick()
+                           Main.menuPwm1.PerformClick()
+                           Dim texts = {Field(Of welmeLin.MyTextBox())(Forms.frmLaunchControl, "channelValueText")(0).Text,
+                                        Field(Of welmeLin.MyTextBox)(Forms.frmIac, "disableTextBox").Text,
+                                        Field(Of welmeLin.MyTextBox())(Main.frmPwmArray(0), "advancedText")(0).Text}
+                           Forms.frmLaunchControl.Close()
+                           Forms.frmIac.Close()
+                           Main.frmPwmArray(0).Close()
+                           With welmeLin.frmGlobal.engineData
+                               .lcArmChannel = welmeLin.frmGlobal.LC_CHANNEL_DIGITAL_INPUT_1
+                               .iacDisableChannel = welmeLin.frmGlobal.IAC_DISABLE_CHANNEL_NONE
+                               .pwm(0).armChannel = welmeLin.frmGlobal.PWM_ARM_START_TYPE_ALWAYS
+                           End With
+                           Return texts
+                       End Function)
+        Assert.Equal({"12.3", "200.0", "200.0"}, shown)
         Assert.Empty(App.Errors)
     End Sub
 
