@@ -132,8 +132,8 @@ Public Class frmSensor1
         If Me.Visible = False Then Exit Sub
         If myText(0) Is Nothing Then setupFrame() Else loadData()
 
-        ' Only indexes 0 to 3 get a specific title; any other index keeps the designer title
-        ' "Calibrate Thermistor".
+        ' Only indexes 0 to 3 get a specific title; any other index keeps the title the dialog has,
+        ' at first the designer title "Calibrate Thermistor".
         Select Case thermistorCalIndex
             Case 0
                 Me.Text = "Air Temperature - Calibration"
