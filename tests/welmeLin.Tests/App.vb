@@ -31,10 +31,19 @@ Public Module App
         uiThread = New Threading.Thread(
             Sub()
                 AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
-                pump = New Control()
-                pump.CreateControl()
-                Dim handle = pump.Handle
-                ready.Set()
+                ' The test host's legacy exception policy would end this thread silently and leave
+                ' Start waiting: a failure is kept for Start to report.
+                Try
+                    pump = New Control()
+                    pump.CreateControl()
+                    Dim handle = pump.Handle
+                Catch ex As Exception
+                    Errors.Add(ex)
+                    pump = Nothing
+                    Return
+                Finally
+                    ready.Set()
+                End Try
                 AddHandler Application.Idle, AddressOf CatchMainForm
                 Try
                     welmeLin.My.MyProject.Application.Run(New String() {})
@@ -46,7 +55,9 @@ Public Module App
         uiThread.SetApartmentState(Threading.ApartmentState.STA)
         uiThread.IsBackground = True
         uiThread.Start()
-        ready.WaitOne()
+        Dim started = ready.WaitOne(60000) AndAlso pump IsNot Nothing
+        If Not started Then uiThread = Nothing
+        Assert.True(started, "the UI thread did not start: " & String.Join(" / ", Errors))
         answerTimer = New Threading.Timer(AddressOf AnswerDialogs, Nothing, 200, 200)
         Dim deadline = DateTime.Now.AddSeconds(60)
         While (MainForm Is Nothing OrElse Not MainForm.Visible) AndAlso DateTime.Now < deadline

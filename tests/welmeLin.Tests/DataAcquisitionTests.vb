@@ -33,6 +33,8 @@ Public Class DataAcquisitionTests
 
     <Fact>
     Public Sub GetFileDownloadsAndDecodesTheLog()
+        ' Windows that earlier tests left open would keep Get File's DoEvents busy on one CPU.
+        App.Restart()
         Ecu.Start()
         Assert.True(Ecu.Connect())
         ' Let the stand-in record a few pages.
