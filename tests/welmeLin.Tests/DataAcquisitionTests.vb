@@ -33,10 +33,14 @@ Public Class DataAcquisitionTests
 
     <Fact>
     Public Sub GetFileDownloadsAndDecodesTheLog()
-        ' Windows that earlier tests left open would keep Get File's DoEvents busy on one CPU.
-        App.Restart()
         Ecu.Start()
         Assert.True(Ecu.Connect())
+        ' Windows that earlier tests left open would keep Get File's DoEvents busy on one CPU.
+        Ui(Sub()
+               For Each window In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot App.MainForm).ToList()
+                   window.Close()
+               Next
+           End Sub)
         ' Let the stand-in record a few pages.
         Threading.Thread.Sleep(3000)
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
